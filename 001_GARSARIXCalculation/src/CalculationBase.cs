@@ -1,0 +1,448 @@
+using System;
+using System.Collections.Generic;
+using System.ComponentModel;
+using System.Diagnostics;
+using System.Windows;
+using GARSARIX.Calculation.Resources;
+using GARSARIX.Contracts;
+using SellaVia.BiaxialBending;
+using SellaVia.Measurement;
+
+namespace GARSARIX.Calculation {
+    internal abstract class CalculationBase : ICalculationBase, INotifyPropertyChanged {
+        #region fields & properties
+
+        public event PropertyChangedEventHandler PropertyChanged;
+        protected delegate void CalculatedEventHandler(object sender, IResults result);
+        protected static double epsilon = 0.01;
+        protected bool isCleared;
+        protected bool isCanceled;
+        protected IDesignLoad activLoad;
+        protected Vector midAnchorGr;
+        protected Vector cgAnchorGr;
+        protected Rect anchorRect;
+        protected double fckcube;
+        protected double fckcyl;
+        protected IFactoryService factoryService;
+        protected IViewController viewController;
+        protected IPlusService plus;
+        protected BackgroundWorker backgroundWorker;
+        protected IApplicationService applicationService;
+        protected List<ICalculationServiceListener> calculationServiceListenerList = new List<ICalculationServiceListener>();
+        protected bool isBusy = false;
+        protected double Smax;
+        protected double Smin;
+        protected List<Point> anchorCoords = new List<Point>(); // alle Ankerkoordinate px- u. y- in [mm] bez. Ankergruppenschwerpunkt
+        protected bool topEdgeC4 = true;
+        protected bool bottomEdgeC2 = true;
+        protected bool leftEdgeC3 = true;
+        protected bool rightEdgeC1 = true;
+
+        public abstract void Start();
+        public abstract void MultiDesign(List<IGarsarixAnchor> availableAnchor, 
+                                         ref List<IGarsarixAnchor> suitableAnchors, 
+                                         ref List<IResults> resultsList, // erg. aller bemessungen
+                                         ref List<String> screwClassList, 
+                                         ref List<String> utilizationList);
+        protected event CalculatedEventHandler calculatedEvent;
+        protected event EventHandler startedEvent;
+        protected event EventHandler clearedEvent;
+        protected event ProgressChangedEventHandler progressChangedEvent;
+
+        protected CalculationBase() {
+            // Cancel relies on both settings, since BackgroundWorker throws on CancelAsync or
+            // ReportProgress when the matching flag is off.
+            backgroundWorker = new BackgroundWorker {
+                                                        WorkerReportsProgress = true, 
+                                                        WorkerSupportsCancellation = true
+                                                    };
+        }
+
+        #endregion
+
+        #region methods
+        public void InitServices(IApplicationService appService) {
+            try {
+                applicationService = appService;
+                viewController = applicationService.GetService<IViewController>();
+                factoryService = applicationService.GetService<IFactoryService>();
+                plus = applicationService.GetService<IPlusService>();
+                DataBaseService = applicationService.GetService<IDataBaseService>();
+            }
+            catch (Exception e) {
+                Trace.WriteLine("Unexpected Exception in InitServices: " + e.Message);
+                throw;
+            }
+        }
+        #endregion
+
+        #region ICalculation
+        
+
+        /// <summary>
+        /// Null when the view model is not an IPosition.
+        /// </summary>
+        public IPosition Position => (viewController.Model as IPosition);
+
+        public bool IsPlusVersionEnabled {
+            get {
+                return plus != null && plus.Enabled;
+            }
+        }
+
+        protected IDataBaseService DataBaseService { get; set; }
+
+        public bool IsBusy {
+            get {
+                return isBusy;
+            }
+        }
+        /// <summary>
+        /// The base never reports success; derived classes decide.
+        /// </summary>
+        public virtual bool IsSuccessful {
+            get {
+                return false;
+            }
+        }
+
+        protected void fireProgressChanged(ProgressChangedEventArgs e) {
+            progressChangedEvent?.Invoke(this, e);
+        }
+
+        protected void fireCleared() {
+            clearedEvent?.Invoke(this, EventArgs.Empty);
+        }
+
+        protected void fireStarted() {
+            startedEvent?.Invoke(this, EventArgs.Empty);
+        }
+
+        /// <summary>
+        /// Listeners receive null as the result argument.
+        /// </summary>
+        protected  void fireCalculated() {
+            calculatedEvent?.Invoke(this, null);
+        }
+
+        public void Cancel() {
+            // Cancels at most once per run and reports progress 0 through the worker.
+            if(backgroundWorker.IsBusy && !isCanceled) {
+                backgroundWorker.CancelAsync();
+                backgroundWorker.ReportProgress(0);
+                isCanceled = true;
+            }
+        }
+
+        public void Clear() {
+            isCleared = true;
+            Position?.Results?.Clear();
+          
+            fireCleared();
+        }
+
+        public void Calculate(IPosition position) {
+            try {
+                if(Position.Geometry.AnchorPts.Count == 0) return;
+                
+                // Edge bits map as 1 = C3, 2 = C1, 4 = C4 and 8 = C2, the same as in initCalc. Any
+                // edge, spacing (0.01 mm tolerance) or R1/R2 distance below its minimum stops the
+                // run unless the plus version is enabled.
+                if((Position.Geometry.Edges & 2) == 2 && Position.Geometry.C1[Linear.mm] < Position.GarsarixAnchor.Cmin||
+                   (Position.Geometry.Edges & 8) == 8 && Position.Geometry.C2[Linear.mm] < Position.GarsarixAnchor.Cmin ||
+                   (Position.Geometry.Edges & 1) == 1 && Position.Geometry.C3[Linear.mm] < Position.GarsarixAnchor.Cmin ||
+                   (Position.Geometry.Edges & 4) == 4 && Position.Geometry.C4[Linear.mm] < Position.GarsarixAnchor.Cmin ||
+                   Position.Geometry.Xmin - Position.GarsarixAnchor.Smin < -0.01 || Position.Geometry.Ymin - Position.GarsarixAnchor.Smin < -0.01 ||
+                   Position.Geometry.R1[Linear.mm] < Position.GarsarixAnchor.Df * 1.2 && Position.Geometry.AnchorGroupLayoutNr != 0 || 
+                   Position.Geometry.R2[Linear.mm] < Position.GarsarixAnchor.Df * 1.2 && Position.Geometry.AnchorGroupLayoutNr != 0) {
+                    if(!IsPlusVersionEnabled) return;
+                }
+
+                // Embedment plus cover beyond the member thickness always stops the run, plus
+                // version or not.
+                if(Position.GarsarixAnchor.Hnom + Position.Basement.Cnom[Linear.mm] > Position.Basement.Thickness[Linear.mm]) {
+                    return;
+                }
+                Start();
+            }
+            catch (Exception ex) {
+                throw new Exception(ex.Message, ex.InnerException);
+            }
+        }
+
+        /// <summary>
+        /// ermitelt fckcube, fckcyl, activ Load
+        /// </summary>
+        public void initCalc() {
+            // FCKcube und FCKzyl ermitteln
+            int index = Position.Basement.Concrete.IndexOf("/", StringComparison.Ordinal);
+            // The grade is read as in "C30/37". The part after the slash gives fckcube (37, capped
+            // at 60), and the two characters after the first give fckcyl (30, capped at 50). A
+            // failed parse leaves the value at 0.
+            double.TryParse(Position.Basement.Concrete.Substring(index + 1), out fckcube);
+            if(fckcube >= 60) fckcube = 60;
+            double.TryParse(Position.Basement.Concrete.Substring(1, 2), out fckcyl);
+            if(fckcyl > 50) fckcyl = 50;
+
+            // Fatigue overrides the parsed grade, so this must follow the parsing.
+            if(Position.Loads.ActiveLoad.Type == ELoadType.fatigue) {
+                fckcyl = 20d;
+                fckcube = 25d;
+            }
+
+            topEdgeC4 = (Position.Geometry.Edges & 4) == 4;
+            bottomEdgeC2 = (Position.Geometry.Edges & 8) == 8;
+            leftEdgeC3 = (Position.Geometry.Edges & 1) == 1;
+            rightEdgeC1 = (Position.Geometry.Edges & 2) == 2;
+
+            GetActivLoad();
+            GetCenteroidOfAnchorGroup();
+        }
+        /// <summary>
+        /// The first active point load wins. With none, activLoad stays null and the later load
+        /// split fails on it.
+        /// </summary>
+        public void GetActivLoad() {
+            activLoad = null;
+            for(int i = 0; i < Position.Loads.Pointloads.Count; i++) {
+                if(Position.Loads.Pointloads[i].IsActiv) {
+                    activLoad = Position.Loads.Pointloads[i];
+                    break;
+                }
+            }
+        }
+        public void GetCenteroidOfAnchorGroup() {
+            if(Position == null || Position.Geometry.AnchorPts.Count == 0) return;
+            int n = Position.Geometry.AnchorPts.Count;
+            double sumX = 0.0;
+            double sumY = 0.0;
+            // Seeding the rectangle with the first point keeps the origin out of the bounds.
+            anchorRect = new Rect(Position.Geometry.AnchorPts[0], Position.Geometry.AnchorPts[0]);
+            for(int i = 0; i < n; ++i) {
+                sumX += Position.Geometry.AnchorPts[i].X;
+                sumY += Position.Geometry.AnchorPts[i].Y;
+                anchorRect.Union(Position.Geometry.AnchorPts[i]);
+            }
+            // midAnchorGr is the bounding-box middle and cgAnchorGr the mean of the points. For
+            // (0,0), (100,0), (0,100) they are (50,50) and (33.3,33.3). anchorCoords are taken
+            // about the mean and serve later as torsion arms.
+            midAnchorGr.X = (anchorRect.Left + anchorRect.Right) / 2;
+            midAnchorGr.Y = (anchorRect.Top + anchorRect.Bottom) / 2;
+            cgAnchorGr.X = sumX / n;
+            cgAnchorGr.Y = sumY / n;
+            anchorCoords.Clear();
+            for(int i = 0; i < Position.Geometry.AnchorPts.Count; i++) {
+                anchorCoords.Add(Position.Geometry.AnchorPts[i] - cgAnchorGr);
+            }
+            Smax = Position.Geometry.Xmin;
+            Smin = Position.Geometry.Ymin;
+        }
+        public void GetTensileLoadAndShearLoadOfAnchor(IResults results) {
+            try {
+                var bbCalc = new BiaxialBedendingCalculations(false);
+
+                var bbBiaxialbendingInput = new BiaxialBendingInput {
+                                                                        AnchorAs = Position.GarsarixAnchor.AS,
+                                                                        EC = 30000,
+                                                                        ES = 210000,
+                                                                        LoadMx = activLoad.Mx[PointMoment.kNm],
+                                                                        LoadMy = activLoad.My[PointMoment.kNm],
+                                                                        LoadN = activLoad.Nd[Pointload.kN],
+                                                                        LoadPt = new Point(0, 0)
+                                                                    };
+                Rect anchorRectPlate = new Rect(Position.Geometry.AnchorPts[0], Position.Geometry.AnchorPts[0]);
+                for(int i = 0; i < Position.Geometry.AnchorPts.Count; i++) {
+                    anchorRectPlate.Union(Position.Geometry.AnchorPts[i]);
+                }
+
+                // The plate is the anchor bounding box widened by R1 left and right and by R2 top
+                // and bottom, with negative values counted as 0. Anchors spanning 200×100 with R1
+                // = 50 and R2 = 30 give a 300×160 plate.
+                Rect rectPlate = new Rect(anchorRectPlate.Left - Math.Max(0, Position.Geometry.R1[Linear.mm]),
+                                          anchorRectPlate.Top - Math.Max(0, Position.Geometry.R2[Linear.mm]),
+                                          anchorRectPlate.Width + 2 * Math.Max(0, Position.Geometry.R1[Linear.mm]),
+                                          anchorRectPlate.Height + 2 * Math.Max(0, Position.Geometry.R2[Linear.mm]));
+                double midlePlatePtX = (rectPlate.Left + rectPlate.Right) / 2;
+                double midlePlatePtY = (rectPlate.Top + rectPlate.Bottom) / 2;
+                var platePts = new List<Point> {
+                                                   new Point(rectPlate.Left - midlePlatePtX, rectPlate.Top - midlePlatePtY),
+                                                   new Point(rectPlate.Right - midlePlatePtX, rectPlate.Top - midlePlatePtY),
+                                                   new Point(rectPlate.Right - midlePlatePtX, rectPlate.Bottom - midlePlatePtY),
+                                                   new Point(rectPlate.Left - midlePlatePtX, rectPlate.Bottom - midlePlatePtY)
+                                               };
+                bbBiaxialbendingInput.PlatePts = platePts;
+
+                // Coordinates are taken about the plate middle, which is also the load point
+                // (0,0). Y is negated for the anchors; the plate corners are symmetric about the
+                // middle, so they need no flip.
+                var anchorCoordinates = new List<Point>();
+                for(int i = 0; i < Position.Geometry.AnchorPts.Count; i++)
+                    anchorCoordinates.Add(new Point(Position.Geometry.AnchorPts[i].X - midlePlatePtX,
+                                                    -(Position.Geometry.AnchorPts[i].Y - midlePlatePtY)));
+                bbBiaxialbendingInput.AnchorPts = anchorCoordinates;
+
+                bbCalc.initialize(bbBiaxialbendingInput);
+                bbCalc.CalculateTensileLoadOfAnchor();
+
+                for(int i = 0; i < bbCalc.NedList.Count; i++) results.RSNedList.Add(bbCalc.NedList[i]);
+                results.RSNedCon = bbCalc.NedCon;
+                results.RSRCFPt = bbCalc.RCFPt0;
+                results.RSEpsilonB = bbCalc.EpsilonB;
+                results.RSSigmaB = bbCalc.SigmaB;
+                results.RSNedGroup = bbCalc.NedGroup;
+                results.RSRTFPt = bbCalc.RTFPt0;
+                results.RSeNx = bbCalc.eNx;
+                results.RSeNy = bbCalc.eNy;
+                results.RSNedBoltMax = bbCalc.NedBoltMax;
+
+                int n = Position.Geometry.AnchorPts.Count;
+
+                // nbx and nby count the anchors sharing x and y shear. Anchors with a non-zero
+                // hole offset in a direction drop out only when holes are not filled and the
+                // layout is Layout20 or above.
+                int nbx = n;
+                int nby = n;
+                if(!Position.IsToFillHoles && Position.Geometry.AnchorGroupLayoutNr >= AnchorGroupLayout.Layout20) {
+                    for(int i = 0; i < Position.Geometry.AnchorPts.Count; i++) {
+                        if(Math.Abs(Position.Geometry.HolePts[i].X) > 0.00001) nbx--;
+                        if(Math.Abs(Position.Geometry.HolePts[i].Y) > 0.00001) nby--;
+                    }
+                }
+
+                double VxTmp = activLoad.Vx[Pointload.kN] / nbx;
+                double VyTmp = activLoad.Vy[Pointload.kN] / nby;
+                // Unless holes are filled, an anchor with a non-zero hole offset in a direction
+                // gets 0 shear in that direction.
+                for(int i = 0; i < Position.Geometry.AnchorPts.Count; i++) {
+                    if(Position.IsToFillHoles) {
+                        results.RSVedxList.Add(VxTmp);
+                        results.RSVedyList.Add(VyTmp);
+                    }
+                    else {
+                        results.RSVedxList.Add(Math.Abs(Position.Geometry.HolePts[i].X) < 0.00001 ? VxTmp : 0);
+                        results.RSVedyList.Add(Math.Abs(Position.Geometry.HolePts[i].Y) < 0.00001 ? VyTmp : 0);
+                    }
+                }
+
+                // Mz is taken in kNmm so that the shear terms, kN times mm offsets, add in the
+                // same unit. The offsets move the load from the bounding-box middle to the
+                // centroid.
+                double TorqueTmp = activLoad.Mz[PointMoment.kNmm];
+                if(midAnchorGr != cgAnchorGr) {
+                    TorqueTmp += activLoad.Vx[Pointload.kN] * (midAnchorGr.Y - cgAnchorGr.Y); // lever arm from Pt to CG 
+                    TorqueTmp += activLoad.Vy[Pointload.kN] * (midAnchorGr.X - cgAnchorGr.X);
+                }
+                double squareSumResistanceArms = 0;
+                // Torsion is split by the polar moment of the anchors about the centroid. An
+                // anchor with both hole offsets zero adds x²+y². One with only a y offset adds y²,
+                // and one with only an x offset adds x². One with both offsets adds nothing.
+                // Example: four filled anchors at (±50, ±50) give 20000 mm², so 1000 kNmm adds
+                // 1000·50/20000 = 2.5 kN to each component. A single anchor is skipped because its
+                // arms are zero.
+                if(Math.Abs(TorqueTmp) > 0.0000001 && n > 1) {
+                    for(int i = 0; i < Position.Geometry.AnchorPts.Count; i++) {
+                        if(Math.Abs(Position.Geometry.HolePts[i].X) < 0.00001 && Math.Abs(Position.Geometry.HolePts[i].Y) < 0.00001) {
+                            // nur gefüllte Löcher bzgl AnchorGrCg
+                            squareSumResistanceArms += Math.Pow(anchorCoords[i].X, 2) + Math.Pow(anchorCoords[i].Y, 2);
+                        }
+                        else if(Math.Abs(Position.Geometry.HolePts[i].X) < 0.00001 && Math.Abs(Position.Geometry.HolePts[i].Y) > 0.00001) {
+                            squareSumResistanceArms += Math.Pow(anchorCoords[i].Y, 2);
+                        }
+                        else if(Math.Abs(Position.Geometry.HolePts[i].X) > 0.00001 && Math.Abs(Position.Geometry.HolePts[i].Y) < 0.00001) {
+                            squareSumResistanceArms += Math.Pow(anchorCoords[i].X, 2);
+                        }
+                    }
+                    if(Position.IsToFillHoles) {
+                        for(int i = 0; i < Position.Geometry.AnchorPts.Count; i++) {
+                            results.RSVedxList[i] += TorqueTmp * anchorCoords[i].Y / squareSumResistanceArms;
+                            results.RSVedyList[i] += TorqueTmp * anchorCoords[i].X / squareSumResistanceArms;
+                        }
+                    }
+                    else {
+                        for(int i = 0; i < Position.Geometry.AnchorPts.Count; i++) {
+                            if(Math.Abs(Position.Geometry.HolePts[i].X) < 0.00001)
+                                results.RSVedxList[i] += TorqueTmp * anchorCoords[i].Y / squareSumResistanceArms;
+                            if(Math.Abs(Position.Geometry.HolePts[i].Y) < 0.00001)
+                                results.RSVedyList[i] += TorqueTmp * anchorCoords[i].X / squareSumResistanceArms;
+                        }
+                    }
+                }
+                // The lists are appended to and RSVedBoltMax starts from its current value, so
+                // results should be fresh. RSNedList is indexed per anchor, so the bending result
+                // must hold one entry per anchor.
+                double maxNed = 0;
+                for(int i = 0; i < Position.Geometry.AnchorPts.Count; i++) {
+                    double Ved = Math.Sqrt(Math.Pow(results.RSVedxList[i], 2) + Math.Pow(results.RSVedyList[i], 2));
+                    results.RSVedList.Add(Ved);
+                    maxNed = Ved >= results.RSVedBoltMax ? results.RSNedList[i] : maxNed;
+                    results.RSVedBoltMax = Math.Max(Ved, results.RSVedBoltMax);
+                }
+            }
+            catch(Exception e) {
+                // The equilibrium failure is recognised by its message text and logged on the
+                // position before the rethrow.
+                if(e.Message == CalcResource.NoEquilibrium)
+                    Position.Results.AddMsg(EValidationMessageType.Error, EValidationMessageID.EquilibriumError, e.Message);
+                throw new Exception(e.Message, e.InnerException);
+            }
+        }
+        #endregion
+
+        #region IDisposable
+        public void Dispose() {
+        }
+        #endregion
+
+        #region listener
+
+        /// <summary>
+        /// A client is attached at most once and is subscribed to every listener interface it
+        /// implements. False means it was already attached.
+        /// </summary>
+        public bool attach(ICalculationServiceListener client) {
+            if(!calculationServiceListenerList.Contains(client)) {
+                calculationServiceListenerList.Add(client);
+
+                ICalculationCalculatedListener listener1 = client as ICalculationCalculatedListener;
+                if(listener1 != null)
+                    calculatedEvent += listener1.OnCalculated;
+                ICalculationStartedListener listener2 = client as ICalculationStartedListener;
+                if(listener2 != null)
+                    startedEvent += listener2.OnStarted;
+                ICalculationClearedListener listener3 = client as ICalculationClearedListener;
+                if(listener3 != null)
+                    clearedEvent += listener3.OnCleared;
+                ICalculationProgressChangedListener listener4 = client as ICalculationProgressChangedListener;
+                if(listener4 != null)
+                    progressChangedEvent += listener4.OnProgressChanged;
+                return true;
+            }
+            return false;
+        }
+
+        /// <summary>
+        /// Mirrors attach; false means the client was not attached.
+        /// </summary>
+        public bool detach(ICalculationServiceListener client) {
+            if(calculationServiceListenerList.Contains(client)) {
+                calculationServiceListenerList.Remove(client);
+
+                ICalculationCalculatedListener listener1 = client as ICalculationCalculatedListener;
+                if(listener1 != null)
+                    calculatedEvent -= listener1.OnCalculated;
+                ICalculationStartedListener listener2 = client as ICalculationStartedListener;
+                if(listener2 != null)
+                    startedEvent -= listener2.OnStarted;
+                ICalculationClearedListener listener3 = client as ICalculationClearedListener;
+                if(listener3 != null)
+                    clearedEvent -= listener3.OnCleared;
+                ICalculationProgressChangedListener listener4 = client as ICalculationProgressChangedListener;
+                if(listener4 != null)
+                    progressChangedEvent -= listener4.OnProgressChanged;
+                return true;
+            }
+            return false;
+        }
+        #endregion
+    }
+}
