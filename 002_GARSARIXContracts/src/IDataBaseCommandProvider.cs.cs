@@ -1,0 +1,9 @@
+namespace GARSARIX.Contracts
+{
+    /// <summary>
+    /// Provides the commands of a database connection.
+    /// </summary>
+    public interface IDataBaseCommandProvider
+    {
+    }
+}
