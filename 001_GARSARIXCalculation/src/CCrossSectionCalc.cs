@@ -1,5 +1,3 @@
-using GARSARIX.Contracts.Common;
-using GARSARIX.Contracts.Measure;
 using SellaVia.Log;
 using System.Collections.Generic;
 

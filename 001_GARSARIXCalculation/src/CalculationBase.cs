@@ -5,7 +5,6 @@ using System.Diagnostics;
 using System.Windows;
 using GARSARIX.Calculation.Resources;
 using GARSARIX.Contracts;
-using SellaVia.BiaxialBending;
 using SellaVia.Measurement;
 
 namespace GARSARIX.Calculation {
@@ -185,7 +184,7 @@ namespace GARSARIX.Calculation {
             if(fckcyl > 50) fckcyl = 50;
 
             // Fatigue overrides the parsed grade, so this must follow the parsing.
-            if(Position.Loads.ActiveLoad.Type == ELoadType.fatigue) {
+            if(Position.Loads.ActiveLoad.Type == ELoadType.FATIGUE) {
                 fckcyl = 20d;
                 fckcube = 25d;
             }
@@ -239,61 +238,14 @@ namespace GARSARIX.Calculation {
         }
         public void GetTensileLoadAndShearLoadOfAnchor(IResults results) {
             try {
-                var bbCalc = new BiaxialBedendingCalculations(false);
-
-                var bbBiaxialbendingInput = new BiaxialBendingInput {
-                                                                        AnchorAs = Position.GarsarixAnchor.AS,
-                                                                        EC = 30000,
-                                                                        ES = 210000,
-                                                                        LoadMx = activLoad.Mx[PointMoment.kNm],
-                                                                        LoadMy = activLoad.My[PointMoment.kNm],
-                                                                        LoadN = activLoad.Nd[Pointload.kN],
-                                                                        LoadPt = new Point(0, 0)
-                                                                    };
-                Rect anchorRectPlate = new Rect(Position.Geometry.AnchorPts[0], Position.Geometry.AnchorPts[0]);
-                for(int i = 0; i < Position.Geometry.AnchorPts.Count; i++) {
-                    anchorRectPlate.Union(Position.Geometry.AnchorPts[i]);
-                }
-
-                // The plate is the anchor bounding box widened by R1 left and right and by R2 top
-                // and bottom, with negative values counted as 0. Anchors spanning 200×100 with R1
-                // = 50 and R2 = 30 give a 300×160 plate.
-                Rect rectPlate = new Rect(anchorRectPlate.Left - Math.Max(0, Position.Geometry.R1[Linear.mm]),
-                                          anchorRectPlate.Top - Math.Max(0, Position.Geometry.R2[Linear.mm]),
-                                          anchorRectPlate.Width + 2 * Math.Max(0, Position.Geometry.R1[Linear.mm]),
-                                          anchorRectPlate.Height + 2 * Math.Max(0, Position.Geometry.R2[Linear.mm]));
-                double midlePlatePtX = (rectPlate.Left + rectPlate.Right) / 2;
-                double midlePlatePtY = (rectPlate.Top + rectPlate.Bottom) / 2;
-                var platePts = new List<Point> {
-                                                   new Point(rectPlate.Left - midlePlatePtX, rectPlate.Top - midlePlatePtY),
-                                                   new Point(rectPlate.Right - midlePlatePtX, rectPlate.Top - midlePlatePtY),
-                                                   new Point(rectPlate.Right - midlePlatePtX, rectPlate.Bottom - midlePlatePtY),
-                                                   new Point(rectPlate.Left - midlePlatePtX, rectPlate.Bottom - midlePlatePtY)
-                                               };
-                bbBiaxialbendingInput.PlatePts = platePts;
-
-                // Coordinates are taken about the plate middle, which is also the load point
-                // (0,0). Y is negated for the anchors; the plate corners are symmetric about the
-                // middle, so they need no flip.
-                var anchorCoordinates = new List<Point>();
-                for(int i = 0; i < Position.Geometry.AnchorPts.Count; i++)
-                    anchorCoordinates.Add(new Point(Position.Geometry.AnchorPts[i].X - midlePlatePtX,
-                                                    -(Position.Geometry.AnchorPts[i].Y - midlePlatePtY)));
-                bbBiaxialbendingInput.AnchorPts = anchorCoordinates;
-
-                bbCalc.initialize(bbBiaxialbendingInput);
-                bbCalc.CalculateTensileLoadOfAnchor();
-
-                for(int i = 0; i < bbCalc.NedList.Count; i++) results.RSNedList.Add(bbCalc.NedList[i]);
-                results.RSNedCon = bbCalc.NedCon;
-                results.RSRCFPt = bbCalc.RCFPt0;
-                results.RSEpsilonB = bbCalc.EpsilonB;
-                results.RSSigmaB = bbCalc.SigmaB;
-                results.RSNedGroup = bbCalc.NedGroup;
-                results.RSRTFPt = bbCalc.RTFPt0;
-                results.RSeNx = bbCalc.eNx;
-                results.RSeNy = bbCalc.eNy;
-                results.RSNedBoltMax = bbCalc.NedBoltMax;
+                // The project's own biaxial solver takes the raw anchor points and turns the loads
+                // into N and Nmm itself; its results come in kN, with points about the plate middle
+                // and y upwards. The loads act at the plate middle, which is the middle of the
+                // anchor group, so that point is given for both its middle and its load point.
+                var iterationCalc = new CIterationCalc(DataBaseService);
+                iterationCalc.Initialize(Position, activLoad, (Point)midAnchorGr, (Point)midAnchorGr);
+                iterationCalc.MainCalculation();
+                iterationCalc.GetResultsOfAnchorReactions(results);
 
                 int n = Position.Geometry.AnchorPts.Count;
 
@@ -302,7 +254,7 @@ namespace GARSARIX.Calculation {
                 // layout is Layout20 or above.
                 int nbx = n;
                 int nby = n;
-                if(!Position.IsToFillHoles && Position.Geometry.AnchorGroupLayoutNr >= AnchorGroupLayout.Layout20) {
+                if(!Position.IsToFillHoles && Position.Geometry.AnchorGroupLayoutNr >= AnchorGroupLayout.Anchor_2_1) {
                     for(int i = 0; i < Position.Geometry.AnchorPts.Count; i++) {
                         if(Math.Abs(Position.Geometry.HolePts[i].X) > 0.00001) nbx--;
                         if(Math.Abs(Position.Geometry.HolePts[i].Y) > 0.00001) nby--;
@@ -382,7 +334,7 @@ namespace GARSARIX.Calculation {
                 // The equilibrium failure is recognised by its message text and logged on the
                 // position before the rethrow.
                 if(e.Message == CalcResource.NoEquilibrium)
-                    Position.Results.AddMsg(EValidationMessageType.Error, EValidationMessageID.EquilibriumError, e.Message);
+                    Position.Results.AddMsg(EValidationMessageType.Error, EValidationMessageID.NOEQUILIBRIUM, e.Message);
                 throw new Exception(e.Message, e.InnerException);
             }
         }

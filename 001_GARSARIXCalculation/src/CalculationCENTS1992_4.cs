@@ -1,5 +1,4 @@
 using GeoLib;
-using GeoPolygons;
 using SellaVia.Common;
 using SellaVia.Data;
 using SellaVia.Log;
@@ -44,7 +43,9 @@ namespace GARSARIX.Calculation
             {
                 if (Position != null)
                 {
-                    return false;
+                    // A run that has ended, was neither cancelled nor cleared since, and left no
+                    // error message on the position.
+                    return !isBusy && !isCleared && !isCanceled && Position.Results.IsInputValid;
                 }
                 return false;
             }
@@ -71,7 +72,7 @@ namespace GARSARIX.Calculation
 
                 // Only the safety-factor error message is removed here. Other messages survive
                 // until Calculate clears Position.Results.
-                Position.Results.RemoveMsg(EValidationMessageType.ERROR,EValidationMessageID.SaftyFactor);
+                Position.Results.RemoveMsg(EValidationMessageType.Error,EValidationMessageID.STOPPEDCALCULATIONS, "");
 
                 //Set the culture info  variable of al the calculation
                 cultureInfo = System.Threading.Thread.CurrentThread.CurrentCulture;
@@ -193,7 +194,7 @@ namespace GARSARIX.Calculation
             isBusy = false;
             // isBusy and isCleared are reset before fireCalculated, so listeners see a finished,
             // non-cleared state. Worker errors are logged only after listeners have been notified.
-            isCleared = false;
+            isCleared = e.Error != null; // a run that failed leaves no results
             fireCalculated();
 
             //If error occur during the execution of the calculation write them into the log file.
@@ -245,39 +246,39 @@ namespace GARSARIX.Calculation
                 // Unknown types use the plain "Bolt" rows.
                 switch (Position.GarsarixAnchor.AnchorType)
                 {
-                    case EAnchorType.T_Fixx_M:
+                    case EAnchorType.TFIXX_GV:
                         sBolt = "T-FIXX";
                         sPlate = "T-FIXX-GV";
                         sBolt_SV = "T-FIXX";
                         break;
-                    case EAnchorType.T_Fixx_I:
+                    case EAnchorType.TFIXX_A4:
                         sBolt = "T-FIXX";
                         sPlate = "T-FIXX-A4";
                         sBolt_SV = "T-FIXX";
                         break;
-                    case EAnchorType.HDA_PM:
-                    case EAnchorType.HDA_PI:
+                    case EAnchorType.PLATE_1980_GV:
+                    case EAnchorType.PLATE_1980_FV:
                         sBolt = "Bolt";
                         sPlate = "Plate";
                         sBolt_SV = "Bolt";
                         break;
-                    case EAnchorType.HDA_PIA:
+                    case EAnchorType.PLATE_1980_A4_80:
                         sBolt = "Bolt-A4-80";
                         sPlate = "Plate";
                         sBolt_SV = "Bolt-A4-80";
                         break;
-                    case EAnchorType.HDA_EC:
+                    case EAnchorType.BOLT_1988_A4_50:
                         sBolt = "Bolt-A4-50";
                         sPlate = "Bolt";
                         sBolt_SV = "Bolt-A4-50";
                         break;
-                    case EAnchorType.HD_EL:
-                    case EAnchorType.HD_EZ:
+                    case EAnchorType.BOLT_1988_A4_80_BOLT_A4:
+                    case EAnchorType.BOLT_1988_A4_80:
                         sBolt = "Bolt-A4-80";
                         sPlate = "Bolt";
                         sBolt_SV = "Bolt-A4-80";
                         break;
-                    case EAnchorType.T_Fixx_WB:
+                    case EAnchorType.HAB_H:
                         sBolt = "HAB";
                         sPlate = "HAB";
                         sBolt_SV = "HAB";
@@ -293,7 +294,7 @@ namespace GARSARIX.Calculation
                 // switched off before the steel shear check reads IsFreeRotate. That changes
                 // alpham from 1 to 2 in SteelShearFailureOfFastener. The flag is written on
                 // Position.Geometry, so it persists past this run.
-                if (Position != null && Position.Geometry.IsStandOff && Position.Geometry.IsFreeRotate && Position.Geometry.AnchorGroupLayoutNr != AnchorGroupLayout.NONE
+                if (Position != null && Position.Geometry.IsStandOff && Position.Geometry.IsFreeRotate && Position.Geometry.AnchorGroupLayoutNr != AnchorGroupLayout.Anchor_0
                     && Position.Results.RSEpsilonB > 0)
                 {
                     Position.Geometry.SetIsFreeRotateInternal(false);
@@ -455,45 +456,45 @@ namespace GARSARIX.Calculation
                     string sBolt_SV = "";
                     switch (anchor.AnchorType)
                     {
-                        case EAnchorType.T_Fixx_M:
+                        case EAnchorType.TFIXX_GV:
                             sBolt = "T-FIXX";
                             sPlate = "T-FIXX-GV";
                             sBolt_SV = "T-FIXX";
                             sScrewClass = Position.ScrewStrengthClass.Substring(0, 2) == "A4" ? "8.8" : Position.ScrewStrengthClass;
                             break;
-                        case EAnchorType.T_Fixx_I:
+                        case EAnchorType.TFIXX_A4:
                             sBolt = "T-FIXX";
                             sPlate = "T-FIXX-A4";
                             sBolt_SV = "T-FIXX";
                             sScrewClass = Position.ScrewStrengthClass.Substring(0, 2) == "A4" ? Position.ScrewStrengthClass : "A4-80";
                             break;
-                        case EAnchorType.HDA_PM:
-                        case EAnchorType.HDA_PI:
+                        case EAnchorType.PLATE_1980_GV:
+                        case EAnchorType.PLATE_1980_FV:
                             sBolt = "Bolt";
                             sPlate = "Plate";
                             sBolt_SV = "Bolt";
                             sScrewClass = Position.ScrewStrengthClass.Substring(0, 2) == "A4" ? "8.8" : Position.ScrewStrengthClass;
                             break;
-                        case EAnchorType.HDA_PIA:
+                        case EAnchorType.PLATE_1980_A4_80:
                             sBolt = "Bolt-A4-80";
                             sPlate = "Plate";
                             sBolt_SV = "Bolt-A4-80";
                             sScrewClass = "A4-80";
                             break;
-                        case EAnchorType.HDA_EC:
+                        case EAnchorType.BOLT_1988_A4_50:
                             sBolt = "Bolt-A4-50";
                             sPlate = "Bolt";
                             sBolt_SV = "Bolt-A4-50";
                             sScrewClass = Position.ScrewStrengthClass.Substring(0, 2) == "A4" ? Position.ScrewStrengthClass : "A4-80";
                             break;
-                        case EAnchorType.HD_EL:
-                        case EAnchorType.HD_EZ:
+                        case EAnchorType.BOLT_1988_A4_80_BOLT_A4:
+                        case EAnchorType.BOLT_1988_A4_80:
                             sBolt = "Bolt-A4-80";
                             sPlate = "Bolt";
                             sBolt_SV = "Bolt-A4-80";
                             sScrewClass = "A4-80";
                             break;
-                        case EAnchorType.T_Fixx_WB:
+                        case EAnchorType.HAB_H:
                             sBolt = "HAB";
                             sPlate = "HAB";
                             sBolt_SV = "HAB";
@@ -510,7 +511,7 @@ namespace GARSARIX.Calculation
                     // Same free-rotation override as in Calculate, but it tests the per-anchor
                     // results and writes to the shared Position.Geometry. One candidate can
                     // therefore change IsFreeRotate for every candidate tested after it.
-                    if (Position != null && Position.Geometry.IsStandOff && Position.Geometry.IsFreeRotate && Position.Geometry.AnchorGroupLayoutNr != AnchorGroupLayout.NONE
+                    if (Position != null && Position.Geometry.IsStandOff && Position.Geometry.IsFreeRotate && Position.Geometry.AnchorGroupLayoutNr != AnchorGroupLayout.Anchor_0
                     && results.RSEpsilonB > 0)
                     {
                         Position.Geometry.SetIsFreeRotateInternal(false);
@@ -847,7 +848,7 @@ namespace GARSARIX.Calculation
                 string M = anchor.Thread;
                 // Fire loads use the fire table keyed by duration. The screw class is not part of
                 // that key.
-                if (Position.Loads.ActiveLoad.Type == ELoadType.Fire)
+                if (Position.Loads.ActiveLoad.Type == ELoadType.FIRE)
                 {
                     string sFRDuration = Position.Loads.ActiveLoad.Fireload.Duration.ToString();
                     string sq = string.Format("select * from TAB_F_Rks_fi where TYP = \"{0}\" AND M = \"{1}\" AND FRD = \"{2}\"", EscapeSqlValue(sType), EscapeSqlValue(M), EscapeSqlValue(sFRDuration));
@@ -942,11 +943,11 @@ namespace GARSARIX.Calculation
                     SfactorC = (double)dt.Rows[0][per1];
                 }
 
-                if (Position.Loads.ActiveLoad.Type == ELoadType.Fire)
+                if (Position.Loads.ActiveLoad.Type == ELoadType.FIRE)
                 {
                     // In fire, pull-out resistance is cut to 25 % for durations other than 120
                     // minutes and to 20 % at 120 minutes, with gamma set to 1.
-                    if (Position.Loads.ActiveLoad.Fireload.Duration != FireDuration.T_120)
+                    if (Position.Loads.ActiveLoad.Fireload.Duration != FireDuration.R120)
                         dNRkp *= 0.25;
                     else
                         dNRkp *= 0.20;
@@ -1065,7 +1066,7 @@ namespace GARSARIX.Calculation
 
                 // Fire widens the critical spacing to 4 hef and the critical edge distance to 2
                 // hef. This replaces any narrowed values set above.
-                if (Position.Loads.ActiveLoad.Type == ELoadType.Fire)
+                if (Position.Loads.ActiveLoad.Type == ELoadType.FIRE)
                 {
                     s_crN = 4 * hef;
                     c_crN = 2 * hef;
@@ -1078,11 +1079,11 @@ namespace GARSARIX.Calculation
                 // Basic cone resistance in kN from N and mm. For example, cracked concrete with
                 // fck,cube 30 and hef 100 gives 8.5 × 5.477 × 1000 / 1000 = 46.6 kN.
                 double NRkc_cp = dkcr * Math.Sqrt(this.fckcube) * Math.Pow(hef, 1.5) / 1000;
-                if (Position.Loads.ActiveLoad.Type == ELoadType.Fire)
+                if (Position.Loads.ActiveLoad.Type == ELoadType.FIRE)
                 {
                     // The fire reduction scales by hef / 200, capped at 1, with a further 0.8
                     // factor at 120 minutes. For example, hef 100 gives 0.5 or 0.4.
-                    if (Position.Loads.ActiveLoad.Fireload.Duration != FireDuration.T_120)
+                    if (Position.Loads.ActiveLoad.Fireload.Duration != FireDuration.R120)
                         NRkc_cp = Math.Min(hef / 200 * NRkc_cp, NRkc_cp);
                     else
                         NRkc_cp = Math.Min(0.8 * hef / 200 * NRkc_cp, NRkc_cp);
@@ -1121,7 +1122,7 @@ namespace GARSARIX.Calculation
                 // absent or the load is fire. With reinforcement and no fire, the reinforcement
                 // checks carry tension instead. The inner sumNed == 0 branch cannot be reached
                 // under the outer condition.
-                if ((!Position.Basement.IsSupplementaryReinforced || Position.Loads.ActiveLoad.Type == ELoadType.Fire) && sumNed > 0)
+                if ((!Position.Basement.IsSupplementaryReinforced || Position.Loads.ActiveLoad.Type == ELoadType.FIRE) && sumNed > 0)
                 {
                     Ned = sumNed;
                     beta = sumNed / (RkcCp / SfactorMc);
@@ -1289,7 +1290,7 @@ namespace GARSARIX.Calculation
                     C_min = Math.Min(ct, C_min);
                     // Splitting is checked when any edge distance is below the critical value.
                     // T-FIXX types are also checked when the member is thinner than 2 hef.
-                    if (C_min < C_crN_sp || ((anchor.AnchorType == EAnchorType.T_Fixx_M || anchor.AnchorType == EAnchorType.T_Fixx_I || anchor.AnchorType == EAnchorType.T_Fixx_S)
+                    if (C_min < C_crN_sp || ((anchor.AnchorType == EAnchorType.TFIXX_GV || anchor.AnchorType == EAnchorType.TFIXX_A4 || anchor.AnchorType == EAnchorType.TWS_GV)
                         && Position.Basement.Thickness[Linear.mm] < 2 * anchor.Hef))
                     {
                         double Smax = GetSmaxOfAnchorGroupeInTension(listP, results);
@@ -1340,7 +1341,7 @@ namespace GARSARIX.Calculation
                         // 1.211) = 1.211. T-FIXX types use 2 hef as the reference, so h 200 with
                         // hef 100 gives 1.
                         double psi_h_sp = Math.Min(Math.Pow(h / Hs, 2.0 / 3), Math.Pow((2 * anchor.Hef / Hs), 2.0 / 3));
-                        if (((anchor.AnchorType == EAnchorType.T_Fixx_M || anchor.AnchorType == EAnchorType.T_Fixx_I)) || anchor.AnchorType == EAnchorType.T_Fixx_S)
+                        if (((anchor.AnchorType == EAnchorType.TFIXX_GV || anchor.AnchorType == EAnchorType.TFIXX_A4)) || anchor.AnchorType == EAnchorType.TWS_GV)
                             psi_h_sp = Math.Min(Math.Pow(h / (2 * anchor.Hef), 2.0 / 3), Math.Pow((2 * anchor.Hef / (2 * anchor.Hef)), 2.0 / 3));
 
                         NRkSp_CP = NRk0 * (A_cN / S_crN) * psi_s_N * psi_ren * psi_ecn * psi_h_sp;
@@ -1920,7 +1921,7 @@ namespace GARSARIX.Calculation
                 double M_0sRk = 0d;
                 double SfactorMs = 1d;
                 double SfactorMs_Lever = 1d;
-                if (Position.Loads.ActiveLoad.Type == ELoadType.Fire)
+                if (Position.Loads.ActiveLoad.Type == ELoadType.FIRE)
                 {
                     string sFRDuration = Position.Loads.ActiveLoad.Fireload.Duration.ToString();
                     string sq = string.Format("select * from TAB_F_Rks_fi where TYP = \"{0}\" AND M = \"{1}\" AND FRD = \"{2}\"", EscapeSqlValue(sType), EscapeSqlValue(anchor.Thread), EscapeSqlValue(sFRDuration));
@@ -1957,7 +1958,7 @@ namespace GARSARIX.Calculation
                     string sBolt = anchor.Thread;
                     double Ns = 0d;
                     double SfactorMsN = 1d;
-                    if (Position.Loads.ActiveLoad.Type == ELoadType.Fire)
+                    if (Position.Loads.ActiveLoad.Type == ELoadType.FIRE)
                     {
                         string sFRDuration = Position.Loads.ActiveLoad.Fireload.Duration.ToString();
                         string sq = string.Format("select * from TAB_F_Rks_fi where TYP = \"{0}\" AND M = \"{1}\" AND FRD = \"{2}\"", EscapeSqlValue(sType), EscapeSqlValue(anchor.Thread), EscapeSqlValue(sFRDuration));
@@ -2280,7 +2281,7 @@ namespace GARSARIX.Calculation
 
 
                 double SfactorMCE = 1.5d;
-                if (this.Position.Loads.ActiveLoad.Type == ELoadType.Fire)
+                if (this.Position.Loads.ActiveLoad.Type == ELoadType.FIRE)
                     SfactorMCE = 1.0d;
 
                 double UtilisationPre1 = 0d;
@@ -2302,12 +2303,12 @@ namespace GARSARIX.Calculation
                     // The controlling-case flag marks narrow layouts close to the edge with an
                     // inclined load. It is reported as UnconservativeCase when this edge governs.
                     if (c1 < 150 && c_123 < c1 && ved * Math.Sin(alpha_v) != 0 &&
-                        ((Position.Geometry.AnchorGroupLayoutNr == AnchorGroupLayout.D &&
+                        ((Position.Geometry.AnchorGroupLayoutNr == AnchorGroupLayout.Anchor_2 &&
                           Position.Geometry.ACol == 2) ||
-                         (Position.Geometry.AnchorGroupLayoutNr == AnchorGroupLayout.x2x2D &&
+                         (Position.Geometry.AnchorGroupLayoutNr == AnchorGroupLayout.Anchor_4 &&
                           Position.Geometry.ACol == 2) ||
-                         Position.Geometry.AnchorGroupLayoutNr == AnchorGroupLayout.XU ||
-                         Position.Geometry.AnchorGroupLayoutNr == AnchorGroupLayout.x2xU))
+                         Position.Geometry.AnchorGroupLayoutNr == AnchorGroupLayout.Anchor_2_1 ||
+                         Position.Geometry.AnchorGroupLayoutNr == AnchorGroupLayout.Anchor_4_2))
                     {
                         c1_is_controlling_case = true;
                     }
@@ -2363,12 +2364,12 @@ namespace GARSARIX.Calculation
                     Ved_ConcreteEdgeBreakout("C2", rx, rz, ry, midAnchorGr, anchorRect, results, out ved, out alpha_v, out ev2);
                     c1_is_controlling_case = false;
                     if (c2 < 150 && c_234 < c2 && ved * Math.Sin(alpha_v) != 0 &&
-                        ((Position.Geometry.AnchorGroupLayoutNr == AnchorGroupLayout.D &&
+                        ((Position.Geometry.AnchorGroupLayoutNr == AnchorGroupLayout.Anchor_2 &&
                           Position.Geometry.ARow == 2) ||
-                         (Position.Geometry.AnchorGroupLayoutNr == AnchorGroupLayout.x2x2D &&
+                         (Position.Geometry.AnchorGroupLayoutNr == AnchorGroupLayout.Anchor_4 &&
                           Position.Geometry.ARow == 2) ||
-                         Position.Geometry.AnchorGroupLayoutNr == AnchorGroupLayout.XU ||
-                         Position.Geometry.AnchorGroupLayoutNr == AnchorGroupLayout.x2xU))
+                         Position.Geometry.AnchorGroupLayoutNr == AnchorGroupLayout.Anchor_2_1 ||
+                         Position.Geometry.AnchorGroupLayoutNr == AnchorGroupLayout.Anchor_4_2))
                     {
                         c1_is_controlling_case = true;
                     }
@@ -2420,12 +2421,12 @@ namespace GARSARIX.Calculation
                     Ved_ConcreteEdgeBreakout("C3", rx, rz, ry, midAnchorGr, anchorRect, results, out ved, out alpha_v, out ev3);
                     c1_is_controlling_case = false;
                     if (c3 < 150 && c_121 < c3 && ved * Math.Sin(alpha_v) != 0 &&
-                        ((Position.Geometry.AnchorGroupLayoutNr == AnchorGroupLayout.D &&
+                        ((Position.Geometry.AnchorGroupLayoutNr == AnchorGroupLayout.Anchor_2 &&
                           Position.Geometry.ACol == 2) ||
-                         (Position.Geometry.AnchorGroupLayoutNr == AnchorGroupLayout.x2x2D &&
+                         (Position.Geometry.AnchorGroupLayoutNr == AnchorGroupLayout.Anchor_4 &&
                           Position.Geometry.ACol == 2) ||
-                         Position.Geometry.AnchorGroupLayoutNr == AnchorGroupLayout.XU ||
-                         Position.Geometry.AnchorGroupLayoutNr == AnchorGroupLayout.x2xU))
+                         Position.Geometry.AnchorGroupLayoutNr == AnchorGroupLayout.Anchor_2_1 ||
+                         Position.Geometry.AnchorGroupLayoutNr == AnchorGroupLayout.Anchor_4_2))
                     {
                         c1_is_controlling_case = true;
                     }
@@ -2475,12 +2476,12 @@ namespace GARSARIX.Calculation
                     Ved_ConcreteEdgeBreakout("C4", rx, rz, ry, midAnchorGr, anchorRect, results, out ved, out alpha_v, out ev4);
                     c1_is_controlling_case = false;
                     if (c4 < 150 && c_341 < c4 && ved * Math.Sin(alpha_v) != 0 &&
-                        ((Position.Geometry.AnchorGroupLayoutNr == AnchorGroupLayout.D &&
+                        ((Position.Geometry.AnchorGroupLayoutNr == AnchorGroupLayout.Anchor_2 &&
                           Position.Geometry.ARow == 2) ||
-                         (Position.Geometry.AnchorGroupLayoutNr == AnchorGroupLayout.x2x2D &&
+                         (Position.Geometry.AnchorGroupLayoutNr == AnchorGroupLayout.Anchor_4 &&
                           Position.Geometry.ARow == 2) ||
-                         Position.Geometry.AnchorGroupLayoutNr == AnchorGroupLayout.XU ||
-                         Position.Geometry.AnchorGroupLayoutNr == AnchorGroupLayout.x2xU))
+                         Position.Geometry.AnchorGroupLayoutNr == AnchorGroupLayout.Anchor_2_1 ||
+                         Position.Geometry.AnchorGroupLayoutNr == AnchorGroupLayout.Anchor_4_2))
                     {
                         c1_is_controlling_case = true;
                     }
@@ -2856,7 +2857,7 @@ namespace GARSARIX.Calculation
                     hef = anchor.Hef;
                 }
 
-                if (Position.Loads.ActiveLoad.Type == ELoadType.Fire)
+                if (Position.Loads.ActiveLoad.Type == ELoadType.FIRE)
                 {
                     s_crN = 4 * hef;
                     c_crN = 2 * hef;
@@ -2866,9 +2867,9 @@ namespace GARSARIX.Calculation
                 // The pry-out area counts anchors with positive shear instead of tension.
                 double A_cN_cp = GetAcNForAnchorInTension(c_crN, s_crN, results, false, true);
                 double NRkc_cp = dkcr * Math.Sqrt(this.fckcube) * Math.Pow(hef, 1.5) / 1000;
-                if (this.Position.Loads.ActiveLoad.Type == ELoadType.Fire)
+                if (this.Position.Loads.ActiveLoad.Type == ELoadType.FIRE)
                 {
-                    if (Position.Loads.ActiveLoad.Fireload.Duration != FireDuration.T_120)
+                    if (Position.Loads.ActiveLoad.Fireload.Duration != FireDuration.R120)
                         NRkc_cp = Math.Min(hef / 200 * NRkc_cp, NRkc_cp);
                     else
                         NRkc_cp = Math.Min(0.8 * hef / 200 * NRkc_cp, NRkc_cp);
@@ -2972,7 +2973,7 @@ namespace GARSARIX.Calculation
                         dkcr = 8.5;
                     s_crN = 3 * s_crN1;
                     double cmin1 = 1.5 * s_crN1;
-                    if (Position.Loads.ActiveLoad.Type == ELoadType.Fire)
+                    if (Position.Loads.ActiveLoad.Type == ELoadType.FIRE)
                     {
                         s_crN = 4 * s_crN1;
                         cmin1 = 2 * s_crN1;
@@ -3038,9 +3039,9 @@ namespace GARSARIX.Calculation
                                     AcN = (s_crn_xmin + s_crn_xmax) * (s_crn_ymin + s_crn_ymax);
 
                                     double NRk0 = dkcr * Math.Sqrt(this.fckcube) * Math.Pow(haef, 1.5) / 1000;
-                                    if (this.Position.Loads.ActiveLoad.Type == ELoadType.Fire)
+                                    if (this.Position.Loads.ActiveLoad.Type == ELoadType.FIRE)
                                     {
-                                        if (Position.Loads.ActiveLoad.Fireload.Duration != FireDuration.T_120)
+                                        if (Position.Loads.ActiveLoad.Fireload.Duration != FireDuration.R120)
                                             NRk0 = Math.Min(haef / 200 * NRk0, NRk0);
                                         else
                                             NRk0 = Math.Min(0.8 * haef / 200 * NRk0, NRk0);
@@ -3119,7 +3120,7 @@ namespace GARSARIX.Calculation
                 psi_ecn = psi_ecv1 * psi_ecv2;
                 VRkcp *= psi_ecn > 1 ? 1 : psi_ecn;
                 NRkc *= psi_ecn > 1 ? 1 : psi_ecn;
-                if (Position.Loads.ActiveLoad.Type == ELoadType.Fire)
+                if (Position.Loads.ActiveLoad.Type == ELoadType.FIRE)
                     SfactorMcp = 1d;
 
                 beta = Vr / (VRkcp / SfactorMcp);
@@ -3275,7 +3276,7 @@ namespace GARSARIX.Calculation
                 if (results != null)
                 {
                     if (Vuf == 0 || !Position.Basement.IsSupplementaryReinforcedShear || Position.Geometry.Edges == 0 ||
-                        Position.Loads.ActiveLoad.Type == ELoadType.Fire)
+                        Position.Loads.ActiveLoad.Type == ELoadType.FIRE)
                     {
                         results.VRSSF.Relevant = false;
                         results.VRSSF.NRkre = dNRdre;
@@ -3684,12 +3685,12 @@ namespace GARSARIX.Calculation
                 results.VCEF.Lf = Anchor.Lf;
                 // Under this code, listed HD types and HD_EW M12 use a fixed effective length for
                 // some thread and length pairs. Other lengths keep the catalogue value.
-                if (Position.Common.DesignCode == EDesignCode.Cents)
+                if (Position.Common.DesignCode == EDesignCode.CENTS)
                 {
                     //ANCHORS WITH REDUCED EMBEDMENT DEPTH IN S.S
-                    if ((int)Anchor.AnchorType <= (int)EAnchorType.HD_EL &&
-                        (int)Anchor.AnchorType >= (int)EAnchorType.HD_ES ||
-                        Anchor.AnchorType == EAnchorType.HD_EW && Anchor.Thread == "M12")
+                    if ((int)Anchor.AnchorType <= (int)EAnchorType.BOLT_1988_A4_80_BOLT_A4 &&
+                        (int)Anchor.AnchorType >= (int)EAnchorType.BOLT_1988_GV ||
+                        Anchor.AnchorType == EAnchorType.BOLT_1985_GV && Anchor.Thread == "M12")
                     {
                         string thicklen = $"{Anchor.Thread}x{Anchor.Length[Linear.mm]:F0}";
                         switch (thicklen)
@@ -3714,9 +3715,9 @@ namespace GARSARIX.Calculation
                 double alpha_v = 0.1 * Math.Pow((results.VCEF.Lf / c1), 0.5);
                 double beta_v = 0.1 * Math.Pow((Anchor.Dnom / c1), 0.2);
                 double VRk1 = 1.6 * Math.Pow(Anchor.Dnom, alpha_v) * Math.Pow(results.VCEF.Lf, beta_v) * Math.Sqrt(fckcube) * Math.Pow(c1, 1.5) / 1000;
-                if (this.Position.Loads.ActiveLoad.Type == ELoadType.Fire)
+                if (this.Position.Loads.ActiveLoad.Type == ELoadType.FIRE)
                 {
-                    if (Position.Loads.ActiveLoad.Fireload.Duration != FireDuration.T_120)
+                    if (Position.Loads.ActiveLoad.Fireload.Duration != FireDuration.R120)
                         VRk1 *= 0.25;
                     else
                         VRk1 *= 0.2;

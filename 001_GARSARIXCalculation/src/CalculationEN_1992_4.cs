@@ -35,7 +35,9 @@ namespace GARSARIX.Calculation
             {
                 if (Position != null)
                 {
-                    return false;
+                    // A run that has ended, was neither cancelled nor cleared since, and left no
+                    // error message on the position.
+                    return !isBusy && !isCleared && !isCanceled && Position.Results.IsInputValid;
                 }
                 return false;
             }
@@ -49,7 +51,7 @@ namespace GARSARIX.Calculation
             {
                 if (IsBusy)
                     return;
-                Position.Results.RemoveMsg(EValidationMessageType.Strength, EValidationMessageID.StoppedCalculations, "");
+                Position.Results.RemoveMsg(EValidationMessageType.Error, EValidationMessageID.STOPPEDCALCULATIONS, "");
                 // The caller's culture is captured so that the worker thread parses and formats
                 // numbers the same way.
                 cultureInfo = Thread.CurrentThread.CurrentCulture;
@@ -127,7 +129,7 @@ namespace GARSARIX.Calculation
             // Busy is cleared before listeners are notified, so a handler may start a new
             // calculation.
             this.isBusy = false;
-            this.isCleared = false;
+            this.isCleared = e.Error != null; // a run that failed leaves no results
             this.fireCalculated();
             if (e.Error != null)
             {
@@ -175,50 +177,50 @@ namespace GARSARIX.Calculation
 
                 switch (Position.GarsarixAnchor.AnchorType)
                 {
-                    case EAnchorType.T_FIXX:
+                    case EAnchorType.TFIXX_GV:
                         ftype = "T-FIXX";
                         mtype = "T-FIXX-GV";
                         shearfailure = "T-FIXX";
                         shearType = "T-FIXX";
                         break;
-                    case EAnchorType.T_FIXXUP:
+                    case EAnchorType.TFIXX_A4:
                         ftype = "T-FIXX";
                         mtype = "T-FIXX-A4";
                         shearfailure = "T-FIXX";
                         shearType = "T-FIXX-A4";
                         break;
-                    case EAnchorType.R_FIXX:
-                    case EAnchorType.R_FORCE:
+                    case EAnchorType.PLATE_1980_GV:
+                    case EAnchorType.PLATE_1980_FV:
                         ftype = "Bolt";
                         mtype = "Plate";
                         shearfailure = "Bolt";
                         shearType = "Bolt";
                         break;
-                    case EAnchorType.R_FIXXUP:
+                    case EAnchorType.PLATE_1980_A4_80:
                         ftype = "Bolt-A4-80";
                         mtype = "Plate";
                         shearfailure = "Bolt-A4-80";
                         shearType = "Bolt-A4-80";
                         break;
-                    case EAnchorType.R_FORCEA4:
+                    case EAnchorType.BOLT_1988_A4_50:
                         ftype = "Bolt-A4-50";
                         mtype = "Bolt";
                         shearfailure = "Bolt-A4-50";
                         shearType = "Bolt-A4-50";
                         break;
-                    case EAnchorType.EIW_60:
-                    case EAnchorType.EOW_80:
+                    case EAnchorType.BOLT_1988_A4_80:
+                    case EAnchorType.BOLT_1988_A4_80_BOLT_A4:
                         ftype = "Bolt-A4-80";
                         mtype = "Bolt";
                         shearfailure = "Bolt-A4-80";
                         shearType = "Bolt-A4-80";
                         break;
-                    case EAnchorType.HAB:
+                    case EAnchorType.HAB_H:
                         ftype = "HAB";
                         mtype = "HAB";
                         shearfailure = "HAB";
                         break;
-                    case EAnchorType.TWS:
+                    case EAnchorType.TWS_GV:
                         ftype = "TWS";
                         mtype = "TWS-GV";
                         shearfailure = "TWS";
@@ -236,11 +238,11 @@ namespace GARSARIX.Calculation
                 // for αM. This needs stand-off with free rotation, a non-empty layout and
                 // RSEpsilonB > 0.
                 if (Position != null && Position.Geometry.IsStandOff && Position.Geometry.IsFreeRotate &&
-                    Position.Geometry.AnchorGroupLayoutNr != AnchorGroupLayout.Empty && Position.Results.RSEpsilonB > 0)
+                    Position.Geometry.AnchorGroupLayoutNr != AnchorGroupLayout.Anchor_0 && Position.Results.RSEpsilonB > 0)
                     Position.Geometry.SetIsFreeRotateInternal(false);
 
                 // In fire the steel tension lookup uses the shear type key.
-                string anchorCheckMethod = Position.Loads.ActiveLoad.Type == ELoadType.Fire ? shearType : ftype;
+                string anchorCheckMethod = Position.Loads.ActiveLoad.Type == ELoadType.FIRE ? shearType : ftype;
 
                 // Stahlversagen unter Zug
                 double VRkNsGroup;
@@ -413,7 +415,7 @@ namespace GARSARIX.Calculation
                     string shearfailure;
                     switch (anker.AnchorType)
                     {
-                        case EAnchorType.T_FIXX:
+                        case EAnchorType.TFIXX_GV:
                         {
                             ftype = "T-FIXX";
                             mtype = "T-FIXX-GV";
@@ -425,7 +427,7 @@ namespace GARSARIX.Calculation
                             screwClass = Position.ScrewStrengthClass.Substring(0, 2) == "A4" ? "8.8" : Position.ScrewStrengthClass;
                             break;
                         }
-                        case EAnchorType.T_FIXXUP:
+                        case EAnchorType.TFIXX_A4:
                         {
                             ftype = "T-FIXX";
                             mtype = "T-FIXX-A4";
@@ -433,8 +435,8 @@ namespace GARSARIX.Calculation
                             screwClass = Position.ScrewStrengthClass.Substring(0, 2) == "A4" ? Position.ScrewStrengthClass : "A4-80";
                             break;
                         }
-                        case EAnchorType.R_FIXX:
-                        case EAnchorType.R_FORCE:
+                        case EAnchorType.PLATE_1980_GV:
+                        case EAnchorType.PLATE_1980_FV:
                         {
                             ftype = "Bolt";
                             mtype = "Plate";
@@ -442,7 +444,7 @@ namespace GARSARIX.Calculation
                             screwClass = Position.ScrewStrengthClass.Substring(0, 2) == "A4" ? "8.8" : Position.ScrewStrengthClass;
                             break;
                         }
-                        case EAnchorType.R_FIXXUP:
+                        case EAnchorType.PLATE_1980_A4_80:
                         {
                             ftype = "Bolt-A4-80";
                             mtype = "Plate";
@@ -450,7 +452,7 @@ namespace GARSARIX.Calculation
                             screwClass = "A4-80";
                             break;
                         }
-                        case EAnchorType.R_FORCEA4:
+                        case EAnchorType.BOLT_1988_A4_50:
                         {
                             ftype = "Bolt-A4-50";
                             mtype = "Bolt";
@@ -458,8 +460,8 @@ namespace GARSARIX.Calculation
                             screwClass = Position.ScrewStrengthClass.Substring(0, 2) == "A4" ? Position.ScrewStrengthClass : "A4-80";
                             break;
                         }
-                        case EAnchorType.EIW_60:
-                        case EAnchorType.EOW_80:
+                        case EAnchorType.BOLT_1988_A4_80:
+                        case EAnchorType.BOLT_1988_A4_80_BOLT_A4:
                         {
                             ftype = "Bolt-A4-80";
                             mtype = "Bolt";
@@ -467,7 +469,7 @@ namespace GARSARIX.Calculation
                             screwClass = "A4-80";
                             break;
                         }
-                        case EAnchorType.HAB:
+                        case EAnchorType.HAB_H:
                         {
                             ftype = "HAB";
                             mtype = "HAB";
@@ -475,7 +477,7 @@ namespace GARSARIX.Calculation
                             screwClass = "WB";
                             break;
                         }
-                        case EAnchorType.TWS:
+                        case EAnchorType.TWS_GV:
                         {
                             ftype = "TWS";
                             mtype = "TWS-GV";
@@ -496,7 +498,7 @@ namespace GARSARIX.Calculation
                     // Free rotation is switched off before the steel shear check, because that
                     // check takes αM from IsFreeRotate.
                     if (Position != null && Position.Geometry.IsStandOff && Position.Geometry.IsFreeRotate &&
-                        Position.Geometry.AnchorGroupLayoutNr != AnchorGroupLayout.Empty && newResults.RSEpsilonB > 0)
+                        Position.Geometry.AnchorGroupLayoutNr != AnchorGroupLayout.Anchor_0 && newResults.RSEpsilonB > 0)
                         Position.Geometry.SetIsFreeRotateInternal(false);
 
                     double VRkNsGroup = SteelFailureOfFastener(anker, ftype, screwClass, newResults);
@@ -801,7 +803,7 @@ namespace GARSARIX.Calculation
             double dFbd;
             double betaBed = 1.0;
             double eta2 = 1.0;
-            double gamma = activLoad.Type == ELoadType.Dead ? 1.2 : 1.5;
+            double gamma = activLoad.Type == ELoadType.EXTRAORDINARY ? 1.2 : 1.5;
 
             if (bondcondition == 1)
                 betaBed = 0.7;
@@ -842,7 +844,7 @@ namespace GARSARIX.Calculation
 
             // In fire the resistance and factor come from the fire table, keyed by fire duration,
             // and no screw class is used.
-            if (Position.Loads.ActiveLoad.Type == ELoadType.Fire)
+            if (Position.Loads.ActiveLoad.Type == ELoadType.FIRE)
             {
                 string fireDuration = Position.Loads.ActiveLoad.Fireload.Duration.ToString();
                 string query = "select * from TAB_F_Rks_fi where TYP = \"" + SqlValue(sType) + "\" AND M = \"" + SqlValue(M) + "\" AND FRD = \"" + SqlValue(fireDuration) + "\"";
@@ -861,7 +863,7 @@ namespace GARSARIX.Calculation
                 {
                     dNRks = (double)dt.Rows[0]["N_Rk,s"];
                     // Load type Dead uses GammaMs_Ex from the table, and other types use GammaMs.
-                    dGammaMs = Position.Loads.ActiveLoad.Type == ELoadType.Dead
+                    dGammaMs = Position.Loads.ActiveLoad.Type == ELoadType.EXTRAORDINARY
                         ? (double) dt.Rows[0]["GammaMs_Ex"]
                         : (double) dt.Rows[0]["GammaMs"];
                 }
@@ -902,17 +904,17 @@ namespace GARSARIX.Calculation
                 throw new ArgumentNullException("results");
 
             // The partial factor is 1.2 for load type Dead and 1.5 otherwise. In fire it is 1.0.
-            double dGammaM_p = activLoad.Type == ELoadType.Dead ? 1.2 : 1.5, Psi_c = 1.0;
-            double k8 = Position.Basement.IsCracked || Position.Loads.ActiveLoad.Type == ELoadType.Fire ? 7.5 : 10.5;
+            double dGammaM_p = activLoad.Type == ELoadType.EXTRAORDINARY ? 1.2 : 1.5, Psi_c = 1.0;
+            double k8 = Position.Basement.IsCracked || Position.Loads.ActiveLoad.Type == ELoadType.FIRE ? 7.5 : 10.5;
             // NRk,p = k8·AH·fck in kN. Example: AH 500 mm², fck 30 and cracked concrete give
             // 7.5·500·30/1000 = 112.5 kN. The ref value is later scaled by Psi_c and passed to the
             // splitting check.
             dNRkp = k8 * anchor.AH * fckcyl / 1000;
 
-            if (Position.Loads.ActiveLoad.Type == ELoadType.Fire)
+            if (Position.Loads.ActiveLoad.Type == ELoadType.FIRE)
             {
                 // In fire the resistance is scaled by 0.2 for 120 minutes and by 0.25 otherwise.
-                if (Position.Loads.ActiveLoad.Fireload.Duration == FireDuration.F120)
+                if (Position.Loads.ActiveLoad.Fireload.Duration == FireDuration.R120)
                     dNRkp = dNRkp * 0.2;
                 else
                     dNRkp = dNRkp * 0.25;
@@ -962,12 +964,12 @@ namespace GARSARIX.Calculation
                     Nedc += results.RSNedList[i];
             }
 
-            GammaM_c = activLoad.Type == ELoadType.Dead ? 1.2 : 1.5;
+            GammaM_c = activLoad.Type == ELoadType.EXTRAORDINARY ? 1.2 : 1.5;
             psi_ecn = 1.0;
 
             // Randabstand Ccr,N = 1,5 hef
             // Achsabstand Scr,N = 2*Ccr,N = 3 hef
-            k1 = Position.Basement.IsCracked || Position.Loads.ActiveLoad.Type == ELoadType.Fire ? 8.9 : 12.7;
+            k1 = Position.Basement.IsCracked || Position.Loads.ActiveLoad.Type == ELoadType.FIRE ? 8.9 : 12.7;
             s_crN = 3 * anchor.Hef;
             C_cr_N = 1.5 * anchor.Hef;
 
@@ -1033,7 +1035,7 @@ namespace GARSARIX.Calculation
             else
                 hef = anchor.Hef;
             // In fire the critical distances grow to 4·hef and 2·hef.
-            if (Position.Loads.ActiveLoad.Type == ELoadType.Fire)
+            if (Position.Loads.ActiveLoad.Type == ELoadType.FIRE)
             {
                 s_crN = 4.0 * hef;
                 C_cr_N = 2.0 * hef;
@@ -1047,11 +1049,11 @@ namespace GARSARIX.Calculation
             double NRkc0 = k1 * Math.Sqrt(fckcyl) * Math.Pow(hef, 1.5) / 1000;
 
             // Im Brandfall wird N0Rkc abgemindert
-            if (Position.Loads.ActiveLoad.Type == ELoadType.Fire)
+            if (Position.Loads.ActiveLoad.Type == ELoadType.FIRE)
             {
                 // In fire, hef/200 (or 0.8·hef/200 for 120 minutes) scales the value, never above
                 // 1. Example: hef 100 gives 0.5.
-                NRkc0 = Position.Loads.ActiveLoad.Fireload.Duration != FireDuration.F120 ? Math.Min((hef / 200.0) * NRkc0, NRkc0) // 30 und 60 Minuten
+                NRkc0 = Position.Loads.ActiveLoad.Fireload.Duration != FireDuration.R120 ? Math.Min((hef / 200.0) * NRkc0, NRkc0) // 30 und 60 Minuten
                     : Math.Min((0.8 * hef / 200.0) * NRkc0, NRkc0); // 120 Minuten
                 GammaM_c = 1.0;
             }
@@ -1097,7 +1099,7 @@ namespace GARSARIX.Calculation
 
             // With tension reinforcement outside fire, the cone check is switched off and returns
             // 0. The reinforcement checks take its place.
-            if ((!Position.Basement.IsSupplementaryReinforced || Position.Loads.ActiveLoad.Type == ELoadType.Fire) && Nedc > 0)
+            if ((!Position.Basement.IsSupplementaryReinforced || Position.Loads.ActiveLoad.Type == ELoadType.FIRE) && Nedc > 0)
             {
                 beta = Nedc / (NRkc / GammaM_c);
                 if (Math.Abs(Nedc) < TOLERANCE)
@@ -1172,7 +1174,7 @@ namespace GARSARIX.Calculation
             // is returned.
             if (!(Position.Basement.IsSplittingReinforced && Position.Basement.IsCracked))
             {
-            GammaM_sp = activLoad.Type == ELoadType.Dead ? 1.2 : 1.5;
+            GammaM_sp = activLoad.Type == ELoadType.EXTRAORDINARY ? 1.2 : 1.5;
 
             // c_cr,sp = 1.5·hef, and groups use 1.2 times that. Example: hef 100 gives 150, or 180
             // for a group.
@@ -1272,7 +1274,7 @@ namespace GARSARIX.Calculation
             // Splitting is checked only if some tensioned anchor lies closer than c_cr,sp to a
             // bound. For T_FIXX, T_FIXXUP and TWS it is also checked when the member is thinner
             // than 2·hef.
-            if (C_crsp_group - Cmin > TOLERANCE || ((anchor.AnchorType == EAnchorType.T_FIXX || anchor.AnchorType == EAnchorType.T_FIXXUP || anchor.AnchorType == EAnchorType.TWS) && Position.Basement.Thickness[Linear.mm] < 2 * anchor.Hef))
+            if (C_crsp_group - Cmin > TOLERANCE || ((anchor.AnchorType == EAnchorType.TFIXX_GV || anchor.AnchorType == EAnchorType.TFIXX_A4 || anchor.AnchorType == EAnchorType.TWS_GV) && Position.Basement.Thickness[Linear.mm] < 2 * anchor.Hef))
             {
                 double smax = GetSmaxOfAnchorGroupeInTension(anchorPoints, results);
                 if (count >= 3)
@@ -1294,7 +1296,7 @@ namespace GARSARIX.Calculation
    
                 double A_cN_cp = GetAcNForAnchorInTension(C_crsp, s_crsp, results);
 
-                k0 = Position.Basement.IsCracked || Position.Loads.ActiveLoad.Type == ELoadType.Fire ? 8.9 : 12.7;
+                k0 = Position.Basement.IsCracked || Position.Loads.ActiveLoad.Type == ELoadType.FIRE ? 8.9 : 12.7;
 
                 double NRk0 = k0 * Math.Sqrt(fckcyl) * Math.Pow(r0, 1.5) / 1000;
 
@@ -1317,7 +1319,7 @@ namespace GARSARIX.Calculation
                 double Psi_ecn_ = Psi_ec1_n * Psi_ec2_n;
 
                 double hmin = anchor.Hnom + Position.Basement.Cnom[Linear.mm];
-                if (anchor.AnchorType == EAnchorType.T_FIXX || anchor.AnchorType == EAnchorType.T_FIXXUP || anchor.AnchorType == EAnchorType.TWS)
+                if (anchor.AnchorType == EAnchorType.TFIXX_GV || anchor.AnchorType == EAnchorType.TFIXX_A4 || anchor.AnchorType == EAnchorType.TWS_GV)
                     hmin = 2 * anchor.Hef;
                 double h = Position.Basement.Thickness[Linear.mm];
 
@@ -1468,7 +1470,7 @@ namespace GARSARIX.Calculation
                                     Spmaxc3 += Math.Min(2 * C3, (uniqueYs[j + 1] - uniqueYs[j]) / 2);
                                 }
 
-                                berta3h = (i > 0 && i < uniqueYs.Count) ? Math.Max(uniqueYs[i] - uniqueYs[i - 1], berta3h) : berta3h;
+                                berta3h = (j > 0 && j < uniqueYs.Count) ? Math.Max(uniqueYs[j] - uniqueYs[j - 1], berta3h) : berta3h;
                                 N_Cb3 = Math.Pow(4.0 * C3, 2.0);
                             }
                             // rechter Rand
@@ -1494,7 +1496,7 @@ namespace GARSARIX.Calculation
                                     Spmaxc1 += Math.Min(2 * C1, (uniqueYs[j] - uniqueYs[j - 1]) / 2);
                                     Spmaxc1 += Math.Min(2 * C1, (uniqueYs[j + 1] - uniqueYs[j]) / 2);
                                 }
-                                berta1h = (i > 0 && i < uniqueYs.Count) ? Math.Max(uniqueYs[i] - uniqueYs[i - 1], berta1h) : berta1h;
+                                berta1h = (j > 0 && j < uniqueYs.Count) ? Math.Max(uniqueYs[j] - uniqueYs[j - 1], berta1h) : berta1h;
                                 N_Cb1 = Math.Pow(4.0 * C1, 2.0);
                             }
                             // oberer Rand
@@ -1559,7 +1561,7 @@ namespace GARSARIX.Calculation
             }
                 
              
-            double gammaM_c = activLoad.Type == ELoadType.Dead ? 1.2 : 1.5;
+            double gammaM_c = activLoad.Type == ELoadType.EXTRAORDINARY ? 1.2 : 1.5;
 
             results.VBOF.Relevant = false;
 
@@ -1858,7 +1860,7 @@ namespace GARSARIX.Calculation
             if (gridAreaMerge.DegenerateErrors != 0)
             {
                 gridAreaMerge.SetGridSize(0.01);
-                gridAreaMerge.DegenerateHandling = CGrid.eDegenerateHandling.PreMerge;
+                gridAreaMerge.DegenerateHandling = CGrid.eDegenerateHandling.PreDefinedGrid;
                 gridAreaMerge.ResetDegenerateErrors();
                 holedPolyBaseSet.UnifyProgressive(gridAreaMerge);
             }
@@ -1981,7 +1983,7 @@ namespace GARSARIX.Calculation
             // in shear (bInShear) and smax is taken from the sheared anchors. Psi_m is not
             // applied.
             double hef;
-            double k1 = Position.Basement.IsCracked || Position.Loads.ActiveLoad.Type == ELoadType.Fire ? 8.9 : 12.7;
+            double k1 = Position.Basement.IsCracked || Position.Loads.ActiveLoad.Type == ELoadType.FIRE ? 8.9 : 12.7;
 
             // Randabstand Ccr,N = 1,5 hef
             // Achsabstand Scr,N = 2*Ccr,N = 3 hef
@@ -2046,7 +2048,7 @@ namespace GARSARIX.Calculation
             else
                 hef = anchor.Hef;
 
-            if (Position.Loads.ActiveLoad.Type == ELoadType.Fire)
+            if (Position.Loads.ActiveLoad.Type == ELoadType.FIRE)
             {
                 S_cr_N = 4.0 * hef;
                 c_cr_N = 2.0 * hef;
@@ -2058,9 +2060,9 @@ namespace GARSARIX.Calculation
             // ignored.
             double dA_cN_cp = GetAcNForAnchorInTension(c_cr_N, S_cr_N, results, false, true);
             double NRkc0 = k1 * Math.Sqrt(fckcyl) * Math.Pow(hef, 1.5) / 1000;
-            if (Position.Loads.ActiveLoad.Type == ELoadType.Fire)
+            if (Position.Loads.ActiveLoad.Type == ELoadType.FIRE)
             {
-                if (Position.Loads.ActiveLoad.Fireload.Duration == FireDuration.F120)
+                if (Position.Loads.ActiveLoad.Fireload.Duration == FireDuration.R120)
                     NRkc0 = Math.Min(0.8 * hef / 200 * NRkc0, NRkc0);
                 else
                     NRkc0 = Math.Min(hef / 200*NRkc0, NRkc0);
@@ -2152,10 +2154,10 @@ namespace GARSARIX.Calculation
                 if (Position.Geometry.AnchorPts.Count == 1)
                     hef2 = results.VCCF.Hef;
 
-                double k8 = Position.Basement.IsCracked || Position.Loads.ActiveLoad.Type == ELoadType.Fire ? 8.9 : 12.7;
+                double k8 = Position.Basement.IsCracked || Position.Loads.ActiveLoad.Type == ELoadType.FIRE ? 8.9 : 12.7;
                     s_crN = 3.0 * hef2;
                     double C_cr_N2 = 1.5 * hef2;
-                    if (Position.Loads.ActiveLoad.Type == ELoadType.Fire)
+                    if (Position.Loads.ActiveLoad.Type == ELoadType.FIRE)
                     {
                         s_crN = 4.0 * hef2;
                         C_cr_N2 = 2.0 * hef2;
@@ -2166,7 +2168,7 @@ namespace GARSARIX.Calculation
                     if (Position.Basement.IsSupplementaryReinforcedShear)
                         k3 = k3 * 0.75;
 
-                    double gamaM_cp = activLoad.Type == ELoadType.Dead ? 1.2 : 1.5; 
+                    double gamaM_cp = activLoad.Type == ELoadType.EXTRAORDINARY ? 1.2 : 1.5; 
 
                     double NedcbSum1 = 0.0;
                     double A_cN_cp0 = s_crN * s_crN;
@@ -2226,9 +2228,9 @@ namespace GARSARIX.Calculation
                                     double A_cN_cp2 = (s_c1 + s_c2)*(s_c3 + s_c4);
                                     
                                     double NRkc02 = k8*Math.Sqrt(fckcyl)*Math.Pow(hef2,1.5)/1000;
-                                    if (Position.Loads.ActiveLoad.Type == ELoadType.Fire)
+                                    if (Position.Loads.ActiveLoad.Type == ELoadType.FIRE)
                                     {
-                                        NRkc02 = Position.Loads.ActiveLoad.Fireload.Duration != FireDuration.F120
+                                        NRkc02 = Position.Loads.ActiveLoad.Fireload.Duration != FireDuration.R120
                                             ? Math.Min(hef2/200*NRkc02, NRkc02)
                                             : Math.Min(0.8*hef2/200*NRkc02, NRkc02);
 
@@ -2320,9 +2322,9 @@ namespace GARSARIX.Calculation
                 VRkc *= psi_ecn > 1.0 ? 1.0 : psi_ecn;
                 dNRkc *= psi_ecn > 1.0 ? 1.0 : psi_ecn;
 
-                double gamaM_cp = activLoad.Type == ELoadType.Dead ? 1.2 : 1.5; 
+                double gamaM_cp = activLoad.Type == ELoadType.EXTRAORDINARY ? 1.2 : 1.5; 
 
-                if (Position.Loads.ActiveLoad.Type == ELoadType.Fire)
+                if (Position.Loads.ActiveLoad.Type == ELoadType.FIRE)
                     gamaM_cp = 1.0;
 
                 double beta = Vedsum / (VRkc / gamaM_cp);
@@ -2357,7 +2359,7 @@ namespace GARSARIX.Calculation
             if (results == null)
                 throw new ArgumentNullException("results");
 
-            double dGammaM_re = activLoad.Type == ELoadType.Dead ? 1.0 : 1.15;
+            double dGammaM_re = activLoad.Type == ELoadType.EXTRAORDINARY ? 1.0 : 1.15;
             double k5 = 0.5;
             // Only half the leg area counts (k5 0.5). Example: 2 legs of ds 10 with fyk 500 give
             // 0.5·2·78.5·500/1000 ≈ 39.3 kN.
@@ -2478,7 +2480,7 @@ namespace GARSARIX.Calculation
             double beta = VRks_Re / (NRks / dGammaM_re);
             // In fire, with no edges, or with no shear reinforcement, the check is off and Edge is
             // 0. Edge 0 excludes no edge in the later edge-breakout selections.
-            if (System.Math.Abs(VRks_Re) < TOLERANCE || !Position.Basement.IsSupplementaryReinforcedShear || Position.Geometry.Edges == 0 || Position.Loads.ActiveLoad.Type == ELoadType.Fire)
+            if (System.Math.Abs(VRks_Re) < TOLERANCE || !Position.Basement.IsSupplementaryReinforcedShear || Position.Geometry.Edges == 0 || Position.Loads.ActiveLoad.Type == ELoadType.FIRE)
             {
                 results.VRSSF.Relevant = false;
                 results.VRSSF.NRkre = NRks;
@@ -2549,7 +2551,7 @@ namespace GARSARIX.Calculation
             if (results == null)
                 throw new ArgumentNullException("results");
 
-            double dGammaM_re = activLoad.Type == ELoadType.Dead ? 1.0 : 1.15;
+            double dGammaM_re = activLoad.Type == ELoadType.EXTRAORDINARY ? 1.0 : 1.15;
             double k5 = 0.5;
             double alpha = 1.0;
 
@@ -2631,7 +2633,7 @@ namespace GARSARIX.Calculation
             if (results == null)
                 throw new ArgumentNullException("results");
 
-            double dGammaM_re = activLoad.Type == ELoadType.Dead ? 1.0 : 1.15;
+            double dGammaM_re = activLoad.Type == ELoadType.EXTRAORDINARY ? 1.0 : 1.15;
             double dAs_re = System.Math.PI * Math.Pow(Position.SupReT.ReT_Ds, 2) / 4.0;
             int nLegs_re = Position.SupReT.ReT_Count;
             double dfsk = Math.Min(Position.SupReT.ReT_Fyk, 600);
@@ -2675,7 +2677,7 @@ namespace GARSARIX.Calculation
 
             double alpha = 0.7;
             double k5 = 1.0;
-            double dGammaM_re = activLoad.Type == ELoadType.Dead ? 1.0 : 1.15;
+            double dGammaM_re = activLoad.Type == ELoadType.EXTRAORDINARY ? 1.0 : 1.15;
             double fbd = GetFbd(Position.SupReT.ReT_Bond);
 
             double Ds = Position.SupReT.ReT_Ds;
@@ -2762,7 +2764,7 @@ namespace GARSARIX.Calculation
 
             // In fire both shear resistance and bending resistance come from the fire table, and
             // the fire partial factor is used for both.
-            if (Position.Loads.ActiveLoad.Type == ELoadType.Fire)
+            if (Position.Loads.ActiveLoad.Type == ELoadType.FIRE)
             {
                 string fireDuration = Position.Loads.ActiveLoad.Fireload.Duration.ToString();
                 string query = "select * from TAB_F_Rks_fi where TYP = \"" + SqlValue(sType) + "\" AND M = \"" + SqlValue(anchor.Thread) + "\" AND FRD = \"" + SqlValue(fireDuration) + "\"";
@@ -2802,7 +2804,7 @@ namespace GARSARIX.Calculation
                 string M = anchor.Thread;
                 double dNRks = 0.0;
                 double dGammaMsN = 1.0;
-                if (Position.Loads.ActiveLoad.Type == ELoadType.Fire)
+                if (Position.Loads.ActiveLoad.Type == ELoadType.FIRE)
                 {
                     string fireDuration = Position.Loads.ActiveLoad.Fireload.Duration.ToString();
                     string query = "select * from TAB_F_Rks_fi where TYP = \"" + SqlValue(sType) + "\" AND M = \"" + SqlValue(anchor.Thread) + "\" AND FRD = \"" + SqlValue(fireDuration) + "\"";
@@ -2820,7 +2822,7 @@ namespace GARSARIX.Calculation
                     if (dt != null && dt.Rows.Count > 0)
                     {
                         dNRks = (double)dt.Rows[0]["N_Rk,s"];
-                        dGammaMsN = Position.Loads.ActiveLoad.Type == ELoadType.Dead
+                        dGammaMsN = Position.Loads.ActiveLoad.Type == ELoadType.EXTRAORDINARY
                             ? (double)dt.Rows[0]["GammaMs_Ex"]
                             : (double)dt.Rows[0]["GammaMs"];
                     }
@@ -3202,9 +3204,9 @@ namespace GARSARIX.Calculation
               
                 double betam = 0.0;
                 double Ved = 0.0;
-                double gammaM_c = activLoad.Type == ELoadType.Dead ? 1.2 : 1.5;
+                double gammaM_c = activLoad.Type == ELoadType.EXTRAORDINARY ? 1.2 : 1.5;
                 
-                if (Position.Loads.ActiveLoad.Type == ELoadType.Fire)
+                if (Position.Loads.ActiveLoad.Type == ELoadType.FIRE)
                     gammaM_c = 1.0;
 
                 results.VCEF.Relevant = false;
@@ -3529,17 +3531,17 @@ namespace GARSARIX.Calculation
                         (leftEdgeC3 && (Vedx < 0 || Math.Abs(Vedy) > TOLERANCE || Math.Abs(eTM) > TOLERANCE)) && C3_Rand < Pzmax ||
                         (topEdgeC4 && (Math.Abs(Vedx) > TOLERANCE || Vedy > 0 || Math.Abs(eTM) > TOLERANCE)) && C4_Rand < Pzmax)
                     {
-                        if (Position.Geometry.AnchorGroupLayoutNr == AnchorGroupLayout.Empty ||
-                            Position.Geometry.AnchorGroupLayoutNr == AnchorGroupLayout.Single)
+                        if (Position.Geometry.AnchorGroupLayoutNr == AnchorGroupLayout.Anchor_0 ||
+                            Position.Geometry.AnchorGroupLayoutNr == AnchorGroupLayout.Anchor_1)
                         {
 
                             double a3 = 0;
                             // The thread text after its first character is parsed as the nominal
-                            // diameter, for example "M12" gives 12. If parsing fails, TryParse
-                            // sets Dnom to 0, replacing the hef/6 start value.
+                            // diameter, for example "M12" gives 12. If parsing fails, Dnom keeps
+                            // the hef/6 start value.
                             double Dnom = anchor.Hef / 6;
 
-                            double.TryParse(anchor.Thread.Substring(1), out Dnom);
+                            if (double.TryParse(anchor.Thread.Substring(1), out double threadDnom)) Dnom = threadDnom;
                             double Ds = Math.Min(anchor.Hef, 6 * Dnom);
                             double l = Position.Geometry.Lever[Linear.mm];
                             // This is the reduction for shear with lever arm. Example: hef 100 and
@@ -3761,11 +3763,11 @@ namespace GARSARIX.Calculation
             double dVRkc_Del = k9 * Math.Pow(Anchor.Dnom, alpha_v) * Math.Pow(Anchor.Lf, beta_v) *
                                      Math.Sqrt(fck) * Math.Pow(c1, 1.5) / 1000.0;
 
-            if (Position.Loads.ActiveLoad.Type == ELoadType.Fire)
+            if (Position.Loads.ActiveLoad.Type == ELoadType.FIRE)
             {
                 // In fire the basic value is scaled by 0.2 for 120 minutes and by 0.25 for every
                 // other duration.
-                if (Position.Loads.ActiveLoad.Fireload.Duration == FireDuration.F120)
+                if (Position.Loads.ActiveLoad.Fireload.Duration == FireDuration.R120)
                     dVRkc_Del *= 0.2;
                 else
                     dVRkc_Del *= 0.25;
@@ -3795,7 +3797,7 @@ namespace GARSARIX.Calculation
             // The factor 1.4 applies only to cracked concrete or fire. It also needs edge
             // reinforcement code 2 or reinforcement code 1, and hef of at least 2.5 times the
             // cover.
-            if (Position.Basement.IsCracked || Position.Loads.ActiveLoad.Type == ELoadType.Fire)
+            if (Position.Basement.IsCracked || Position.Loads.ActiveLoad.Type == ELoadType.FIRE)
             {
                 if (
                     (Position.Basement.EdgeReinforcement == 2 || Position.Basement.Reinforcement== 1)

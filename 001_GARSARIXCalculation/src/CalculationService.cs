@@ -92,7 +92,7 @@ namespace GARSARIX.Calculation
         public IPosition Position
         {
             // Only valid after OnApplicationServiceLoadFinished has set viewController.
-            get { return ((IController)viewController).Model as IPosition; }
+            get { return ((SellaVia.Common.IController)viewController).Model as IPosition; }
         }
 
         #region IDisposable
@@ -235,7 +235,7 @@ namespace GARSARIX.Calculation
 
             switch (Position.Common.DesignCode)
             {
-                case EDesignCode.CENTS1992_4:
+                case EDesignCode.CENTS:
                 {
                     // The core is replaced only when its type does not match the design code. The
                     // old core is detached and unsubscribed first, so it can no longer forward
@@ -257,7 +257,7 @@ namespace GARSARIX.Calculation
                     }
                     break;
                 }
-                case EDesignCode.EN1992_1:
+                case EDesignCode.EN_1992_4:
                 {
                     if (! (calculationCore is ICalculationEN_1992_4))
                     {

@@ -36,5 +36,6 @@ namespace GARSARIX.Contracts
         VRTAF_LBD,
         VRSAF_LBD,
         FIREHALFHEF,
+        STOPPEDCALCULATIONS,
     }
 }
