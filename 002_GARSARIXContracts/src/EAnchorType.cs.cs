@@ -64,6 +64,18 @@ namespace GARSARIX.Contracts
         /// </summary>
         HAB_H,
         /// <summary>
+        /// HALFENi_SPIEG_MESSING
+        /// </summary>
+        HALFENi_SPIEG_MESSING,
+        /// <summary>
+        /// HALFENi_GLATT_MESSING
+        /// </summary>
+        HALFENi_GLATT_MESSING,
+        /// <summary>
+        /// HALFENi_GEWEIT_MESSING
+        /// </summary>
+        HALFENi_GEWEIT_MESSING,
+        /// <summary>
         /// Max index plus one
         /// </summary>
         Max

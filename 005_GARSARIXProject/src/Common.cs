@@ -18,7 +18,7 @@ namespace GARSARIX.Project
     {
         private string remark = string.Empty;
         private int count = 1;
-        private EDesignCode designCode = EDesignCode.Eta;
+        private EDesignCode designCode = EDesignCode.CENTS;
 
         public Common()
         {
@@ -116,9 +116,9 @@ namespace GARSARIX.Project
             XmlNode node = xmlNode.SelectSingleNode("DesignCode");
 
             if (node != null)
-                this.designCode = XML.ParseEnum<EDesignCode>(xmlNode.SelectSingleNode("DesignCode"), "value", EDesignCode.Eta);
+                this.designCode = XML.ParseEnum<EDesignCode>(xmlNode.SelectSingleNode("DesignCode"), "value", EDesignCode.CENTS);
             else
-                this.designCode = EDesignCode.EN;
+                this.designCode = EDesignCode.EN_1992_4;
             // A missing Remark loads as empty text and a missing Count as 1. Fields are set
             // directly, so loading raises no change notifications.
             this.remark = XML.GetAttributes(xmlNode.SelectSingleNode("Remark"), "value", string.Empty);

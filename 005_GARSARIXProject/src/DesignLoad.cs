@@ -24,7 +24,7 @@ namespace GARSARIX.Project
         private IMeasurementProperty<PointMoment> m_my = null;
         private IMeasurementProperty<PointMoment> m_mz = null;
         private Boolean bActiv = false;
-        private ELoadType m_type = ELoadType.Cold;
+        private ELoadType m_type = ELoadType.STATIC;
         private IFireLoad m_fireload = null;
         #endregion
         #region constructor
@@ -41,7 +41,7 @@ namespace GARSARIX.Project
             this.Mx = new MeasurementProperty<PointMoment>("Mx");
             this.My = new MeasurementProperty<PointMoment>("My");
             this.Mz = new MeasurementProperty<PointMoment>("Mz");
-            this.Type = ELoadType.Cold;
+            this.Type = ELoadType.STATIC;
             // A fire load always exists after construction, because GetXMLValues and SetXMLValues
             // cast and use it without a null check.
             this.Fireload = new FireLoad();
@@ -331,7 +331,7 @@ namespace GARSARIX.Project
             sbValues.Append(XML.ValueString("IsActiv", this.bActiv.ToString()));
             sbValues.Append(XML.ValueString("Type", this.m_type.ToString()));
             // Fire data is written only for Design loads. A Cold load round-trips without it.
-            if (this.Type == ELoadType.Design)
+            if (this.Type == ELoadType.FIRE)
                 sbValues.Append(((IDataXMLValues)this.m_fireload).GetXMLValues());
             sbValues.Append("</Load>");
             return sbValues.ToString();
@@ -356,10 +356,10 @@ namespace GARSARIX.Project
             // IsActiv and Type are set on the fields, so no change event is raised for them. A
             // missing element gives false and Cold.
             this.bActiv = XML.GetAttributes(xmlNode.SelectSingleNode("IsActiv"), "value", false);
-            this.m_type = XML.ParseEnum(xmlNode.SelectSingleNode("Type"), "value", ELoadType.Cold);
+            this.m_type = XML.ParseEnum(xmlNode.SelectSingleNode("Type"), "value", ELoadType.STATIC);
             // Fire data is read only when the loaded type is Design. For other types the existing
             // fire load keeps its previous values.
-            if (this.m_type == ELoadType.Design)
+            if (this.m_type == ELoadType.FIRE)
                 ((IDataXMLValues)this.m_fireload).SetXMLValues(xmlNode.SelectSingleNode("FireLoad"));
             // Derived classes read their extra children here, after all base values are in place.
             this.xmlValues(xmlNode);

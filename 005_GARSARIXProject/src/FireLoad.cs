@@ -15,7 +15,7 @@ namespace GARSARIX.Project
     /// Defaults are 30 minutes and one side.
     /// </summary>
     [Serializable]
-    internal class FireLoad : NotifyPropertyChanged, IFireLoad
+    internal class FireLoad : NotifyPropertyChanged, IFireLoad, ISerializable
     {
         #region member
 
@@ -28,7 +28,7 @@ namespace GARSARIX.Project
 
         public FireLoad()
         {
-            Duration  = FireDuration.Minutes_30;
+            Duration  = FireDuration.R30;
             Multiside = false;
         }
 
@@ -123,7 +123,7 @@ namespace GARSARIX.Project
 
             // Fields are set directly, so loading from XML raises no change events. The fallbacks
             // match the constructor defaults.
-            duration  = XML.ParseEnum(xmlNode.SelectSingleNode(nameof(Duration)), "value", FireDuration.Minutes_30);
+            duration  = XML.ParseEnum(xmlNode.SelectSingleNode(nameof(Duration)), "value", FireDuration.R30);
             multiside = XML.GetAttributes(xmlNode.SelectSingleNode(nameof(Multiside)), "value", false);
 
             // Derived classes read their extra values after the base values are set.

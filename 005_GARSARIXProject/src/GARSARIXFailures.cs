@@ -1,10 +1,7 @@
 using SellaVia;
-using SellaVia.Foundation;
-using SellaVia.ComponentModel;
 using SellaVia.Data;
 
 using GARSARIX.Contracts;
-using SellaVia.Unit;
 
 namespace GARSARIX.Project
 {
@@ -544,6 +541,351 @@ namespace GARSARIX.Project
             // Reset to -1, matching the constructor, so IsFailed reports no failure until a
             // decisive case 0..3 is set again.
             this.DecisiveCase = -1;
+        }
+    }
+
+    /// <summary>
+    /// Pry-out check, with the concrete cone values its resistance is built from.
+    /// </summary>
+    public class ConcretePrayOutFailure : IConcretePrayOutFailure
+    {
+        public bool Relevant { get; set; }
+
+        public double Vedcp { get; set; }
+        public double VRkcp { get; set; }
+        public double GammaMcp { get; set; }
+        public double NRkc { get; set; }
+        public double K3 { get; set; }
+        public double Evc1 { get; set; }
+        public double Evc2 { get; set; }
+        public double Psi_evc1 { get; set; }
+        public double Psi_evc2 { get; set; }
+        public double NRkc0 { get; set; }
+        public double A_cN { get; set; }
+        public double A_cN0 { get; set; }
+        public double C_crN { get; set; }
+        public double S_crN { get; set; }
+        public double Cmin { get; set; }
+        public double Psi_sn { get; set; }
+        public double Psi_ren { get; set; }
+        public double Hef { get; set; }
+
+        public double Beta { get; set; }
+        public string Comment { get; set; }
+
+        /// <summary>
+        /// Fails only when relevant and Beta is above 1.
+        /// </summary>
+        public bool IsFailed
+        {
+            get
+            {
+                if (Relevant == true && Beta <= 1 || Relevant == false) return false;
+                else return true;
+            }
+        }
+
+        public void Clear()
+        {
+            this.Relevant = false;
+            this.Beta = 0;
+            this.Comment = "";
+            this.Vedcp = 0;
+            this.VRkcp = 0;
+            this.GammaMcp = 0;
+            this.NRkc = 0;
+            this.K3 = 0;
+            this.Evc1 = 0;
+            this.Evc2 = 0;
+            this.Psi_evc1 = 0;
+            this.Psi_evc2 = 0;
+            this.NRkc0 = 0;
+            this.A_cN = 0;
+            this.A_cN0 = 0;
+            this.C_crN = 0;
+            this.S_crN = 0;
+            this.Cmin = 0;
+            this.Psi_sn = 0;
+            this.Psi_ren = 0;
+            this.Hef = 0;
+        }
+    }
+
+    /// <summary>
+    /// Combined tension and shear check for steel failure.
+    /// </summary>
+    public class CombinedTensionShearSteelFailure : ICombinedTensionShearSteelFailure
+    {
+        public bool Relevant { get; set; }
+
+        public double NBeta { get; set; }
+        public double VBeta { get; set; }
+        public double Alpha { get; set; }
+
+        public double Beta { get; set; }
+        public string Comment { get; set; }
+
+        /// <summary>
+        /// Fails only when relevant and Beta is above 1.
+        /// </summary>
+        public bool IsFailed
+        {
+            get
+            {
+                if (Relevant == true && Beta <= 1 || Relevant == false) return false;
+                else return true;
+            }
+        }
+
+        public void Clear()
+        {
+            this.Relevant = false;
+            this.Beta = 0;
+            this.Comment = "";
+            this.NBeta = 0;
+            this.VBeta = 0;
+            this.Alpha = 0;
+        }
+    }
+
+    /// <summary>
+    /// Combined tension and shear check for the failure modes other than steel.
+    /// </summary>
+    public class CombinedTensionShearOtherFailure : ICombinedTensionShearOtherFailure
+    {
+        public bool Relevant { get; set; }
+
+        public double NBeta { get; set; }
+        public double VBeta { get; set; }
+        public double Alpha { get; set; }
+
+        public double Beta { get; set; }
+        public string Comment { get; set; }
+
+        /// <summary>
+        /// Fails only when relevant and Beta is above 1.
+        /// </summary>
+        public bool IsFailed
+        {
+            get
+            {
+                if (Relevant == true && Beta <= 1 || Relevant == false) return false;
+                else return true;
+            }
+        }
+
+        public void Clear()
+        {
+            this.Relevant = false;
+            this.Beta = 0;
+            this.Comment = "";
+            this.NBeta = 0;
+            this.VBeta = 0;
+            this.Alpha = 0;
+        }
+    }
+
+    /// <summary>
+    /// Steel failure of the tension supplementary reinforcement.
+    /// </summary>
+    public class ReinforcementInTensionSteelFailure : IReinforcementInTensionSteelFailure
+    {
+        public bool Relevant { get; set; }
+
+        public double Nedre { get; set; }
+        public double NRkre { get; set; }
+        public double GammaMsre { get; set; }
+        public double Ds { get; set; }
+        public double As { get; set; }
+        public double Fyk { get; set; }
+        public int LegNum { get; set; }
+
+        public double Beta { get; set; }
+        public string Comment { get; set; }
+
+        /// <summary>
+        /// Fails only when relevant and Beta is above 1.
+        /// </summary>
+        public bool IsFailed
+        {
+            get
+            {
+                if (Relevant == true && Beta <= 1 || Relevant == false) return false;
+                else return true;
+            }
+        }
+
+        public void Clear()
+        {
+            this.Relevant = false;
+            this.Beta = 0;
+            this.Comment = "";
+            this.Nedre = 0;
+            this.NRkre = 0;
+            this.GammaMsre = 0;
+            this.Ds = 0;
+            this.As = 0;
+            this.Fyk = 0;
+            this.LegNum = 0;
+        }
+    }
+
+    /// <summary>
+    /// Anchorage failure of the tension supplementary reinforcement.
+    /// </summary>
+    public class ReinforcementInTensionAnchorageFailure : IReinforcementInTensionAnchorageFailure
+    {
+        public bool Relevant { get; set; }
+
+        public double Neda { get; set; }
+        public double NRda { get; set; }
+        public double Fbd { get; set; }
+        public double Ds { get; set; }
+        public double DH { get; set; }
+        public double R { get; set; }
+        public double L1 { get; set; }
+        public double Alpha { get; set; }
+        public double Lbrqd { get; set; }
+        public double Fyk { get; set; }
+        public double Asrqd { get; set; }
+        public double As { get; set; }
+        public int LegNum { get; set; }
+        public bool LdbTooLong { get; set; }
+
+        public double Beta { get; set; }
+        public string Comment { get; set; }
+
+        /// <summary>
+        /// Fails only when relevant and Beta is above 1.
+        /// </summary>
+        public bool IsFailed
+        {
+            get
+            {
+                if (Relevant == true && Beta <= 1 || Relevant == false) return false;
+                else return true;
+            }
+        }
+
+        public void Clear()
+        {
+            this.Relevant = false;
+            this.Beta = 0;
+            this.Comment = "";
+            this.Neda = 0;
+            this.NRda = 0;
+            this.Fbd = 0;
+            this.Ds = 0;
+            this.DH = 0;
+            this.R = 0;
+            this.L1 = 0;
+            this.Alpha = 0;
+            this.Lbrqd = 0;
+            this.Fyk = 0;
+            this.Asrqd = 0;
+            this.As = 0;
+            this.LegNum = 0;
+            this.LdbTooLong = false;
+        }
+    }
+
+    /// <summary>
+    /// Steel failure of the shear supplementary reinforcement at one edge.
+    /// </summary>
+    public class ReinforcementInShearSteelFailure : IReinforcementInShearSteelFailure
+    {
+        public bool Relevant { get; set; }
+
+        public double VEd { get; set; }
+        public double NEdre { get; set; }
+        public double NRkre { get; set; }
+        public double GammaMsre { get; set; }
+        public double Ds { get; set; }
+        public double C1 { get; set; }
+        public double Fyk { get; set; }
+        public double k6 { get; set; }
+        public int LegNum { get; set; }
+        public int Edge { get; set; }
+
+        public double Beta { get; set; }
+        public string Comment { get; set; }
+
+        /// <summary>
+        /// Fails only when relevant and Beta is above 1.
+        /// </summary>
+        public bool IsFailed
+        {
+            get
+            {
+                if (Relevant == true && Beta <= 1 || Relevant == false) return false;
+                else return true;
+            }
+        }
+
+        public void Clear()
+        {
+            this.Relevant = false;
+            this.Beta = 0;
+            this.Comment = "";
+            this.VEd = 0;
+            this.NEdre = 0;
+            this.NRkre = 0;
+            this.GammaMsre = 0;
+            this.Ds = 0;
+            this.C1 = 0;
+            this.Fyk = 0;
+            this.k6 = 0;
+            this.LegNum = 0;
+            this.Edge = 0;
+        }
+    }
+
+    /// <summary>
+    /// Anchorage failure of the shear supplementary reinforcement.
+    /// </summary>
+    public class ReinforcementInShearAnchorageFailure : IReinforcementInShearAnchorageFailure
+    {
+        public bool Relevant { get; set; }
+
+        public double Fbd { get; set; }
+        public double Ds { get; set; }
+        public double Alpha { get; set; }
+        public double Lbrqd { get; set; }
+        public double Fyk { get; set; }
+        public double Asrqd { get; set; }
+        public double As { get; set; }
+        public int LegNum { get; set; }
+        public bool LdbTooLong { get; set; }
+
+        public double Beta { get; set; }
+        public string Comment { get; set; }
+
+        /// <summary>
+        /// Fails only when relevant and Beta is above 1.
+        /// </summary>
+        public bool IsFailed
+        {
+            get
+            {
+                if (Relevant == true && Beta <= 1 || Relevant == false) return false;
+                else return true;
+            }
+        }
+
+        public void Clear()
+        {
+            this.Relevant = false;
+            this.Beta = 0;
+            this.Comment = "";
+            this.Fbd = 0;
+            this.Ds = 0;
+            this.Alpha = 0;
+            this.Lbrqd = 0;
+            this.Fyk = 0;
+            this.Asrqd = 0;
+            this.As = 0;
+            this.LegNum = 0;
+            this.LdbTooLong = false;
         }
     }
 }

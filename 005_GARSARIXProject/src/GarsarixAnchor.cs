@@ -323,52 +323,52 @@ namespace GARSARIX.Project
                             btmp += "T-FIXX A4";
                         }
                         break;
-                    case EAnchorType.ST_1988_GV:
+                    case EAnchorType.BOLT_1988_GV:
                         {
                             btmp += "1988 GV";
                         }
                         break;
-                    case EAnchorType.ST_1988_FV:
+                    case EAnchorType.BOLT_1988_FV:
                         {
                             btmp += "1988 FV";
                         }
                         break;
-                    case EAnchorType.ST_1988_A4_50:
+                    case EAnchorType.BOLT_1988_A4_50:
                         {
                             btmp += "1988 A4-50";
                         }
                         break;
-                    case EAnchorType.ST_1988_A4_80:
+                    case EAnchorType.BOLT_1988_A4_80:
                         {
                             btmp += "1988 A4-80 (bolt 8.8 FV)";
                         }
                         break;
-                    case EAnchorType.ST_1988_A4_80_BOLT_A4:
+                    case EAnchorType.BOLT_1988_A4_80_BOLT_A4:
                         {
                             btmp += "1988 A4-80 (bolt A4-80)";
                         }
                         break;
-                    case EAnchorType.ST_1985_GV:
+                    case EAnchorType.BOLT_1985_GV:
                         {
                             btmp += "1985 GV";
                         }
                         break;
-                    case EAnchorType.ST_1980_GV:
+                    case EAnchorType.PLATE_1980_GV:
                         {
                             btmp += "1980-P GV";
                         }
                         break;
-                    case EAnchorType.ST_1980_FV:
+                    case EAnchorType.PLATE_1980_FV:
                         {
                             btmp += "1980-P FV";
                         }
                         break;
-                    case EAnchorType.ST_1980_A4_80:
+                    case EAnchorType.PLATE_1980_A4_80:
                         {
                             btmp += "1980-P A4-80";
                         }
                         break;
-                    case EAnchorType.ST_HAB_H:
+                    case EAnchorType.HAB_H:
                         {
                             btmp += "HAB H";
                         }
@@ -410,52 +410,52 @@ namespace GARSARIX.Project
                             sa += "TFIXX_A4";
                         }
                         break;
-                    case EAnchorType.ST_1988_GV:
+                    case EAnchorType.BOLT_1988_GV:
                         {
                             sa += "1988_GV";
                         }
                         break;
-                    case EAnchorType.ST_1988_FV:
+                    case EAnchorType.BOLT_1988_FV:
                         {
                             sa += "1988_FV";
                         }
                         break;
-                    case EAnchorType.ST_1988_A4_50:
+                    case EAnchorType.BOLT_1988_A4_50:
                         {
                             sa += "1988_A4_50";
                         }
                         break;
-                    case EAnchorType.ST_1988_A4_80:
+                    case EAnchorType.BOLT_1988_A4_80:
                         {
                             sa += "1988_A4_80";
                         }
                         break;
-                    case EAnchorType.ST_1985_GV:
+                    case EAnchorType.BOLT_1985_GV:
                         {
                             sa += "1985_GV";
                         }
                         break;
-                    case EAnchorType.ST_1980_GV:
+                    case EAnchorType.PLATE_1980_GV:
                         {
                             sa += "1980_GV";
                         }
                         break;
-                    case EAnchorType.ST_1980_FV:
+                    case EAnchorType.PLATE_1980_FV:
                         {
                             sa += "1980_FV";
                         }
                         break;
-                    case EAnchorType.ST_1980_A4_80:
+                    case EAnchorType.PLATE_1980_A4_80:
                         {
                             sa += "1980_A4_80";
                         }
                         break;
-                    case EAnchorType.ST_1988_A4_80_BOLT_A4:
+                    case EAnchorType.BOLT_1988_A4_80_BOLT_A4:
                         {
-                            sa += "1980_A4_80_BOLT_A4";
+                            sa += "1988_A4_80_BOLT_A4";
                         }
                         break;
-                    case EAnchorType.ST_HAB_H:
+                    case EAnchorType.HAB_H:
                         {
                             sa += "HAB_H";
                         }
@@ -488,24 +488,24 @@ namespace GARSARIX.Project
                 switch (anchorType)
                 {
                     case EAnchorType.TFIXX_GV:
-                    case EAnchorType.ST_1980_GV:
+                    case EAnchorType.PLATE_1980_GV:
                     case EAnchorType.TWS_GV:
-                    case EAnchorType.ST_1988_GV:
-                    case EAnchorType.ST_1985_GV:
+                    case EAnchorType.BOLT_1988_GV:
+                    case EAnchorType.BOLT_1985_GV:
                         _matName = "GV";
                         break;
                     case EAnchorType.TFIXX_A4:
-                    case EAnchorType.ST_1988_A4_50:
-                    case EAnchorType.ST_1988_A4_80:
-                    case EAnchorType.ST_1988_A4_80_BOLT_A4:
-                    case EAnchorType.ST_1980_A4_80:
+                    case EAnchorType.BOLT_1988_A4_50:
+                    case EAnchorType.BOLT_1988_A4_80:
+                    case EAnchorType.BOLT_1988_A4_80_BOLT_A4:
+                    case EAnchorType.PLATE_1980_A4_80:
                         _matName = "A4";
                         break;
-                    case EAnchorType.ST_1980_FV:
-                    case EAnchorType.ST_1988_FV:
+                    case EAnchorType.PLATE_1980_FV:
+                    case EAnchorType.BOLT_1988_FV:
                         _matName = "FV";
                         break;
-                    case EAnchorType.ST_HAB_H:
+                    case EAnchorType.HAB_H:
                         _matName = "WB";
                         break;
                     default:

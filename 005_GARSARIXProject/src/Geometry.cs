@@ -18,7 +18,7 @@ namespace GARSARIX.Project
     /// [rows, cols]
     /// </remarks>
     [Serializable]
-    class Geometry : NotifyPropertyChanged, IGeometry
+    class Geometry : NotifyPropertyChanged, IGeometry, System.Runtime.Serialization.ISerializable
     {
         #region IGeometry implementation
 
@@ -43,7 +43,7 @@ namespace GARSARIX.Project
             // The field already holds TriTriRadial, so this assignment changes nothing and builds
             // no anchors or holes; the lists are filled by hand below. A real layout change reads
             // R1 and R2, which is why they are created first.
-            AnchorGroupLayoutNr = AnchorGroupLayout.TriTriRadial;
+            AnchorGroupLayoutNr = AnchorGroupLayout.Anchor_4;
 
 
             // This is the same 2 by 2 grid, in the same column-first order, that the layout setter
@@ -189,7 +189,7 @@ namespace GARSARIX.Project
             }
         }
 
-        private AnchorGroupLayout anchorGroupLayoutNr = AnchorGroupLayout.TriTriRadial;
+        private AnchorGroupLayout anchorGroupLayoutNr = AnchorGroupLayout.Anchor_4;
         /// <summary>
         /// Takes a shape and calulates the anchor points.
         /// If it doesn't bring up a user defined anchor point definition in the calculated way.
@@ -225,9 +225,9 @@ namespace GARSARIX.Project
                         // With one column the two anchors stand one above the other, which counts
                         // as rotated. ACol is the number of distinct X values when AnchorPts was
                         // assigned, so one column means all anchors share an X.
-                        if (oldValue == AnchorGroupLayout.RectRectangle && oldAcol == 1)
+                        if (oldValue == AnchorGroupLayout.Anchor_2 && oldAcol == 1)
                             Rotated = 1;
-                        else if (oldValue == AnchorGroupLayout.RectRotatedRectangle)
+                        else if (oldValue == AnchorGroupLayout.Anchor_2_1)
                         {
                             if (Math.Abs(holePts[0].Y) > 0.1)
                                 Rotated = 1;
@@ -236,9 +236,9 @@ namespace GARSARIX.Project
                             else if (Math.Abs(holePts[1].Y) > 0.1)
                                 Rotated = 3;
                         }
-                        else if (oldValue == AnchorGroupLayout.LineRectangle && oldAcol == 1)
+                        else if (oldValue == AnchorGroupLayout.Anchor_3 && oldAcol == 1)
                             Rotated = 1;
-                        else if (oldValue == AnchorGroupLayout.LineVectRectangle || oldValue == AnchorGroupLayout.LineVectRotatedRectangle)
+                        else if (oldValue == AnchorGroupLayout.Anchor_3_1 || oldValue == AnchorGroupLayout.Anchor_3_2)
                         {
                             // For the line variants, a Y offset at index 0 gives 1, an X offset at
                             // index 0 gives 2, and a Y offset at the last hole gives 3. For
@@ -250,14 +250,14 @@ namespace GARSARIX.Project
                             else if (Math.Abs(holePts[2].Y) > 0.1)
                                 Rotated = 3;
                         }
-                        else if (oldValue == AnchorGroupLayout.LineVectRectangle2S)
+                        else if (oldValue == AnchorGroupLayout.Anchor_3_2a)
                         {
                             if (Math.Abs(holePts[0].Y) > 0.1)
                                 Rotated = 1;
                         }
-                        else if (oldValue == AnchorGroupLayout.TriRectangle && oldAcol == 2)
+                        else if (oldValue == AnchorGroupLayout.Anchor_6 && oldAcol == 2)
                             Rotated = 1;
-                        else if (oldValue == AnchorGroupLayout.TriVectRectangle || oldValue == AnchorGroupLayout.TriVectLineRectangle)
+                        else if (oldValue == AnchorGroupLayout.Anchor_6_2 || oldValue == AnchorGroupLayout.Anchor_6_4)
                         {
                             if (Math.Abs(holePts[0].Y) > 0.1)
                                 Rotated = 1;
@@ -266,12 +266,12 @@ namespace GARSARIX.Project
                             else if (Math.Abs(holePts[5].Y) > 0.1)
                                 Rotated = 3;
                         }
-                        else if (oldValue == AnchorGroupLayout.TriVectLineRotatedRectangle)
+                        else if (oldValue == AnchorGroupLayout.Anchor_6_4a)
                         {
                             if (Math.Abs(holePts[0].Y) > 0.1)
                                 Rotated = 1;
                         }
-                        else if (oldValue == AnchorGroupLayout.TriLineRectangle)
+                        else if (oldValue == AnchorGroupLayout.Anchor_6_3)
                         {
                             // The default TriLineRectangle pattern already has Y offsets at even
                             // indexes, so it is told apart by X at index 0 (1), Y at index 5 (2)
@@ -283,7 +283,7 @@ namespace GARSARIX.Project
                             else if (Math.Abs(holePts[5].X) > 0.1)
                                 Rotated = 3;
                         }
-                        else if (oldValue == AnchorGroupLayout.RectTriRectangle || oldValue == AnchorGroupLayout.RectTriBRectangle)
+                        else if (oldValue == AnchorGroupLayout.Anchor_8_3 || oldValue == AnchorGroupLayout.Anchor_8_5)
                         {
                             // Index 7 is the last of the eight holes of a 3 by 3 group without its
                             // middle anchor.
@@ -324,7 +324,7 @@ namespace GARSARIX.Project
                     {
                         // Single gets one anchor and one zero offset. R1 and R2 are set to -1
                         // after the reset above, so they stay negative while Single is active.
-                        case AnchorGroupLayout.Single:
+                        case AnchorGroupLayout.Anchor_0:
                             acol = 1;
                             arow = 1;
                             if (holePts != null)
@@ -333,14 +333,14 @@ namespace GARSARIX.Project
                             R2[Linear.mm] = -1;
                             break;
 
-                        case AnchorGroupLayout.RectRadial:
+                        case AnchorGroupLayout.Anchor_1:
                             acol = 1;
                             arow = 1;
                             if (holePts != null)
                                 holePts.Add(new Vector(0, 0));
                             break;
 
-                        case AnchorGroupLayout.RectRectangle:
+                        case AnchorGroupLayout.Anchor_2:
                             acol = 2;
                             arow = 1;
                             if (holePts != null)
@@ -351,7 +351,7 @@ namespace GARSARIX.Project
 
                             // Coming back from the rotated rectangle keeps the anchors and their
                             // column and row counts; only the holes become zeros.
-                            if (oldValue == AnchorGroupLayout.RectRotatedRectangle)
+                            if (oldValue == AnchorGroupLayout.Anchor_2_1)
                             {
                                 freshGenerate = false;
                                 acol = oldAcol;
@@ -359,7 +359,7 @@ namespace GARSARIX.Project
                             }
                             break;
 
-                        case AnchorGroupLayout.RectRotatedRectangle:
+                        case AnchorGroupLayout.Anchor_2_1:
                             {
                                 acol = 2;
                                 arow = 1;
@@ -373,7 +373,7 @@ namespace GARSARIX.Project
                                 // (stacked anchors) the offsets become Y offsets (0,1),(0,0). With
                                 // two columns the default (0,0),(1,0) stays, with ACol 2 and ARow
                                 // 1.
-                                if (oldValue == AnchorGroupLayout.RectRectangle)
+                                if (oldValue == AnchorGroupLayout.Anchor_2)
                                 {
                                     freshGenerate = false;
                                     if (oldAcol == 1 && holePts != null)
@@ -388,7 +388,7 @@ namespace GARSARIX.Project
                             }
                             break;
 
-                        case AnchorGroupLayout.LineRectangle:
+                        case AnchorGroupLayout.Anchor_3:
                             {
                                 acol = 3;
                                 arow = 1;
@@ -399,7 +399,7 @@ namespace GARSARIX.Project
                                     holePts.Add(new Vector(0, 0));
                                 }
 
-                                if (oldValue == AnchorGroupLayout.LineVectRectangle || oldValue == AnchorGroupLayout.LineVectRotatedRectangle || oldValue == AnchorGroupLayout.LineVectRectangle2S)
+                                if (oldValue == AnchorGroupLayout.Anchor_3_1 || oldValue == AnchorGroupLayout.Anchor_3_2 || oldValue == AnchorGroupLayout.Anchor_3_2a)
                                 {
                                     freshGenerate = false;
                                     acol = oldAcol;
@@ -408,7 +408,7 @@ namespace GARSARIX.Project
                             }
                             break;
 
-                        case AnchorGroupLayout.LineVectRectangle:
+                        case AnchorGroupLayout.Anchor_3_1:
                             {
                                 acol = 3;
                                 arow = 1;
@@ -421,7 +421,7 @@ namespace GARSARIX.Project
 
                                 // Only a nonzero Rotated replaces the default offsets added above
                                 // with the rotated pattern; Rotated 0 keeps them.
-                                if (oldValue == AnchorGroupLayout.LineRectangle || oldValue == AnchorGroupLayout.LineVectRotatedRectangle || oldValue == AnchorGroupLayout.LineVectRectangle2S)
+                                if (oldValue == AnchorGroupLayout.Anchor_3 || oldValue == AnchorGroupLayout.Anchor_3_2 || oldValue == AnchorGroupLayout.Anchor_3_2a)
                                 {
                                     freshGenerate = false;
                                     if (holePts != null)
@@ -453,7 +453,7 @@ namespace GARSARIX.Project
                             }
                             break;
 
-                        case AnchorGroupLayout.LineVectRotatedRectangle:
+                        case AnchorGroupLayout.Anchor_3_2:
                             {
                                 acol = 3;
                                 arow = 1;
@@ -464,7 +464,7 @@ namespace GARSARIX.Project
                                     holePts.Add(new Vector(1, 0));
                                 }
 
-                                if (oldValue == AnchorGroupLayout.LineRectangle || oldValue == AnchorGroupLayout.LineVectRectangle || oldValue == AnchorGroupLayout.LineVectRectangle2S)
+                                if (oldValue == AnchorGroupLayout.Anchor_3 || oldValue == AnchorGroupLayout.Anchor_3_1 || oldValue == AnchorGroupLayout.Anchor_3_2a)
                                 {
                                     freshGenerate = false;
                                     if (holePts != null)
@@ -496,7 +496,7 @@ namespace GARSARIX.Project
                             }
                             break;
 
-                        case AnchorGroupLayout.LineVectRectangle2S:
+                        case AnchorGroupLayout.Anchor_3_2a:
                             {
                                 acol = 3;
                                 arow = 1;
@@ -508,7 +508,7 @@ namespace GARSARIX.Project
 
                                 }
 
-                                if (oldValue == AnchorGroupLayout.LineRectangle || oldValue == AnchorGroupLayout.LineVectRectangle || oldValue == AnchorGroupLayout.LineVectRotatedRectangle)
+                                if (oldValue == AnchorGroupLayout.Anchor_3 || oldValue == AnchorGroupLayout.Anchor_3_1 || oldValue == AnchorGroupLayout.Anchor_3_2)
                                 {
                                     freshGenerate = false;
                                     if (holePts != null)
@@ -541,7 +541,7 @@ namespace GARSARIX.Project
                             }
                             break;
 
-                        case AnchorGroupLayout.TriTriRadial:
+                        case AnchorGroupLayout.Anchor_4:
                             acol = 2;
                             arow = 2;
                             if (holePts != null)
@@ -555,12 +555,12 @@ namespace GARSARIX.Project
                             // The two radial triangle layouts keep the anchors when switched
                             // between each other. ACol and ARow are 2 in both, so nothing is
                             // restored.
-                            if (oldValue == AnchorGroupLayout.TriVectTriRadial)
+                            if (oldValue == AnchorGroupLayout.Anchor_4_2)
                                 freshGenerate = false;
 
                             break;
 
-                        case AnchorGroupLayout.TriVectTriRadial:
+                        case AnchorGroupLayout.Anchor_4_2:
                             acol = 2;
                             arow = 2;
                             if (holePts != null)
@@ -570,11 +570,11 @@ namespace GARSARIX.Project
                                 holePts.Add(new Vector(1, 0));
                                 holePts.Add(new Vector(1, 0));
                             }
-                            if (oldValue == AnchorGroupLayout.TriTriRadial)
+                            if (oldValue == AnchorGroupLayout.Anchor_4)
                                 freshGenerate = false;
                             break;
 
-                        case AnchorGroupLayout.TriRectangle:
+                        case AnchorGroupLayout.Anchor_6:
                             acol = 3;
                             arow = 2;
                             if (holePts != null)
@@ -587,7 +587,7 @@ namespace GARSARIX.Project
                                 holePts.Add(new Vector(0, 0));
                             }
 
-                            if (oldValue == AnchorGroupLayout.TriVectRectangle || oldValue == AnchorGroupLayout.TriLineRectangle || oldValue == AnchorGroupLayout.TriVectLineRectangle || oldValue == AnchorGroupLayout.TriVectLineRotatedRectangle)
+                            if (oldValue == AnchorGroupLayout.Anchor_6_2 || oldValue == AnchorGroupLayout.Anchor_6_3 || oldValue == AnchorGroupLayout.Anchor_6_4 || oldValue == AnchorGroupLayout.Anchor_6_4a)
                             {
                                 freshGenerate = false;
                                 acol = oldAcol;
@@ -595,7 +595,7 @@ namespace GARSARIX.Project
                             }
                             break;
 
-                        case AnchorGroupLayout.TriVectRectangle:
+                        case AnchorGroupLayout.Anchor_6_2:
                             acol = 3;
                             arow = 2;
                             if (holePts != null)
@@ -608,7 +608,7 @@ namespace GARSARIX.Project
                                 holePts.Add(new Vector(1, 0));
                             }
 
-                            if (oldValue == AnchorGroupLayout.TriRectangle || oldValue == AnchorGroupLayout.TriLineRectangle || oldValue == AnchorGroupLayout.TriVectLineRectangle || oldValue == AnchorGroupLayout.TriVectLineRotatedRectangle)
+                            if (oldValue == AnchorGroupLayout.Anchor_6 || oldValue == AnchorGroupLayout.Anchor_6_3 || oldValue == AnchorGroupLayout.Anchor_6_4 || oldValue == AnchorGroupLayout.Anchor_6_4a)
                             {
                                 freshGenerate = false;
                                 if (holePts != null)
@@ -648,7 +648,7 @@ namespace GARSARIX.Project
                             }
                             break;
 
-                        case AnchorGroupLayout.TriLineRectangle:
+                        case AnchorGroupLayout.Anchor_6_3:
                             acol = 3;
                             arow = 2;
                             if (holePts != null)
@@ -661,7 +661,7 @@ namespace GARSARIX.Project
                                 holePts.Add(new Vector(0, 0));
                             }
 
-                            if (oldValue == AnchorGroupLayout.TriRectangle || oldValue == AnchorGroupLayout.TriVectRectangle || oldValue == AnchorGroupLayout.TriVectLineRectangle || oldValue == AnchorGroupLayout.TriVectLineRotatedRectangle)
+                            if (oldValue == AnchorGroupLayout.Anchor_6 || oldValue == AnchorGroupLayout.Anchor_6_2 || oldValue == AnchorGroupLayout.Anchor_6_4 || oldValue == AnchorGroupLayout.Anchor_6_4a)
                             {
                                 freshGenerate = false;
 
@@ -703,7 +703,7 @@ namespace GARSARIX.Project
                             }
                             break;
 
-                        case AnchorGroupLayout.TriVectLineRectangle:
+                        case AnchorGroupLayout.Anchor_6_4:
                             acol = 3;
                             arow = 2;
                             if (holePts != null)
@@ -716,7 +716,7 @@ namespace GARSARIX.Project
                                 holePts.Add(new Vector(1, 0));
                             }
 
-                            if (oldValue == AnchorGroupLayout.TriRectangle || oldValue == AnchorGroupLayout.TriVectRectangle || oldValue == AnchorGroupLayout.TriLineRectangle || oldValue == AnchorGroupLayout.TriVectLineRotatedRectangle)
+                            if (oldValue == AnchorGroupLayout.Anchor_6 || oldValue == AnchorGroupLayout.Anchor_6_2 || oldValue == AnchorGroupLayout.Anchor_6_3 || oldValue == AnchorGroupLayout.Anchor_6_4a)
                             {
                                 freshGenerate = false;
 
@@ -758,7 +758,7 @@ namespace GARSARIX.Project
                             }
                             break;
 
-                        case AnchorGroupLayout.TriVectLineRotatedRectangle:
+                        case AnchorGroupLayout.Anchor_6_4a:
                             acol = 3;
                             arow = 2;
                             if (holePts != null)
@@ -770,8 +770,8 @@ namespace GARSARIX.Project
                                 holePts.Add(new Vector(1, 0));
                                 holePts.Add(new Vector(1, 0));
                             }
-                            if (oldValue == AnchorGroupLayout.TriRectangle || oldValue == AnchorGroupLayout.TriVectRectangle || oldValue == AnchorGroupLayout.TriVectLineRectangle ||
-                                oldValue == AnchorGroupLayout.TriLineRectangle)
+                            if (oldValue == AnchorGroupLayout.Anchor_6 || oldValue == AnchorGroupLayout.Anchor_6_2 || oldValue == AnchorGroupLayout.Anchor_6_4 ||
+                                oldValue == AnchorGroupLayout.Anchor_6_3)
                             {
                                 freshGenerate = false;
                                 if (holePts != null)
@@ -811,7 +811,7 @@ namespace GARSARIX.Project
                             }
                             break;
 
-                        case AnchorGroupLayout.TriTriRectangle:
+                        case AnchorGroupLayout.Anchor_8:
                             acol = 3;
                             arow = 3;
                             // Eight offsets for the nine places of a 3 by 3 grid, because the
@@ -828,11 +828,11 @@ namespace GARSARIX.Project
                                 holePts.Add(new Vector(0, 0));
                             }
 
-                            if (oldValue == AnchorGroupLayout.RectTriRectangle || oldValue == AnchorGroupLayout.RectTriBRectangle)
+                            if (oldValue == AnchorGroupLayout.Anchor_8_3 || oldValue == AnchorGroupLayout.Anchor_8_5)
                                 freshGenerate = false;
                             break;
 
-                        case AnchorGroupLayout.RectTriRectangle:
+                        case AnchorGroupLayout.Anchor_8_3:
                             acol = 3;
                             arow = 3;
                             if (holePts != null)
@@ -849,7 +849,7 @@ namespace GARSARIX.Project
 
                             // Unlike the other kept-anchor cases, ACol and ARow are not taken from
                             // the old state here; both stay 3.
-                            if (oldValue == AnchorGroupLayout.RectTriBRectangle || oldValue == AnchorGroupLayout.TriTriRectangle)
+                            if (oldValue == AnchorGroupLayout.Anchor_8_5 || oldValue == AnchorGroupLayout.Anchor_8)
                             {
                                 freshGenerate = false;
 
@@ -894,7 +894,7 @@ namespace GARSARIX.Project
                             }
                             break;
 
-                        case AnchorGroupLayout.RectTriBRectangle:
+                        case AnchorGroupLayout.Anchor_8_5:
                             acol = 3;
                             arow = 3;
                             if (holePts != null)
@@ -909,7 +909,7 @@ namespace GARSARIX.Project
                                 holePts.Add(new Vector(1, 0));
                             }
 
-                            if (oldValue == AnchorGroupLayout.TriTriRectangle || oldValue == AnchorGroupLayout.RectTriRectangle)
+                            if (oldValue == AnchorGroupLayout.Anchor_8 || oldValue == AnchorGroupLayout.Anchor_8_3)
                             {
                                 freshGenerate = false;
 
@@ -1611,32 +1611,32 @@ namespace GARSARIX.Project
             // Files without AnchorGroupLayoutNr carry an integer AnchorGroupNr. Values 0 to 6 map
             // to the layouts below; any other value, or a missing one (read as 4), gives
             // TriTriRadial.
-            AnchorGroupLayout anchorGroupLayoutNrOld = AnchorGroupLayout.TriTriRadial;
+            AnchorGroupLayout anchorGroupLayoutNrOld = AnchorGroupLayout.Anchor_4;
             switch (anchorGroupNr)
             {
                 case 0:
-                    anchorGroupLayoutNrOld = AnchorGroupLayout.Single;
+                    anchorGroupLayoutNrOld = AnchorGroupLayout.Anchor_0;
                     break;
                 case 1:
-                    anchorGroupLayoutNrOld = AnchorGroupLayout.RectRadial;
+                    anchorGroupLayoutNrOld = AnchorGroupLayout.Anchor_1;
                     break;
                 case 2:
-                    anchorGroupLayoutNrOld = AnchorGroupLayout.RectRectangle;
+                    anchorGroupLayoutNrOld = AnchorGroupLayout.Anchor_2;
                     break;
                 case 3:
-                    anchorGroupLayoutNrOld = AnchorGroupLayout.LineRectangle;
+                    anchorGroupLayoutNrOld = AnchorGroupLayout.Anchor_3;
                     break;
                 case 4:
-                    anchorGroupLayoutNrOld = AnchorGroupLayout.TriTriRadial;
+                    anchorGroupLayoutNrOld = AnchorGroupLayout.Anchor_4;
                     break;
                 case 5:
-                    anchorGroupLayoutNrOld = AnchorGroupLayout.TriRectangle;
+                    anchorGroupLayoutNrOld = AnchorGroupLayout.Anchor_6;
                     break;
                 case 6:
-                    anchorGroupLayoutNrOld = AnchorGroupLayout.TriTriRectangle;
+                    anchorGroupLayoutNrOld = AnchorGroupLayout.Anchor_8;
                     break;
                 default:
-                    anchorGroupLayoutNrOld = AnchorGroupLayout.TriTriRadial;
+                    anchorGroupLayoutNrOld = AnchorGroupLayout.Anchor_4;
                     break;
             }
             // A present AnchorGroupLayoutNr wins over AnchorGroupNr; the mapped old value is only

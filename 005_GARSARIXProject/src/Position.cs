@@ -20,7 +20,7 @@ namespace GARSARIX.Project
 	/// Stellt eine einzelne Garsarix Stütze dar.
 	/// </summary>
 	[Serializable]
-	internal class Position : StructurePosition, IPosition
+	internal class Position : StructurePosition, IPosition, ISerializable
 	{
 		/// <summary>
 		/// Not serialized, so listeners are never saved with a position and must subscribe again
@@ -416,33 +416,33 @@ namespace GARSARIX.Project
 			get
 			{
 				// Continues only for the listed layouts or for groups of six or more anchors.
-				if (Geometry.AnchorGroupLayoutNr != AnchorGroupLayout.E3x2 &&
-						Geometry.AnchorGroupLayoutNr != AnchorGroupLayout.E3x2_Elemente &&
-						Geometry.AnchorGroupLayoutNr != AnchorGroupLayout.E3x2_NA_3 &&
-						Geometry.AnchorGroupLayoutNr != AnchorGroupLayout.E3x2_NA_3_Elemente &&
-						Geometry.AnchorGroupLayoutNr != AnchorGroupLayout.E3x2_NA_2 &&
-						Geometry.AnchorGroupLayoutNr != AnchorGroupLayout.E3x3 &&
-						Geometry.AnchorGroupLayoutNr != AnchorGroupLayout.E3x3_Elements &&
-						Geometry.AnchorGroupLayoutNr != AnchorGroupLayout.E3x3_NA_3 &&
-						Geometry.AnchorGroupLayoutNr != AnchorGroupLayout.E3x3_NA_3_Elemente &&
-						Geometry.AnchorGroupLayoutNr != AnchorGroupLayout.E3x3_2 &&
-						Geometry.AnchorGroupLayoutNr != AnchorGroupLayout.E2x3_2 &&
-						Geometry.AnchorGroupLayoutNr != AnchorGroupLayout.E2x3&&
+				if (Geometry.AnchorGroupLayoutNr != AnchorGroupLayout.Anchor_6 &&
+						Geometry.AnchorGroupLayoutNr != AnchorGroupLayout.Anchor_6_4 &&
+						Geometry.AnchorGroupLayoutNr != AnchorGroupLayout.Anchor_6_3 &&
+						Geometry.AnchorGroupLayoutNr != AnchorGroupLayout.Anchor_6_4a &&
+						Geometry.AnchorGroupLayoutNr != AnchorGroupLayout.Anchor_6_2 &&
+						Geometry.AnchorGroupLayoutNr != AnchorGroupLayout.Anchor_8 &&
+						Geometry.AnchorGroupLayoutNr != AnchorGroupLayout.Anchor_8_5 &&
+						Geometry.AnchorGroupLayoutNr != AnchorGroupLayout.Anchor_8_3 &&
+						Geometry.AnchorGroupLayoutNr != AnchorGroupLayout.Anchor_8_5 &&
+						Geometry.AnchorGroupLayoutNr != AnchorGroupLayout.Anchor_8 &&
+						Geometry.AnchorGroupLayoutNr != AnchorGroupLayout.Anchor_6_2 &&
+						Geometry.AnchorGroupLayoutNr != AnchorGroupLayout.Anchor_6&&
 						geometry.AnchorPts.Count < 6)
 					return false;
 
 				if (IsNearToEdge)
 				{
 					// These layouts always need filled holes when near an edge.
-					if (Geometry.AnchorGroupLayoutNr == AnchorGroupLayout.E3x2 ||
-							Geometry.AnchorGroupLayoutNr == AnchorGroupLayout.E3x3_Elements || Geometry.AnchorGroupLayoutNr == AnchorGroupLayout.E3x2_NA_2)
+					if (Geometry.AnchorGroupLayoutNr == AnchorGroupLayout.Anchor_6 ||
+							Geometry.AnchorGroupLayoutNr == AnchorGroupLayout.Anchor_8_5 || Geometry.AnchorGroupLayoutNr == AnchorGroupLayout.Anchor_6_2)
 						return true;
 					// Every layout except the six named here returns true. Only those six go on to
 					// the load checks below.
-					if (Geometry.AnchorGroupLayoutNr != AnchorGroupLayout.E3x2_Elemente &&
-						Geometry.AnchorGroupLayoutNr != AnchorGroupLayout.E3x2_NA_3 && Geometry.AnchorGroupLayoutNr != AnchorGroupLayout.E3x2_NA_3_Elemente &&
-						Geometry.AnchorGroupLayoutNr != AnchorGroupLayout.E3x3 && Geometry.AnchorGroupLayoutNr != AnchorGroupLayout.E3x3_NA_3 &&
-						Geometry.AnchorGroupLayoutNr != AnchorGroupLayout.E3x3_NA_3_Elemente)
+					if (Geometry.AnchorGroupLayoutNr != AnchorGroupLayout.Anchor_6_4 &&
+						Geometry.AnchorGroupLayoutNr != AnchorGroupLayout.Anchor_6_3 && Geometry.AnchorGroupLayoutNr != AnchorGroupLayout.Anchor_6_4a &&
+						Geometry.AnchorGroupLayoutNr != AnchorGroupLayout.Anchor_8 && Geometry.AnchorGroupLayoutNr != AnchorGroupLayout.Anchor_8_3 &&
+						Geometry.AnchorGroupLayoutNr != AnchorGroupLayout.Anchor_8_5)
 						return true;
 					if (Loads.ActiveLoad.Mz[PointMoment.kNm] != 0)
 						return true;
@@ -515,7 +515,7 @@ namespace GARSARIX.Project
 		{
 			get
 			{
-				if (Loads.ActiveLoad.Type != ELoadType.Fire)
+				if (Loads.ActiveLoad.Type != ELoadType.FIRE)
 					return false;
 
 				double minH = anchor.Hef * 0.50;

@@ -15,7 +15,7 @@ namespace GARSARIX.Project
     /// this object.
     /// </summary>
     [Serializable]
-    public class PositionLoads : NotifyPropertyChanged, IPositionLoads
+    public class PositionLoads : NotifyPropertyChanged, IPositionLoads, ISerializable
     {
         #region member
 
@@ -45,7 +45,7 @@ namespace GARSARIX.Project
             pointload02.Vy[Pointload.kN] = 0.0;
             pointload02.IsActiv          = false;
             pointload02.Fireload         = new FireLoad();
-            pointload02.Type             = ELoadType.Fire;
+            pointload02.Type             = ELoadType.FIRE;
 
             Pointloads.Add(pointload02);
         }

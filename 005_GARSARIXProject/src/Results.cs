@@ -303,7 +303,7 @@ namespace GARSARIX.Project
                     System.Windows.Point oldVal = RTFPt;
                     System.Windows.Point value_ = value;
                     RTFPt = value_;
-                    firePropertyChanged("RSRTFfPt", oldVal, value_);
+                    firePropertyChanged("RSRTFPt", oldVal, value_);
                 }
             }
         }
@@ -475,8 +475,8 @@ namespace GARSARIX.Project
                 resultBeta = VBOF.Relevant == true ? Math.Max(resultBeta, VBOF.Beta[index]) : resultBeta;
                 resultBeta = VSSF.Relevant == true ? Math.Max(resultBeta, VSSF.Beta) : resultBeta;
                 // Concrete edge contributes two values: the Beta entry chosen by DecisiveCase and
-                // Beta_Vh. DecisiveCase must be a valid index into Beta.
-                resultBeta = VCEF.Relevant == true ? Math.Max(resultBeta, VCEF.Beta[VCEF.DecisiveCase]) : resultBeta;
+                // Beta_Vh. A DecisiveCase outside 0..3 (none yet) adds no Beta entry, as in IsFailed.
+                resultBeta = VCEF.Relevant == true && VCEF.DecisiveCase >= 0 && VCEF.DecisiveCase <= 3 ? Math.Max(resultBeta, VCEF.Beta[VCEF.DecisiveCase]) : resultBeta;
                 resultBeta = VCEF.Relevant == true ? Math.Max(resultBeta, VCEF.Beta_Vh) : resultBeta;
                 resultBeta = VCPF.Relevant == true ? Math.Max(resultBeta, VCPF.Beta) : resultBeta;
                 resultBeta = VRSSF.Relevant == true ? Math.Max(resultBeta, VRSSF.Beta) : resultBeta;
@@ -785,12 +785,12 @@ namespace GARSARIX.Project
             if (this.RTAF != null) this.RTAF.Clear();
             if (this.RSSF != null) this.RSSF.Clear();
             if (this.RSAF != null) this.RSAF.Clear();
-            // Only messages with the IDs Com_59, Com_64, Com_73 and Com_74 are dropped. Every
-            // other message survives Clear.
+            // Only the messages that a calculation adds (VCEF_UNSAVECASE, NOEQUILIBRIUM, VRTAF_LBD
+            // and VRSAF_LBD) are dropped. Every other message survives Clear.
             for (int i = 0; i < messageList.Count; i++)
             {
                 IValidationMessage msg = messageList[i];
-                if (msg.ID == EValidationMessageID.Com_59 || msg.ID == EValidationMessageID.Com_64 || msg.ID == EValidationMessageID.Com_73 || msg.ID == EValidationMessageID.Com_74)
+                if (msg.ID == (int)EValidationMessageID.VCEF_UNSAVECASE || msg.ID == (int)EValidationMessageID.NOEQUILIBRIUM || msg.ID == (int)EValidationMessageID.VRTAF_LBD || msg.ID == (int)EValidationMessageID.VRSAF_LBD)
                 {
                     messageList.Remove(msg);
                     // Removal shifts the later items down by one. Stepping the index back makes

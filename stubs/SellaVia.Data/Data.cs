@@ -17,9 +17,10 @@ namespace SellaVia.Data
     {
     }
 
-    /// <summary>An element of the data tree.</summary>
+    /// <summary>An element of the data tree; Text is the name it is shown and saved under.</summary>
     public class DataElement
     {
+        public string Text { get; set; } = string.Empty;
     }
 
     /// <summary>An element of the data tree that holds structure data.</summary>
