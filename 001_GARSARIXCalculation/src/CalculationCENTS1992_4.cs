@@ -113,7 +113,7 @@ namespace GARSARIX.Calculation
                 IDataElementService dataElementService = ApplicationServices.getService<IDataElementService>();
                 // Exceptions raised before the worker starts are logged together with the
                 // position's data XML. They are not rethrown, so the caller sees no failure.
-                LogWriter.Write(ELogType.ERROR, ex, dataElementService.Root.GetDataXML(Position));
+                LogWriter.Write(ELogType.Error, ex, dataElementService.Root.GetDataXML(Position));
             }
         }
 
@@ -202,7 +202,7 @@ namespace GARSARIX.Calculation
             if (e.Error != null)
             {
                 IDataElementService dataElementService = ApplicationServices.getService<IDataElementService>();
-                LogWriter.Write(ELogType.ERROR, e.Error, dataElementService.Root.GetDataXML(this.Position));
+                LogWriter.Write(ELogType.Error, e.Error, dataElementService.Root.GetDataXML(this.Position));
             }
         }
 

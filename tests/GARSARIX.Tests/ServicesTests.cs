@@ -1,0 +1,235 @@
+using System;
+using System.Collections.Generic;
+using System.ComponentModel;
+using System.IO;
+using System.Linq;
+using System.Xml.Linq;
+using GARSARIX.Contracts;
+using GARSARIX.Project;
+using GARSARIX.Services;
+using SellaVia;
+using SellaVia.Common;
+using SellaVia.Data;
+using SellaVia.ExceptionHandling;
+using SellaVia.Log;
+using SellaVia.Measurement;
+using Xunit;
+
+namespace GARSARIX.Tests
+{
+    /// <summary>
+    /// The services are registered as the program's start registers them. They are global, so the
+    /// tests that load them run one after another.
+    /// </summary>
+    [Collection("ApplicationServices")]
+    public class ServicesTests : IDisposable
+    {
+        private readonly string folder = Path.Combine(Path.GetTempPath(), "GARSARIX.Tests." + Guid.NewGuid().ToString("N"));
+        private readonly IDataElementService data;
+        private readonly GARSARIX.Contracts.IViewController viewController;
+
+        public ServicesTests()
+        {
+            Directory.CreateDirectory(folder);
+            ApplicationServices.Load(new FactoryServiceFactory(), new ViewControllerFactory(), new DataElementServiceFactory());
+            data = ApplicationServices.getService<IDataElementService>();
+            viewController = ApplicationServices.getService<GARSARIX.Contracts.IViewController>();
+        }
+
+        public void Dispose()
+        {
+            ApplicationServices.Destroy();
+            Directory.Delete(folder, true);
+        }
+
+        private IPosition AddPosition(string name)
+        {
+            data.Add(data.Root.CreateElement());
+            var position = (IPosition)data.Root.SelectedElement;
+            position.Name = name;
+            return position;
+        }
+
+        private class View : IView
+        {
+            public readonly List<string> Names = new List<string>();
+
+            public void ModelPropertyChanged(object sender, PropertyChangedEventArgs e)
+            {
+                Names.Add(e.PropertyName);
+            }
+        }
+
+        // ---- the jobs ----
+
+        [Fact]
+        public void ProjectOfSeveralPositionsIsSavedAndOpenedAgain()
+        {
+            var first = (IPosition)data.Root.SelectedElement;
+            first.Name = "Pos 1";
+            first.Geometry.C1[Linear.mm] = 120;
+            IPosition second = AddPosition("Pos 2");
+            second.Loads.AddDesignLoad();
+            second.Loads.Pointloads[1].Fireload.Duration = FireDuration.R90;
+            second.SupReS.ReS_Ds = 12;
+            string file = Path.Combine(folder, "project.dmu");
+
+            // MainWindowViewModel.SaveFile
+            data.Root.Save(file);
+            // MainWindowViewModel.LoadFile
+            viewController.Enabled = false;
+            IModel model = viewController.Model;
+            viewController.Model = null;
+            data.Root.Load(file);
+            if (viewController.Model == null)
+                viewController.Model = model;
+            viewController.Enabled = true;
+            viewController.Refresh();
+
+            var positions = data.Root.Elements.Cast<IPosition>().ToList();
+            Assert.Equal(2, positions.Count);
+            Assert.True(positions[0].Equals(first));
+            Assert.True(positions[1].Equals(second));
+            Assert.NotSame(first, positions[0]);
+            Assert.Equal(FireDuration.R90, positions[1].Loads.Pointloads[1].Fireload.Duration);
+            Assert.Same(positions[0], data.Root.SelectedElement);
+            Assert.Same(positions[0], viewController.Model);
+            Assert.False(data.Root.Changed);
+        }
+
+        [Fact]
+        public void ClearEmptiesTheProject()
+        {
+            AddPosition("Pos 2");
+            Assert.True(data.Root.Changed);
+
+            // MainWindowViewModel.NewCmd_Executed
+            data.Root.Clear();
+            viewController.Clear();
+
+            Assert.Empty(data.Root.Elements);
+            Assert.Null(data.Root.SelectedElement);
+            Assert.Null(viewController.Model);
+            Assert.False(data.Root.Changed);
+        }
+
+        [Fact]
+        public void SelectedPositionBecomesTheModelAndItsChangesReachTheListeners()
+        {
+            var first = (IPosition)data.Root.SelectedElement;
+            IPosition second = AddPosition("Pos 2");
+            var names = new List<string>();
+            ((INotifyPropertyChanged)viewController).PropertyChanged += (s, e) => names.Add(e.PropertyName);
+            var view = new View();
+            viewController.Attach(view);
+
+            data.Root.SelectedElement = (DataElement)first;
+            second.Geometry.C2[Linear.mm] = 90;
+            first.Geometry.C2[Linear.mm] = 80;
+
+            Assert.Same(first, viewController.Model);
+            Assert.Equal(new[] { "IModel", "Geometry.C2" }, names);
+            Assert.Equal(names, view.Names);
+        }
+
+        [Fact]
+        public void SettingWrittenAndSavedIsReadBackAfterLoad()
+        {
+            Setting.Load(folder, "Default");
+            Setting.SetValue("Culture", "CurrentCulture", "de-DE");
+            Setting.SetValue("Report", "Copies", 3);
+            Setting.Save();
+
+            Setting.Load(folder, "Other");
+            Assert.Equal("", Setting.GetValue<string>("Culture", "CurrentCulture", ""));
+            Setting.Load(folder, "Default");
+
+            Assert.Equal("de-DE", Setting.GetValue<string>("Culture", "CurrentCulture", ""));
+            Assert.Equal(3, Setting.GetValue<int>("Report", "Copies", 0));
+            Assert.Equal("Pdf", Setting.GetValue<string>("Report", "ExportFormat", "Pdf"));
+        }
+
+        [Fact]
+        public void ExceptionInfoWritesTheFileTheCrashHandlerNames()
+        {
+            string file = Path.Combine(folder, string.Format(@"{0} - ExceptionInfo.xml", "GARSARIX"));
+            Exception exception;
+            try
+            {
+                throw new InvalidOperationException("broken", new ArgumentException("inner"));
+            }
+            catch (Exception ex)
+            {
+                exception = ex;
+            }
+
+            // Program.AddDataToException, then the handler.
+            exception.Data.Add("Stack", Logger.CurrentStackCustomizedLog());
+            string positions = data.Root.GetDataXML((viewController as IController).Model as IDataXMLValues);
+            exception.Data.Add("Position", XElement.Parse(positions).ToString(SaveOptions.DisableFormatting));
+            new ExceptionInfo(exception).Save(file);
+
+            XElement saved = XDocument.Load(file).Root.Element("Exception");
+            Assert.Equal(typeof(InvalidOperationException).FullName, (string)saved.Attribute("Type"));
+            Assert.Equal("broken", (string)saved.Element("Message"));
+            Assert.Equal("inner", (string)saved.Element("Exception").Element("Message"));
+            Assert.Contains(nameof(ExceptionInfoWritesTheFileTheCrashHandlerNames), (string)saved.Elements("Data").First(d => (string)d.Attribute("Key") == "Stack"));
+            Assert.StartsWith("<Position Text=\"\"><Common>", (string)saved.Elements("Data").First(d => (string)d.Attribute("Key") == "Position"));
+        }
+
+        // ---- the project tree and the view controller ----
+
+        [Fact]
+        public void ReplacingTheSelectedPositionMakesTheReplacementTheModel()
+        {
+            var first = (IPosition)data.Root.SelectedElement;
+            var copy = first.Clone();
+            copy.Geometry.C3[Linear.mm] = 75;
+
+            data.ReplaceDataElement((StructureElement)first, (StructureElement)copy);
+
+            Assert.Same(copy, viewController.Model);
+            Assert.Same(copy, data.Root.Elements.Single());
+            Assert.False(data.Constains((DataElement)first));
+            Assert.Same(copy, data.GetCurrentComponentElement((DataElement)copy));
+        }
+
+        [Fact]
+        public void FileThatCannotBeReadLeavesTheProjectAsItWas()
+        {
+            string file = Path.Combine(folder, "broken.dmu");
+            File.WriteAllText(file, "<Project><Position>");
+            var first = data.Root.SelectedElement;
+
+            Assert.ThrowsAny<Exception>(() => data.Root.Load(file));
+
+            Assert.Same(first, data.Root.Elements.Single());
+            Assert.Same(first, viewController.Model);
+        }
+
+        [Fact]
+        public void RestoredProjectCountsAsChanged()
+        {
+            ((IPosition)data.Root.SelectedElement).Name = "Pos 1";
+
+            data.Root.LoadRestoration(data.Root.SaveRestoration());
+
+            Assert.Equal("Pos 1", ((IPosition)data.Root.Elements.Single()).Name);
+            Assert.True(data.Root.Changed);
+        }
+
+        [Fact]
+        public void DisabledViewControllerPassesNothingOn()
+        {
+            var position = (IPosition)viewController.Model;
+            var names = new List<string>();
+            ((INotifyPropertyChanged)viewController).PropertyChanged += (s, e) => names.Add(e.PropertyName);
+
+            viewController.Enabled = false;
+            position.Geometry.C1[Linear.mm] = 70;
+            viewController.Model = null;
+
+            Assert.Empty(names);
+        }
+    }
+}
