@@ -56,7 +56,7 @@ namespace GARSARIX.MergedReport
                         geviewport.CreateControl();
                         geviewport.GetGrid().Visible = false;
 
-                        geviewport.Rotate.RotationCenter = devDept.Eyeshot.rotationCenterType.ViewCenter;
+                        geviewport.Rotate.RotationCenter = devDept.Eyeshot.rotationCenterType.ViewportCenter;
                         geviewport.Rendered.EdgeThickness = 1f;
                         geviewport.Rendered.ShowEdges = false;
                         geviewport.Rendered.PlanarReflections = false;
