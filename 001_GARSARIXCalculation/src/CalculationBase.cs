@@ -14,7 +14,7 @@ namespace GARSARIX.Calculation {
         public event PropertyChangedEventHandler PropertyChanged;
         protected delegate void CalculatedEventHandler(object sender, IResults result);
         protected static double epsilon = 0.01;
-        protected bool isCleared;
+        protected bool isCleared = true; // nothing is calculated before the first run
         protected bool isCanceled;
         protected IDesignLoad activLoad;
         protected Vector midAnchorGr;

@@ -1,0 +1,229 @@
+using System;
+using System.Collections.Generic;
+using System.Globalization;
+using System.Linq;
+using System.Threading;
+using GARSARIX.Calculation;
+using GARSARIX.Calculation.Resources;
+using GARSARIX.Contracts;
+using GARSARIX.Project;
+using GARSARIX.Services;
+using SellaVia.Measurement;
+using Xunit;
+
+namespace GARSARIX.Tests
+{
+    /// <summary>
+    /// The calculation runs as the program joins it: the services are registered through their
+    /// factories, the selected position is the view controller's model, the calculation service
+    /// starts, and the results are read from the position.
+    /// </summary>
+    [Collection("ApplicationServices")]
+    public class CalculationTests : IDisposable
+    {
+        // M12, stressed area 84.3 mm², screw class 8.8 (fuk 800): the shipped sample rows.
+        private const double NRks = 84.3 * 800 / 1000;
+
+        private readonly ICalculationService service;
+        private readonly IPosition position;
+        private readonly Listener listener = new Listener();
+
+        public CalculationTests()
+        {
+            ApplicationServices.Load(new FactoryServiceFactory(), new ViewControllerFactory(), new DataElementServiceFactory(),
+                                     new DataBaseServiceFactory(), new CalculationServiceFactory());
+            service = ApplicationServices.getService<ICalculationService>();
+            service.attach(listener);
+            position = service.Position;
+
+            // One M12 anchor without plate, far from every edge, in cracked C20/25, under 20 kN of
+            // tension (and the new position's 1 kN of shear).
+            position.Geometry.AnchorGroupLayoutNr = AnchorGroupLayout.Anchor_0;
+            position.Geometry.Edges = 0;
+            SetAnchor(position.GarsarixAnchor, "M12", 100, 84.3);
+            position.Loads.ActiveLoad.Nd[Pointload.kN] = 20;
+        }
+
+        public void Dispose()
+        {
+            ApplicationServices.Destroy();
+        }
+
+        private static void SetAnchor(IGarsarixAnchor anchor, string thread, double hef, double stressedArea)
+        {
+            double d = double.Parse(thread.Substring(1), CultureInfo.InvariantCulture);
+            anchor.AnchorType = EAnchorType.BOLT_1988_GV;
+            anchor.Thread = thread;
+            anchor.Hef = hef;
+            anchor.Hnom = hef + 10;
+            anchor.Cmin = 30;
+            anchor.Smin = 50;
+            anchor.Df = d + 2;
+            anchor.AS = stressedArea;
+            anchor.AH = 400;
+            anchor.Dnom = d;
+            anchor.Lf = hef;
+            anchor.K3 = 1;
+        }
+
+        private class Listener : ICalculationStartedListener, ICalculationCalculatedListener, ICalculationClearedListener
+        {
+            public readonly AutoResetEvent Calculated = new AutoResetEvent(false);
+            public int Started;
+            public int Cleared;
+
+            public void OnStarted(object sender, EventArgs e)
+            {
+                Started++;
+            }
+
+            public void OnCalculated(object sender, IResults result)
+            {
+                Calculated.Set();
+            }
+
+            public void OnCleared(object sender, EventArgs e)
+            {
+                Cleared++;
+            }
+        }
+
+        /// <summary>Starts the calculation and waits until the service tells it is calculated.</summary>
+        private IResults Calculate()
+        {
+            service.Start();
+            Assert.True(listener.Calculated.WaitOne(10000));
+            return position.Results;
+        }
+
+        // ---- the jobs ----
+
+        [Fact]
+        public void PositionIsCalculatedAfterEN1992_4()
+        {
+            position.Common.DesignCode = EDesignCode.EN_1992_4;
+
+            IResults results = Calculate();
+
+            Assert.IsAssignableFrom<ICalculationEN_1992_4>(service.SelectedCalculationCore);
+            Assert.True(service.IsSuccessful);
+            Assert.Equal(new[] { 20.0 }, results.RSNedList);
+            // Steel: NEd / (As·fuk / γMs) = 20 / (67.44 / 1.5).
+            Assert.Equal(20 / (NRks / 1.5), results.VSTF.Beta, 6);
+            // Concrete cone, cracked: N0Rk,c = 8.9·√fck·hef^1.5 = 8.9·√20·1000 N = 39.80 kN.
+            Assert.Equal(39.802, results.VCCF.NRkc0, 3);
+            Assert.Equal(20 / (39.802 / 1.5), results.VCCF.Beta, 3);
+        }
+
+        [Fact]
+        public void SamePositionAfterCENTS1992_4GivesItsOwnResults()
+        {
+            position.Common.DesignCode = EDesignCode.CENTS;
+
+            IResults results = Calculate();
+
+            Assert.IsAssignableFrom<ICalculationCENTS1992_4>(service.SelectedCalculationCore);
+            Assert.True(service.IsSuccessful);
+            // Concrete cone, cracked: N0Rk,c = 8.5·√fck,cube·hef^1.5 = 8.5·√25·1000 N = 42.5 kN.
+            Assert.Equal(42.5, results.VCCF.NRkc0, 6);
+            Assert.Equal(20 / (42.5 / 1.5), results.VCCF.Beta, 6);
+            // Pull-out from the table: 7.5·Ah·25 for C20/25 (factor 1), Ah = π/4·(20.4² − 12²).
+            Assert.Equal(7.5 * Math.PI / 4 * (20.4 * 20.4 - 144) * 25 / 1000, results.VPOF.NRkp, 3);
+            Assert.Equal(1.0, results.VPOF.Psi_c);
+        }
+
+        [Fact]
+        public void FireCaseIsCalculatedWithTheFireResistances()
+        {
+            // The new position's second load case is its fire case.
+            position.Loads.Pointloads[0].IsActiv = false;
+            IDesignLoad fire = position.Loads.Pointloads[1];
+            fire.IsActiv = true;
+            fire.Nd[Pointload.kN] = 1;
+            fire.Fireload.Duration = FireDuration.R60;
+
+            IResults results = Calculate();
+
+            // Steel: σRk,s,fi·As = 30·84.3 N for R60, γMs,fi = 1.
+            Assert.Equal(30 * 84.3 / 1000, results.VSTF.NRks, 6);
+            Assert.Equal(1.0, results.VSTF.GammaMs);
+            Assert.Equal(1 / (30 * 84.3 / 1000), results.VSTF.Beta, 6);
+            // Cone: s_cr,N = 4·hef, N0Rk,c reduced by hef/200, γMc = 1.
+            Assert.Equal(400, results.VCCF.S_crN);
+            Assert.Equal(42.5 * 100 / 200, results.VCCF.NRkc0, 6);
+            Assert.Equal(1.0, results.VCCF.GammaMc);
+        }
+
+        [Fact]
+        public void MultiDesignKeepsTheAnchorsWithinThePermittedUtilisation()
+        {
+            position.Common.DesignCode = EDesignCode.EN_1992_4;
+            position.Results.PermittedMaxUtilisation = 80;
+            var factory = ApplicationServices.getService<IFactoryService>();
+            var available = new List<IGarsarixAnchor>();
+            foreach (var size in new[] { Tuple.Create("M10", 60.0, 58.0), Tuple.Create("M12", 100.0, 84.3), Tuple.Create("M16", 150.0, 157.0) })
+            {
+                IGarsarixAnchor anchor = factory.createGarsarixAnchor();
+                SetAnchor(anchor, size.Item1, size.Item2, size.Item3);
+                available.Add(anchor);
+            }
+            List<IGarsarixAnchor> suitable = null;
+            List<IResults> results = null;
+            var screwClasses = new List<string>();
+            List<string> utilisations = null;
+
+            service.SelectedCalculationCore.MultiDesign(available, ref suitable, ref results, ref screwClasses, ref utilisations);
+
+            // The M10 cone takes 20 / (8.9·√20·60^1.5 N / 1.5) = 1.62 and is left out. The M12 cone
+            // takes 0.75; for the M16 pull-out governs: 20 / (7.5·Ah·fck / 1.5) = 20 / 40.
+            Assert.Equal(new[] { "M12", "M16" }, suitable.Select(a => a.Thread));
+            Assert.Equal(new[] { "8.8", "8.8" }, screwClasses);
+            Assert.Equal(new[] { (0.75).ToString("0.00"), (0.50).ToString("0.00") }, utilisations);
+            Assert.All(results, r => Assert.True(r.VCCF.Beta <= 0.8));
+        }
+
+        [Fact]
+        public void NoEquilibriumIsReportedWithItsMessage()
+        {
+            // A single anchor without plate cannot take a bending moment alone.
+            position.Loads.ActiveLoad.Nd[Pointload.kN] = 0;
+            position.Loads.ActiveLoad.Mx[PointMoment.kNm] = 10;
+
+            IResults results = Calculate();
+
+            IValidationMessage message = results.MessageList.Single();
+            Assert.Equal((int)EValidationMessageID.NOEQUILIBRIUM, message.ID);
+            Assert.Equal(EValidationMessageType.Error, message.Type);
+            Assert.Equal(CalcResource.NoEquilibrium, message.Message);
+            Assert.False(results.IsInputValid);
+            Assert.False(service.IsSuccessful);
+            Assert.Empty(results.RSNedList);
+        }
+
+        [Fact]
+        public void DistancesBelowTheMinimumAreNotCalculatedWithoutPlus()
+        {
+            position.Geometry.Edges = 2;
+            position.Geometry.C1[Linear.mm] = 25;
+
+            service.Start();
+
+            Assert.Equal(0, listener.Started);
+            Assert.Empty(position.Results.RSNedList);
+            Assert.False(service.IsSuccessful);
+        }
+
+        [Fact]
+        public void EmbedmentAndCoverBeyondTheThicknessAreNotCalculated()
+        {
+            // Hnom 110 + Cnom 30 > 130.
+            position.Basement.Thickness[Linear.mm] = 130;
+
+            service.Start();
+
+            Assert.Equal(0, listener.Started);
+            Assert.Empty(position.Results.RSNedList);
+            Assert.False(service.IsSuccessful);
+        }
+    }
+}
