@@ -225,5 +225,108 @@ namespace GARSARIX.Tests
             Assert.Empty(position.Results.RSNedList);
             Assert.False(service.IsSuccessful);
         }
+        // ---- the rules the jobs rest on ----
+
+        [Fact]
+        public void OverlappingConeAreasOfAGroupCountOnce()
+        {
+            position.Common.DesignCode = EDesignCode.EN_1992_4;
+            // 2 by 2 anchors 150 apart: the four 300 by 300 cone areas unite to 450 by 450.
+            position.Geometry.AnchorGroupLayoutNr = AnchorGroupLayout.Anchor_4;
+
+            IResults results = Calculate();
+
+            Assert.Equal(new[] { 5.0, 5.0, 5.0, 5.0 }, results.RSNedList);
+            Assert.Equal(450 * 450, results.VCCF.A_cN, 6);
+            Assert.Equal(300 * 300, results.VCCF.A_cN0, 6);
+        }
+
+        [Fact]
+        public void BendingIsCarriedInEquilibriumAboutThePlateMiddle()
+        {
+            position.Geometry.AnchorGroupLayoutNr = AnchorGroupLayout.Anchor_4;
+            IDesignLoad load = position.Loads.ActiveLoad;
+            load.Nd[Pointload.kN] = -20;
+            load.Mx[PointMoment.kNm] = 10;
+            load.My[PointMoment.kNm] = 5;
+
+            IResults results = Calculate();
+
+            // Forces in kN, points in mm about the plate middle with y upwards, moments in kNmm.
+            Assert.Equal(-20, results.RSNedList.Sum() + results.RSNedCon, 2);
+            Assert.Equal(results.RSNedList.Sum(), results.RSNedGroup, 6);
+            Assert.InRange(results.RSNedGroup * results.RSRTFPt.Y + results.RSNedCon * results.RSRCFPt.Y, 9990, 10010);
+            Assert.InRange(-(results.RSNedGroup * results.RSRTFPt.X + results.RSNedCon * results.RSRCFPt.X), 4990, 5010);
+            // Mx and My lift the anchor at the upper left, (0, 0) on the plan whose y points down.
+            Assert.Equal(results.RSNedList.Max(), results.RSNedList[0]);
+        }
+
+        [Fact]
+        public void BlowOutNearAnEdgeCountsTheSpacingAlongThatEdge()
+        {
+            position.Common.DesignCode = EDesignCode.EN_1992_4;
+            // Two anchors 150 apart along edge C3, 40 from it (less than hef/2).
+            position.Geometry.AnchorGroupLayoutNr = AnchorGroupLayout.Anchor_4;
+            position.Geometry.Edges = 1;
+            position.Geometry.C3[Linear.mm] = 40;
+
+            IResults results = Calculate();
+
+            // ψg,Nb = √n + (1 − √n)·s/(4·c1) with n = 2, s = 150, c1 = 40.
+            Assert.True(results.VBOF.Relevant);
+            Assert.Equal(Math.Sqrt(2) + (1 - Math.Sqrt(2)) * 150 / 160, results.VBOF.Psi_gnb[2], 6);
+        }
+
+        [Fact]
+        public void PullOutTakesTheFactorOfTheConcreteClassUpToC50_60()
+        {
+            position.Basement.Concrete = "C30/37";
+            Assert.Equal(37 / 25.0, Calculate().VPOF.Psi_c, 6);
+
+            // Stronger classes count as C50/60.
+            position.Basement.Concrete = "C55/67";
+            Assert.Equal(60 / 25.0, Calculate().VPOF.Psi_c, 6);
+        }
+
+        [Fact]
+        public void EveryAnchorTheModelOffersFindsItsResistances()
+        {
+            IGarsarixAnchor anchor = position.GarsarixAnchor;
+            var types = Enum.GetValues(typeof(EAnchorType)).Cast<EAnchorType>().Where(t => t != EAnchorType.None && t != EAnchorType.Max).ToList();
+            foreach (EDesignCode code in new[] { EDesignCode.EN_1992_4, EDesignCode.CENTS })
+            {
+                position.Common.DesignCode = code;
+                foreach (EAnchorType type in types)
+                {
+                    anchor.AnchorType = type;
+                    foreach (string thread in new[] { "M10", "M12", "M16", "M20", "M24", "M30", "M36", "M42" })
+                    {
+                        anchor.Thread = thread;
+                        IResults results = Calculate();
+                        Assert.True(results.VSTF.NRks > 0 && results.VSSF.VRks > 0, code + " " + type + " " + thread);
+                        Assert.True(code == EDesignCode.EN_1992_4 || results.VPOF.NRkp > 0, code + " " + type + " " + thread);
+                    }
+                }
+            }
+        }
+
+        [Fact]
+        public void ShowResultsReplaysAFinishedCalculationUntilTheModelChanges()
+        {
+            Calculate();
+
+            service.ShowResults();
+            Assert.True(listener.Calculated.WaitOne(0));
+
+            // A remark changes no result; any other change clears them.
+            position.Common.Remark = "checked";
+            Assert.True(service.IsSuccessful);
+            position.Geometry.C1[Linear.mm] = 500;
+            int cleared = listener.Cleared;
+            service.ShowResults();
+            Assert.False(listener.Calculated.WaitOne(0));
+            Assert.Equal(cleared + 1, listener.Cleared);
+            Assert.False(service.IsSuccessful);
+        }
     }
 }
