@@ -219,6 +219,7 @@ namespace GARSARIX.Calculation
                         ftype = "HAB";
                         mtype = "HAB";
                         shearfailure = "HAB";
+                        shearType = "HAB";
                         break;
                     case EAnchorType.TWS_GV:
                         ftype = "TWS";

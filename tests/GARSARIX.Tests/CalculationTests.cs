@@ -306,6 +306,18 @@ namespace GARSARIX.Tests
                         Assert.True(results.VSTF.NRks > 0 && results.VSSF.VRks > 0, code + " " + type + " " + thread);
                         Assert.True(code == EDesignCode.EN_1992_4 || results.VPOF.NRkp > 0, code + " " + type + " " + thread);
                     }
+                    // The fire case, for every duration.
+                    position.Loads.Pointloads[1].IsActiv = true;
+                    position.Loads.Pointloads[0].IsActiv = false;
+                    foreach (FireDuration duration in Enum.GetValues(typeof(FireDuration)))
+                    {
+                        position.Loads.Pointloads[1].Fireload.Duration = duration;
+                        position.Loads.Pointloads[1].Nd[Pointload.kN] = 1;
+                        IResults results = Calculate();
+                        Assert.True(results.VSTF.NRks > 0 && results.VSSF.VRks > 0, code + " " + type + " " + duration);
+                    }
+                    position.Loads.Pointloads[0].IsActiv = true;
+                    position.Loads.Pointloads[1].IsActiv = false;
                 }
             }
         }
