@@ -90,8 +90,8 @@ Public Class AccessFileSystem
             End If
 
             _FileName = System.Environment.GetFolderPath(System.Environment.SpecialFolder.CommonApplicationData).Trim
-            If _FileName(_FileName.Length - 1) <> "\" Then _FileName = _FileName & "\"
-            _FileName = _FileName & String.Format("{0}\", "Dalnono")
+            If _FileName(_FileName.Length - 1) <> Path.DirectorySeparatorChar Then _FileName = _FileName & Path.DirectorySeparatorChar
+            _FileName = _FileName & String.Format("{0}{1}", "Dalnono", Path.DirectorySeparatorChar)
             _PathProgramDataDalnono = _FileName
             If Not Directory.Exists(_FileName) Then Directory.CreateDirectory(_FileName)
             ' Example: entry assembly C:\Apps\RegTool.exe gives C:\ProgramData\ plus the fixed

@@ -67,9 +67,9 @@ Public Class HandleDSGVO
         _FileName = Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData).Trim
 
         ' Guarantees exactly one backslash before the subfolder name is appended.
-        If _FileName.Chars(_FileName.Length - 1) <> "\" Then _FileName &= "\"
+        If _FileName.Chars(_FileName.Length - 1) <> Path.DirectorySeparatorChar Then _FileName &= Path.DirectorySeparatorChar
 
-        _FileName = _FileName & String.Format("{0}\", "Dalnono")
+        _FileName = _FileName & String.Format("{0}{1}", "Dalnono", Path.DirectorySeparatorChar)
 
         ' Runs on every path lookup, so later file creation does not fail on a missing folder.
         If Not Directory.Exists(_FileName) Then

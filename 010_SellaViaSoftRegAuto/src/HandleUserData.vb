@@ -112,9 +112,9 @@ Public Class HandleUserData
 
         _FileName = Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData).Trim
 
-        If _FileName.Chars(_FileName.Length - 1) <> "\" Then _FileName &= "\"
+        If _FileName.Chars(_FileName.Length - 1) <> Path.DirectorySeparatorChar Then _FileName &= Path.DirectorySeparatorChar
 
-        _FileName = _FileName & String.Format("{0}\", "Dalnono")
+        _FileName = _FileName & String.Format("{0}{1}", "Dalnono", Path.DirectorySeparatorChar)
 
         If Not Directory.Exists(_FileName) Then
             Directory.CreateDirectory(_FileName)

@@ -27,8 +27,8 @@ Public Class InitAutoSoftReg
 
             Try
                 With UserData
-                    .GUID = Generate_GUID(_log)
-                    .Os = OperatingSystem().ToString
+                    .GUID = CommonData.Generate_GUID(_log)
+                    .Os = CommonData.OperatingSystem().ToString
                     .RequestCode = _SoftReg.Requestkey.ToString
                     ' DateCreated is formatted with the thread culture at this moment; for new
                     ' users NewUserDataFile changes the culture only afterwards.
@@ -179,10 +179,10 @@ Public Class InitAutoSoftReg
         ' Visual styles only take effect for windows created after this call, so it must precede
         ' every MessageBox and form shown from this constructor.
         Application.EnableVisualStyles()
-        RegCode = _SoftReg.ProgramID
-        RegGeneralKey = _SoftReg.GeneralKey
-        IsLocal = _IsLocal
-        IsTest = _IsTest
+        CommonData.RegCode = _SoftReg.ProgramID
+        CommonData.RegGeneralKey = _SoftReg.GeneralKey
+        CommonData.IsLocal = _IsLocal
+        CommonData.IsTest = _IsTest
         _ListOfSatelliteAssemlies = _Countrylist
         SoftReg = _SoftReg
 
@@ -205,7 +205,7 @@ Public Class InitAutoSoftReg
         End If
         _log.WriteLogEntry(String.Format("UserRole is: {0}", vUserRole_))
 
-        _log.WriteLogEntry(String.Format("Begin registration procedure for {0} with the Programm-ID {1}", _ProgramName, RegCode))
+        _log.WriteLogEntry(String.Format("Begin registration procedure for {0} with the Programm-ID {1}", _ProgramName, CommonData.RegCode))
         _log.WriteLogEntry("Process file UserReg.dat")
         '-------------------------------------------------------------------------------------------------------------------------------------------
         'If the file does not exist a new file will be created. To force this procedure only delete File UserReg.dat
@@ -226,7 +226,7 @@ Public Class InitAutoSoftReg
                 Get_AgentVersion(UserData)
 
                 With UserData
-                    .Os = OperatingSystem().ToString
+                    .Os = CommonData.OperatingSystem().ToString
                     .RequestCode = _SoftReg.Requestkey
                     ' In a custom format "/" and ":" become the current culture's separators, and
                     ' "z" is the local offset in hours without a leading zero, e.g. "+1".
@@ -239,9 +239,9 @@ Public Class InitAutoSoftReg
                     If ValidatingRegEx.TestGUID(.GUID) = False Then CreateNewUserID(True)
                 End With
 
-                _log.WriteLogEntry(OperatingSystem().ToString)
+                _log.WriteLogEntry(CommonData.OperatingSystem().ToString)
                 _log.WriteLogEntry("Updating data object")
-                _log.WriteLogEntry(String.Format("Operating system version {0}", OperatingSystem()))
+                _log.WriteLogEntry(String.Format("Operating system version {0}", CommonData.OperatingSystem()))
 
                 ' Get_AgentVersion saved before Os, RequestCode and DateLastModified were set, so
                 ' this second save is needed to persist them.
@@ -255,9 +255,9 @@ Public Class InitAutoSoftReg
                 AssignDefaultDataToUserData(_SoftReg)
                 HandleUserData.XMLSerialize(UserData, _FileName_UserRegData, _log)
                 Get_AgentVersion(UserData)
-                _log.WriteLogEntry(OperatingSystem().ToString)
+                _log.WriteLogEntry(CommonData.OperatingSystem().ToString)
 
-                UserData.Os = OperatingSystem().ToString
+                UserData.Os = CommonData.OperatingSystem().ToString
                 _log.WriteLogEntry("UserDat file was created.")
 
             End If
@@ -269,7 +269,7 @@ Public Class InitAutoSoftReg
     End Sub
 
     Private Sub CreateNewUserID(reason As Boolean)
-        UserData.GUID = Generate_GUID(_log)
+        UserData.GUID = CommonData.Generate_GUID(_log)
         HandleUserData.XMLSerialize(UserData, _FileName_UserRegData, _log)
         Select Case reason
             Case False

@@ -132,7 +132,7 @@ Public Class Logging
     Return Thread.CurrentThread.ManagedThreadId.ToString()
   End Function
 
-  Public Sub WriteLogEntry(_Message As String, Art As LogEntryType, Optional ExceptionText As String = "")
+  Public Sub WriteLogEntry(_Message As String, Optional Art As LogEntryType = LogEntryType.Info_, Optional ExceptionText As String = "")
     Dim Prefix As String = String.Empty
 
     Select Case Art

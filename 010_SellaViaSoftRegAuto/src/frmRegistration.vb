@@ -1368,7 +1368,7 @@ Public Class frmRegistration
 
         ' Only when this call accepts the code is Answerkey replaced and saved. A save failure is
         ' logged, and IsOk still becomes True.
-        If _Verify.i(AuthorisationCode) Then
+        If _Verify.Verify(AuthorisationCode) Then
             _SoftReg.Answerkey = AuthorisationCode
             Try
                 _log.WriteLogEntry($" VerifyActivationEntry _SoftReg.Save() {_ProgramRegFileName}", LogEntryType.Info_, "")

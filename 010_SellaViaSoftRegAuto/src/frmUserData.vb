@@ -43,14 +43,14 @@ Public Class frmUserData
     ''' therefore initialised first.
     ''' </summary>
     Private _list As List(Of SoftRegAuto.ControlTagInfo) = _GlobalEnvironment.ListTagsUserData
-    Private _iso As List(Of SoftReg.ISO3166) = New List(Of SoftReg.ISO3166)
+    Private _iso As List(Of SoftRegAuto.ISO3166) = New List(Of SoftRegAuto.ISO3166)
     ''' <summary>
     ''' Index into _iso, kept in step with the combo selection.
     ''' </summary>
     Private _CountryIndex As Integer
 
-    Private _UserData As SoftReg.UserData
-    Private _UserDataEx As SoftReg.UserDataEx
+    Private _UserData As SoftRegAuto.UserData
+    Private _UserDataEx As SoftRegAuto.UserDataEx
 
     Private _DialogIsInitalized As Boolean
 
@@ -68,7 +68,7 @@ Public Class frmUserData
 
 
 #Region "Construktor"
-    Public Sub New(ByVal UserData_ As SoftReg.UserData, ByVal UserDataEx_ As SoftReg.UserDataEx, ByVal ExistingSatelliteAssembyDirektories As List(Of String))
+    Public Sub New(ByVal UserData_ As SoftRegAuto.UserData, ByVal UserDataEx_ As SoftRegAuto.UserDataEx, ByVal ExistingSatelliteAssembyDirektories As List(Of String))
 
         ' This call is required by the designer.
         InitializeComponent()
@@ -264,7 +264,7 @@ Public Class frmUserData
     ''' Predicate for FindIndex. When no code matches, FindIndex returns -1 and the combo ends up
     ''' with no selection.
     ''' </summary>
-    Private Function FindIndexByGivenCountry(ByVal Country As SoftReg.ISO3166) As Boolean
+    Private Function FindIndexByGivenCountry(ByVal Country As SoftRegAuto.ISO3166) As Boolean
         If Country.TwoLetterCode = _UserData.Country Then
             Return True
         Else
@@ -283,11 +283,11 @@ Public Class frmUserData
         End Get
     End Property
 
-    Public Property UserData() As SoftReg.UserData
+    Public Property UserData() As SoftRegAuto.UserData
         Get
             Return _UserData
         End Get
-        Set(ByVal value As SoftReg.UserData)
+        Set(ByVal value As SoftRegAuto.UserData)
             _UserData = value
 
         End Set
