@@ -298,16 +298,15 @@ Public Class EmailHandling
 
             End Try
 
-        Else
-            ' In this branch OfflineRequest is always True, so the body is always built in offline
-            ' format.
+        End If
+        ' A failed mail start (no mail program) also ends here, so the request is then built in
+        ' offline format and offered for saving.
             If _Error = True Or
                 OfflineRequest = True Then
                 MailBody = String.Empty
                 MailBody = BuildMailBody(_UserData, UserDataEx_, _SoftReg, FlagEmailOnlineStatus, True)
                 TrySaveRegistrationRequestToFile(MailBody)
             End If
-        End If
 
     End Sub
 

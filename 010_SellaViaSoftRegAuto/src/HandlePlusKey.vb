@@ -36,6 +36,7 @@ Public Class HandlePlusKey
                 _DataOk = True
             End If
 
+            If Me.UserData.PlusKeyID Is Nothing Then Me.UserData.PlusKeyID = New List(Of String)
             _IDList = Me.UserData.PlusKeyID
 
             _FileName_UserRegData = FileName_UserRegData_

@@ -97,7 +97,7 @@ Public Class Verify
         Select Case tmpReg.VerifyRegKey(_RequestKey, _AnswerKey)
             Case SellaVia.SoftReg.SoftwareRegistration.RegKeyVerifikation.FehlerCheckSum
                 MessageBox.Show(
-                    String.Format("{0}{2}{1}",
+                    String.Format("{0}{1}{2}",
                                   My.Resources.Msg_SoftReg_Check_CheckDigit_0,
                                   Environment.NewLine,
                                   My.Resources.Msg_SoftReg_Check_CheckDigit_1),

@@ -621,7 +621,7 @@ Public Class frmRegistration
         ' define the internal datarecord for future webrequest
         If _AutoReg Is Nothing Then
             ' Created once and reused. RequestWebservice refreshes its request code on every call.
-            _AutoReg = New InitAutoSoftReg(_SoftReg, _GlobalEnvironment.ProgramName, _ListOfSatelliteAssemlies, _UseTestServer, False)
+            _AutoReg = New InitAutoSoftReg(_SoftReg, _GlobalEnvironment.ProgramName, _ListOfSatelliteAssemlies, _UseTestServer, CommonData.IsLocal)
         End If
     End Sub
 

@@ -1,0 +1,160 @@
+Imports System.IO
+Imports System.Net.Sockets
+Imports System.Reflection
+Imports System.Resources
+Imports System.Runtime.ExceptionServices
+Imports System.Threading
+Imports System.Windows.Forms
+Imports SellaVia.SoftReg
+Imports Xunit
+
+' The tests share this machine's registration files and the library's singletons, and open forms.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+''' <summary>
+''' Test helpers: the licence engine stand-in, the registration files in this machine's common
+''' application data folder, the library's texts and a thread for forms.
+''' </summary>
+Friend Module TestMachine
+
+    Public ReadOnly Engine As IHDSoftReg = SRFactory.SoftReg("E2A", "test")
+
+    ''' <summary>The registration files as a user left them who gave an e-mail address and, when
+    ''' asked, the registration consent; the library's shared state is reset.</summary>
+    Public Function PrepareUser(Optional Email As String = "user@example.com", Optional Consent As Boolean = True,
+                                Optional UseWebservice As Boolean = False) As UserData
+        Dim data As New UserData With {.GUID = CommonData.Generate_GUID(Logging.GetInstance()), .Email = Email,
+            .RequestCode = Engine.Requestkey, .Country = "DE", .UseWebservice = UseWebservice}
+        HandleUserData.XMLSerialize(data, HandleUserData.GetFileName_UserReg_Dat())
+        HandleUserData.XMLSerialize(New UserDataEx, HandleUserData.GetFileName_UserRegDatEx())
+        HandleDSGVO.GetInstance().DataDSGVO = New DSGVO_Data With {.IsConsentRegistration = Consent, .IsDSGVOFormClosedViaAcceptedButton = True}
+        HandleDSGVO.GetInstance().Write_DSGVO_Data()
+        Dim environment = GlobalEnvironment.GetInstance()
+        For Each field In GetType(GlobalEnvironment).GetFields(BindingFlags.Instance Or BindingFlags.NonPublic)
+            If GetType([Delegate]).IsAssignableFrom(field.FieldType) Then field.SetValue(environment, Nothing)
+        Next
+        environment.IsRequestingWebservice = False
+        environment.LanguageChangedByUserDataDialog = False
+        Thread.CurrentThread.CurrentUICulture = New Globalization.CultureInfo("en-GB")
+        Return data
+    End Function
+
+    ''' <summary>A text of the library's My.Resources.</summary>
+    Public Function Text(Name As String) As String
+        Return New ResourceManager("SellaVia.SoftRegAuto.Resources", GetType(UserData).Assembly).GetString(Name)
+    End Function
+
+    ''' <summary>Runs a test on its own STA thread, as forms need, and passes its failure on.</summary>
+    Public Sub OnUiThread(Test As Action)
+        Dim failure As Exception = Nothing
+        Dim worker As New Thread(Sub()
+                                     Try
+                                         Test()
+                                     Catch ex As Exception
+                                         failure = ex
+                                     End Try
+                                 End Sub)
+        worker.SetApartmentState(ApartmentState.STA)
+        worker.Start()
+        If Not worker.Join(TimeSpan.FromMinutes(2)) Then Throw New TimeoutException("UI test did not end")
+        If failure IsNot Nothing Then ExceptionDispatchInfo.Capture(failure).Throw()
+    End Sub
+
+    ''' <summary>Finds a control of a form by its name.</summary>
+    Public Function Find(Of T As Control)(Parent As Control, Name As String) As T
+        Return CType(Parent.Controls.Find(Name, True).Single(), T)
+    End Function
+
+End Module
+
+''' <summary>
+''' Answers the dialogs that the library opens on the UI thread while a test runs there: it records
+''' the text of each message box and closes it, hands the forms it is told of to their handler once,
+''' and closes any other form that is not left to the test.
+''' </summary>
+Friend Class DialogDriver
+    Implements IDisposable
+
+    Private ReadOnly _timer As New System.Windows.Forms.Timer With {.Interval = 100}
+    Private ReadOnly _handlers As New Dictionary(Of Type, Action(Of Form))
+    Private ReadOnly _handled As New HashSet(Of Form)
+    Private ReadOnly _left As New HashSet(Of Form)
+    Public ReadOnly Messages As New List(Of String)
+    Public ReadOnly Opened As New List(Of Type)
+
+    Public Sub New()
+        AddHandler _timer.Tick, AddressOf Answer
+        _timer.Start()
+    End Sub
+
+    Public Sub Leave(Form As Form)
+        _left.Add(Form)
+    End Sub
+
+    Public Sub Handle(Of T As Form)(Handler As Action(Of T))
+        _handlers(GetType(T)) = Sub(f) Handler(CType(f, T))
+    End Sub
+
+    Private Sub Answer(sender As Object, e As EventArgs)
+        For Each form In Application.OpenForms.Cast(Of Form)().ToList()
+            If _left.Contains(form) OrElse Not form.TopLevel OrElse Not form.Visible OrElse Not _handled.Add(form) Then Continue For
+            Opened.Add(form.GetType())
+            Dim messageText = form.GetType().GetField("msgbox_text", BindingFlags.Instance Or BindingFlags.NonPublic)
+            If messageText IsNot Nothing Then Messages.Add(CStr(messageText.GetValue(form)))
+            If _handlers.ContainsKey(form.GetType()) Then
+                _handlers(form.GetType())(form)
+            Else
+                form.Close()
+            End If
+        Next
+    End Sub
+
+    ''' <summary>Runs the message loop until the condition holds or the time is up.</summary>
+    Public Function WaitUntil(Condition As Func(Of Boolean), Optional Seconds As Integer = 20) As Boolean
+        Dim watch = Stopwatch.StartNew()
+        While Not Condition() AndAlso watch.Elapsed.TotalSeconds < Seconds
+            Application.DoEvents()
+            Thread.Sleep(20)
+        End While
+        Return Condition()
+    End Function
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        _timer.Dispose()
+    End Sub
+
+End Class
+
+''' <summary>
+''' Starts the registration web service stand-in with its script for the tests that need it and
+''' ends it afterwards.
+''' </summary>
+Public Class WebServiceFixture
+    Implements IDisposable
+
+    Private ReadOnly _server As Process
+
+    Public Sub New()
+        Dim root = New DirectoryInfo(AppDomain.CurrentDomain.BaseDirectory)
+        While Not File.Exists(Path.Combine(root.FullName, "GARSARIX.slnx"))
+            root = root.Parent
+        End While
+        _server = Process.Start(New ProcessStartInfo("bash", $"""{Path.Combine(root.FullName, "stubs", "SoftRegWebService", "serve")}"" ""{Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "SoftRegWebService.exe")}""") With {.UseShellExecute = False})
+        Dim watch = Stopwatch.StartNew()
+        Do
+            Try
+                Using client As New TcpClient("127.0.0.1", 8888)
+                    Exit Do
+                End Using
+            Catch ex As SocketException
+                If watch.Elapsed.TotalSeconds > 30 Then Throw New TimeoutException("the web service stand-in did not start")
+                Thread.Sleep(200)
+            End Try
+        Loop
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        If Not _server.HasExited Then _server.Kill()
+    End Sub
+
+End Class
