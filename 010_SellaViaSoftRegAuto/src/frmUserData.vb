@@ -442,7 +442,7 @@ Public Class frmUserData
     Private Sub btnApply_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnApply.Click
         Me.ValidateChildren()
 
-        If ErrorProviderEmail.GetError(txtval_Email) <> String.Empty Then
+        If ErrorProviderEmail.GetError(PanelEmail) <> String.Empty Then
             Return
         Else
             _EmailProvided = True

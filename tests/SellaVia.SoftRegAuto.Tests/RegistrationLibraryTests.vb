@@ -7,8 +7,8 @@ Imports Xunit
 ''' The jobs of the registration library that run without its main dialog, and the rules they rest
 ''' on.
 ''' </summary>
+<Collection("web service")>
 Public Class RegistrationLibraryTests
-    Implements IClassFixture(Of WebServiceFixture)
 
     Private Shared ReadOnly Countries As New List(Of String)
 

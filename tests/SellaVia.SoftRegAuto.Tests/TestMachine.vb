@@ -44,19 +44,36 @@ Friend Module TestMachine
         Return New ResourceManager("SellaVia.SoftRegAuto.Resources", GetType(UserData).Assembly).GetString(Name)
     End Function
 
-    ''' <summary>Runs a test on its own STA thread, as forms need, and passes its failure on.</summary>
+    Private ReadOnly UiWork As New Concurrent.BlockingCollection(Of Action)
+    Private UiThread As Thread
+
+    ''' <summary>Runs a test on the one STA thread of the forms, as on the program's message loop
+    ''' thread (Mono's forms synchronisation context belongs to the first thread that uses it), and
+    ''' passes its failure on.</summary>
     Public Sub OnUiThread(Test As Action)
+        If UiThread Is Nothing Then
+            UiThread = New Thread(Sub()
+                                      SynchronizationContext.SetSynchronizationContext(New WindowsFormsSynchronizationContext())
+                                      For Each work In UiWork.GetConsumingEnumerable()
+                                          work()
+                                      Next
+                                  End Sub) With {.IsBackground = True}
+            UiThread.SetApartmentState(ApartmentState.STA)
+            UiThread.Start()
+        End If
         Dim failure As Exception = Nothing
-        Dim worker As New Thread(Sub()
-                                     Try
-                                         Test()
-                                     Catch ex As Exception
-                                         failure = ex
-                                     End Try
-                                 End Sub)
-        worker.SetApartmentState(ApartmentState.STA)
-        worker.Start()
-        If Not worker.Join(TimeSpan.FromMinutes(2)) Then Throw New TimeoutException("UI test did not end")
+        Using done As New ManualResetEventSlim()
+            UiWork.Add(Sub()
+                           Try
+                               Test()
+                           Catch ex As Exception
+                               failure = ex
+                           Finally
+                               done.Set()
+                           End Try
+                       End Sub)
+            If Not done.Wait(TimeSpan.FromMinutes(1)) Then Throw New TimeoutException("UI test did not end")
+        End Using
         If failure IsNot Nothing Then ExceptionDispatchInfo.Capture(failure).Throw()
     End Sub
 
@@ -69,15 +86,16 @@ End Module
 
 ''' <summary>
 ''' Answers the dialogs that the library opens on the UI thread while a test runs there: it records
-''' the text of each message box and closes it, hands the forms it is told of to their handler once,
-''' and closes any other form that is not left to the test.
+''' the text of each message box and closes it, hands the forms it is told of to their handler, and
+''' closes any other form that is not left to the test.
 ''' </summary>
 Friend Class DialogDriver
     Implements IDisposable
 
     Private ReadOnly _timer As New System.Windows.Forms.Timer With {.Interval = 100}
     Private ReadOnly _handlers As New Dictionary(Of Type, Action(Of Form))
-    Private ReadOnly _handled As New HashSet(Of Form)
+    Private ReadOnly _seen As New HashSet(Of Form)
+    Private ReadOnly _answering As New HashSet(Of Form)
     Private ReadOnly _left As New HashSet(Of Form)
     Public ReadOnly Messages As New List(Of String)
     Public ReadOnly Opened As New List(Of Type)
@@ -97,15 +115,23 @@ Friend Class DialogDriver
 
     Private Sub Answer(sender As Object, e As EventArgs)
         For Each form In Application.OpenForms.Cast(Of Form)().ToList()
-            If _left.Contains(form) OrElse Not form.TopLevel OrElse Not form.Visible OrElse Not _handled.Add(form) Then Continue For
-            Opened.Add(form.GetType())
-            Dim messageText = form.GetType().GetField("msgbox_text", BindingFlags.Instance Or BindingFlags.NonPublic)
-            If messageText IsNot Nothing Then Messages.Add(CStr(messageText.GetValue(form)))
-            If _handlers.ContainsKey(form.GetType()) Then
-                _handlers(form.GetType())(form)
-            Else
-                form.Close()
+            If _left.Contains(form) OrElse Not form.TopLevel OrElse Not form.Visible OrElse _answering.Contains(form) Then Continue For
+            If _seen.Add(form) Then
+                Opened.Add(form.GetType())
+                Dim messageText = form.GetType().GetField("msgbox_text", BindingFlags.Instance Or BindingFlags.NonPublic)
+                If messageText IsNot Nothing Then Messages.Add(CStr(messageText.GetValue(form)))
             End If
+            ' Answered again on each tick while it stays open, since a close can come too early.
+            _answering.Add(form)
+            Try
+                If _handlers.ContainsKey(form.GetType()) Then
+                    _handlers(form.GetType())(form)
+                Else
+                    form.Close()
+                End If
+            Finally
+                _answering.Remove(form)
+            End Try
         Next
     End Sub
 
@@ -129,6 +155,11 @@ End Class
 ''' Starts the registration web service stand-in with its script for the tests that need it and
 ''' ends it afterwards.
 ''' </summary>
+<CollectionDefinition("web service")>
+Public Class WebServiceCollection
+    Implements ICollectionFixture(Of WebServiceFixture)
+End Class
+
 Public Class WebServiceFixture
     Implements IDisposable
 
