@@ -22,12 +22,13 @@ Public Class frmDataTextRequest
         StartPosition = FormStartPosition.CenterScreen
         txtRequest.Text = RequestText.Replace(vbCrLf, vbLf).Replace(vbLf, vbCrLf)
         txtFilePath.Text = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments), "RegistrationRequest.txt")
-        Dim bottom As New Panel With {.Dock = DockStyle.Bottom, .Height = 40}
+        Dim bottom As New Panel With {.Width = ClientSize.Width, .Height = 40, .Dock = DockStyle.Bottom}
         bottom.Controls.AddRange({txtFilePath, btnSave, btnCancel})
         Controls.Add(txtRequest)
         Controls.Add(bottom)
         AcceptButton = btnSave
         CancelButton = btnCancel
+        ActiveControl = btnSave
         AddHandler btnSave.Click, AddressOf btnSave_Click
     End Sub
 
