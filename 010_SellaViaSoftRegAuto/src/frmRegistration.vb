@@ -621,7 +621,7 @@ Public Class frmRegistration
         ' define the internal datarecord for future webrequest
         If _AutoReg Is Nothing Then
             ' Created once and reused. RequestWebservice refreshes its request code on every call.
-            _AutoReg = New InitAutoSoftReg(_SoftReg, _GlobalEnvironment.ProgramName, _ListOfSatelliteAssemlies, _UseTestServer, False)
+            _AutoReg = New InitAutoSoftReg(_SoftReg, _GlobalEnvironment.ProgramName, _ListOfSatelliteAssemlies, _UseTestServer, CommonData.IsLocal)
         End If
     End Sub
 
@@ -1368,7 +1368,7 @@ Public Class frmRegistration
 
         ' Only when this call accepts the code is Answerkey replaced and saved. A save failure is
         ' logged, and IsOk still becomes True.
-        If _Verify.i(AuthorisationCode) Then
+        If _Verify.Verify(AuthorisationCode) Then
             _SoftReg.Answerkey = AuthorisationCode
             Try
                 _log.WriteLogEntry($" VerifyActivationEntry _SoftReg.Save() {_ProgramRegFileName}", LogEntryType.Info_, "")
