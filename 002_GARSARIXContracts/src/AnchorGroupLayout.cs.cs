@@ -23,7 +23,11 @@ namespace GARSARIX.Contracts
         Anchor_6_4,
         Anchor_6_4a,
         Anchor_8_3 = 80,
-        Anchor_8_5
+        Anchor_8_5,
+        /// <summary>
+        /// No group on a plate: the anchors stand without an anchor plate.
+        /// </summary>
+        None = -1
     }
 
 }

@@ -3,10 +3,8 @@ using System.ComponentModel;
 using System.Windows;
 using GARSARIX.Contracts;
 using SellaVia.Common;
-using Telerik.Windows.Controls.GridView;
 using IView = SellaVia.Common.IView;
 using GARSARIX.Windows.Commands;
-using Telerik.Windows.Controls;
 using SellaVia.Measurement;
 namespace GARSARIX.ViewModel
 {
@@ -60,7 +58,7 @@ namespace GARSARIX.ViewModel
             {
                 if (Position != null)
                     return Position.Geometry.AnchorGroupLayoutNr;
-                else return AnchorGroupLayout.HoleTable;
+                else return AnchorGroupLayout.None;
             }
         }
         /// <summary>

@@ -4,12 +4,10 @@ using System.ComponentModel;
 using System.Windows;
 using GARSARIX.Contracts;
 using SellaVia.Common;
-using Telerik.Windows.Controls.GridView;
 using IView = SellaVia.Common.IView;
 using SellaVia.Data;
 using SellaVia;
 using GARSARIX.Windows.Commands;
-using Telerik.Windows.Controls;
 using SellaVia.Measurement;
 using System.Windows.Media.Media3D;
 using System.Windows.Media;
@@ -37,7 +35,7 @@ namespace GARSARIX.ViewModel
         {
             if (ViewController != null)
                 ViewController.Attach(this);
-            IViewController designController = runtime.GetService<IViewController>();
+            GARSARIX.Contracts.IViewController designController = runtime.GetService<GARSARIX.Contracts.IViewController>();
             if (designController != null)
                 designController.Attach(this);
         }
@@ -93,7 +91,7 @@ namespace GARSARIX.ViewModel
             {
                 if (Position != null)
                     return Position.Geometry.AnchorGroupLayoutNr;
-                else return AnchorGroupLayout.HoleTable;
+                else return AnchorGroupLayout.None;
             }
         }
         /// <summary>
@@ -295,7 +293,7 @@ namespace GARSARIX.ViewModel
                             {
                                 // The default is the spacing plus 50 mm, or a flat 100 mm for
                                 // hole-table layouts. For example, R1 200 gives C1 250.
-                                c1 = (AnchorGroupLayoutNr != AnchorGroupLayout.HoleTable ? (R1 + 50) : 100);
+                                c1 = (AnchorGroupLayoutNr != AnchorGroupLayout.None ? (R1 + 50) : 100);
                                 Position.Geometry.C1[Linear.mm] = c1;
                             }
                         }  
@@ -311,7 +309,7 @@ namespace GARSARIX.ViewModel
                         {
                             if (C2 < 0)
                             {
-                                c2 = (AnchorGroupLayoutNr != AnchorGroupLayout.HoleTable ? (R2 + 50) : 100);
+                                c2 = (AnchorGroupLayoutNr != AnchorGroupLayout.None ? (R2 + 50) : 100);
                                 Position.Geometry.C2[Linear.mm] = c2;
                             }
                         }  
@@ -329,7 +327,7 @@ namespace GARSARIX.ViewModel
                             {
                                 // The C3 default uses R1 and the C4 default uses R2, the same
                                 // spacings as C1 and C2.
-                                c3 = (AnchorGroupLayoutNr != AnchorGroupLayout.HoleTable ? (R1 + 50) : 100);
+                                c3 = (AnchorGroupLayoutNr != AnchorGroupLayout.None ? (R1 + 50) : 100);
                                 Position.Geometry.C3[Linear.mm] = c3;
                             }
                         }  
@@ -345,7 +343,7 @@ namespace GARSARIX.ViewModel
                         {
                             if (C4 < 0)
                             {
-                                c4 = (AnchorGroupLayoutNr != AnchorGroupLayout.HoleTable ? (R2 + 50) : 100);
+                                c4 = (AnchorGroupLayoutNr != AnchorGroupLayout.None ? (R2 + 50) : 100);
                                 Position.Geometry.C4[Linear.mm] = c4;
                             }
                         }  

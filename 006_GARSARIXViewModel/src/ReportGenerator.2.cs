@@ -1,11 +1,9 @@
 using GARSARIX.Contracts;
 using GARSARIX.Services;
-using GARSARIX.ViewModel.UserSettings;
 using SellaVia;
 using SellaVia.Data;
 using SellaVia.Log;
 using SellaVia.Measurement;
-using SellaVia.WPF.Resources.Controls;
 using System;
 using System.Collections.Generic;
 using System.Drawing.Printing;
@@ -16,13 +14,10 @@ using System.Windows.Documents;
 using System.Windows.Media;
 using GARSARIX.ViewModel.Resources;
 using System.Windows.Threading;
-using GARSARIX.ViewModel.Contracts;
-using GARSARIX.ViewModel.Session;
 using System.Windows;
 using System.Globalization;
 using System.IO.Compression;
 using GARSARIX.ViewModel;
-using GARSARIX.Services.ExportCSV;
 using Brushes = System.Windows.Media.Brushes;
 using System.Windows.Media.TextFormatting;
 using System.Windows.Xps.Packaging;
@@ -34,7 +29,7 @@ namespace GARSARIX.ViewModel
 	/// Builds report text from the position under report (pos2report) into the shared markup
 	/// builder.
 	/// </summary>
-	public class ReportGenerator : ResultViewModelBase
+	public partial class ReportGenerator : ResultViewModelBase
 	{
 		#region Proof of splitting load RS
 		/// <summary>
@@ -52,7 +47,7 @@ namespace GARSARIX.ViewModel
 
 			// This is the ",fi" subscript tail appended to symbols in the fire-bending variants.
 			var mPPart = Subscript(",fi", "", false);
-			var isBend = pos2report.Loads.ActiveLoad.Type == ELoadType.Bending;
+			var isBend = pos2report.Loads.ActiveLoad.Type == ELoadType.FIRE;
 			// The edge flags are bits of Geometry.Edges. Bit 1 is the -x edge (C3, left), bit 2
 			// the -y edge (C1, right), bit 4 the +x edge (C4, top) and bit 8 the +y edge (C2,
 			// bottom). The same mapping is reused below for the splitting and blow-out checks, so
@@ -109,7 +104,7 @@ namespace GARSARIX.ViewModel
 					double fcr = 0.25;
 					// The fire reduction factor is 0.2 for a one-hour fire and 0.25 otherwise. It
 					// appears only in the formula text; the value cell prints VPOF.NRkp as stored.
-					if(pos2report.Loads.ActiveLoad.Fireload.Duration == FireDuration.One) fcr = 0.2; // 1-hour fire
+					if(pos2report.Loads.ActiveLoad.Fireload.Duration == FireDuration.R60) fcr = 0.2; // 1-hour fire
 
 					tblRow = new List<string>();
 					tblRow.Add($"N{Subscript("Rk,p,fi")}");
@@ -155,7 +150,7 @@ namespace GARSARIX.ViewModel
 				// factor text is empty.
 				string c1 = "0.8 * ";
 				if (isBend) {
-					if (pos2report.Loads.ActiveLoad.Fireload.Duration != FireDuration.One) c1 = "";
+					if (pos2report.Loads.ActiveLoad.Fireload.Duration != FireDuration.R60) c1 = "";
 			
 					tblRow = new List<string>();
 					tblRow.Add($"N°{Subscript("Rk,c") + mPPart}");
@@ -361,7 +356,7 @@ namespace GARSARIX.ViewModel
 
 						// The ring spacing minimum is 1.2*Df and applies only to non-standard
 						// layouts. For Df = 14 it is 16.8 mm.
-						if ((pos2report.Geometry.R1[Linear.mm] - pos2report.GarsarixAnchor.Df * 1.2 < -0.01 || pos2report.Geometry.R2[Linear.mm] - pos2report.GarsarixAnchor.Df * 1.2 < -0.01) && pos2report.Geometry.AnchorGroupLayoutNr != ELayoutNumber.Standard)
+						if ((pos2report.Geometry.R1[Linear.mm] - pos2report.GarsarixAnchor.Df * 1.2 < -0.01 || pos2report.Geometry.R2[Linear.mm] - pos2report.GarsarixAnchor.Df * 1.2 < -0.01) && pos2report.Geometry.AnchorGroupLayoutNr != AnchorGroupLayout.Anchor_0)
 						{
 							WriteFLine(string.Format(GeneralResource.RMinHint, pos2report.GarsarixAnchor.Df * 1.2));
 						}
@@ -384,7 +379,7 @@ namespace GARSARIX.ViewModel
 
 						//check splitting of concrete = anchor group 100% within reinforced area
 						var psi_re_Split = 1.15;
-						if (pos2report.Loads.ActiveLoad.Type == ELoadType.Seismic) psi_re_Split = 1.0;
+						if (pos2report.Loads.ActiveLoad.Type == ELoadType.SEISMIC) psi_re_Split = 1.0;
 
 						tblRow = new List<string>();
 						tblRow.Add($"A{Subscript("s")}");
@@ -580,15 +575,10 @@ namespace GARSARIX.ViewModel
 						}
 
 
-						// hmin is hnom + cnom, except for hexagon screws, injection anchors and
-						// bolts with washer, where it is 2*hef. Example: h = 200, hmin = 160 gives
-						// (1.25)^(2/3) = 1.16.
+						// hmin is hnom + cnom; it would be 2*hef for hexagon screws, injection anchors
+						// and bolts with washer, none of which is among the anchor types. Example:
+						// h = 200, hmin = 160 gives (1.25)^(2/3) = 1.16.
 						double h_min = pos2report.GarsarixAnchor.Hnom + pos2report.Basement.Cnom[Linear.mm];
-						if (pos2report.GarsarixAnchor.AnchorType == EAnchorType.HexagonScrew ||
-						    pos2report.GarsarixAnchor.AnchorType == EAnchorType.Injection || pos2report.GarsarixAnchor.AnchorType == EAnchorType.BoltWithWasher)
-						{
-							h_min = 2 * pos2report.GarsarixAnchor.Hef;
-						}
 						double h = pos2report.Basement.Thickness[Linear.mm];
 						tblRow = new List<string>();
 						tblRow.Add($"{SymbolCodes.psi}{Subscript("h,sp")}");
@@ -1144,7 +1134,7 @@ namespace GARSARIX.ViewModel
 						{ //Lasteinwirkungsdauer
 							var fcr = 0.25;
 							//zweite Faktor ist die Lasteinwirkungsdauer
-							if(pos2report.Loads.ActiveLoad.Fireload.Duration == FireDuration.One) fcr = 0.2; // 1-hour fire
+							if(pos2report.Loads.ActiveLoad.Fireload.Duration == FireDuration.R60) fcr = 0.2; // 1-hour fire
 
 							tblRow = new List<string>();
 							tblRow.Add($"V°{Subscript("Rk,c") + mPPart}");
@@ -1292,7 +1282,7 @@ namespace GARSARIX.ViewModel
 					// This is the same rule as the cone fire row: "0.8 *" is printed only for a
 					// one-hour fire.
 					var l1 = $"0.8 * ";
-					if (pos2report.Loads.ActiveLoad.Fireload.Duration != FireDuration.One) l1 = "";
+					if (pos2report.Loads.ActiveLoad.Fireload.Duration != FireDuration.R60) l1 = "";
 
 					tblRow = new List<string>();
 					tblRow.Add($"N°{Subscript("Rk,c") + mPPart}");

@@ -42,7 +42,7 @@ namespace GARSARIX.ViewModel
             // Fire-case suffix appended to partial safety factors and resistances in the fire-case
             // formulas.
             string index_mz = Subscript(",fi");
-            bool isFireCase = this.pos2report.Loads.ActiveLoad.Type == ELoadType.Fire;
+            bool isFireCase = this.pos2report.Loads.ActiveLoad.Type == ELoadType.FIRE;
 
             // Edges is a bit set, and each test masks out one EDistance flag. "Right" is paired
             // with X_Neg and "left" with X_Pos, and the edge tables and the c1..c4 distances below
@@ -163,7 +163,7 @@ namespace GARSARIX.ViewModel
                     string fac = "";
                     // A 60-minute fire duration adds a 0.8 factor to the printed formula. Other
                     // durations print the formula without a factor.
-                    if (this.pos2report.Loads.ActiveLoad.Fireload.Duration == FireDuration.F60)
+                    if (this.pos2report.Loads.ActiveLoad.Fireload.Duration == FireDuration.R60)
                         fac = "0.8 * ";
                     table.Add(new List<string>
                     {
@@ -438,7 +438,7 @@ namespace GARSARIX.ViewModel
                     // Fire reduction of pull-out: 0.25, or 0.2 for a 60-minute duration. The
                     // printed value is the stored NRkp, which already holds the result.
                     double fac = 0.25;
-                    if (this.pos2report.Loads.ActiveLoad.Fireload.Duration == FireDuration.F60)
+                    if (this.pos2report.Loads.ActiveLoad.Fireload.Duration == FireDuration.R60)
                         fac = 0.2;
                     table.Add(new List<string>
                     {
@@ -516,7 +516,7 @@ namespace GARSARIX.ViewModel
                             WriteFLine(Resources.GeneralResource.RSProofTitle72172b2);
                         WriteFLine(Resources.GeneralResource.RSRequiredAsSplitting);
                         // Hydrogen load types use a steel factor of 1.0, and all others use 1.15.
-                        if (this.pos2report.Loads.ActiveLoad.Type == ELoadType.Hydrogen)
+                        if (this.pos2report.Loads.ActiveLoad.Type == ELoadType.EXTRAORDINARY)
                             gamma_Msre = 1.0;
                         else
                             gamma_Msre = 1.15;
@@ -1449,7 +1449,7 @@ namespace GARSARIX.ViewModel
                         string.Format("= {0} kN",this.pos2report.Results.VCPF.NRkc.ToString("0.00",format))
                     });
                     string fac = "";
-                    if (this.pos2report.Loads.ActiveLoad.Fireload.Duration == FireDuration.F60)
+                    if (this.pos2report.Loads.ActiveLoad.Fireload.Duration == FireDuration.R60)
                         fac = "0.8 * ";
 
                     table.Add(new List<string>
@@ -1828,7 +1828,7 @@ namespace GARSARIX.ViewModel
                             // Fire reduction of 0.25, or 0.2 for 60 minutes. The ambient basic
                             // value is recovered as VRkc0 / fac.
                             double fac = 0.25;
-                            if (this.pos2report.Loads.ActiveLoad.Fireload.Duration == FireDuration.F60)
+                            if (this.pos2report.Loads.ActiveLoad.Fireload.Duration == FireDuration.R60)
                                 fac = 0.2;
                             table.Add(new List<string>
                             {

@@ -53,6 +53,7 @@ namespace GARSARIX.ViewModel
                 // showReport works from this path: the PDF name comes from it and the file is
                 // deleted through it.
                 ReportFileName = tempfile;
+                xpsReport = doc;
                 return doc;
             }
             catch (Exception)
@@ -92,6 +93,7 @@ namespace GARSARIX.ViewModel
                     PageCount = dp.PageCount;
                 });
                 ReportFileName = tempfile;
+                xpsReport = doc;
                 return doc;
             }
             catch (Exception)

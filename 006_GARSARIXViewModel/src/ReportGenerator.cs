@@ -1,9 +1,6 @@
-using GARSARIX.Base;
 using GARSARIX.ViewModel.Resources;
 
-using SellaVia.Contracts;
 using SellaVia.Measurement;
-using SellaVia.Windows;
 
 using System;
 using System.Collections.Generic;
@@ -15,11 +12,8 @@ using GARSARIX;
 using GARSARIX.Contracts;
 using System.Windows.Documents;
 using System.Windows;
-using SellaVia.WPF.Controls;
 using SellaVia.Globalization;
 using System.Windows.Media;
-using GARSARIX.Windows.Controls;
-using SellaVia.Controls;
 using SellaVia.WPF;
 
 
@@ -45,7 +39,7 @@ namespace GARSARIX.ViewModel
             // Any design code other than L_CENT_2020 counts as the new norm. Detailed proofs are
             // written only for L_CENT_2020 and EC2, so any other code gets the overview without
             // details.
-            var IsNewNormSelected = pos2report.Common.DesignCode != EDesignCode.L_CENT_2020;
+            var IsNewNormSelected = pos2report.Common.DesignCode != EDesignCode.CENTS;
             var ci = System.Globalization.CultureInfo.InvariantCulture;
 
             // Flow Document einschalten
@@ -70,61 +64,61 @@ namespace GARSARIX.ViewModel
             var ETAtxt = GeneralResource.ProductParam;
             switch (pos2report.GarsarixAnchor.AnchorType)
             {
-                case EAnchorType.TFixxA4GV:
+                case EAnchorType.TFIXX_GV:
                     productname += "T-FIXX GV";
                     ETAtxt += " (ETA 13/0222)";
                     break;
-                case EAnchorType.TFixxA4:
+                case EAnchorType.TFIXX_A4:
                     productname += "T-FIXX A4";
                     ETAtxt += " (ETA 13/0222)";
                     break;
-                case EAnchorType.Hilti1988GV:
+                case EAnchorType.BOLT_1988_GV:
                     productname += "1988 GV";
                     ETAtxt += " (ETA 13/0401)";
                     break;
-                case EAnchorType.Hilti1988FV:
+                case EAnchorType.BOLT_1988_FV:
                     productname += "1988 FV";
                     ETAtxt += " (ETA 13/0401)";
                     break;
-                case EAnchorType.Hilti1988A45:
+                case EAnchorType.BOLT_1988_A4_50:
                     productname += "1988 A4-50";
                     break;
-                case EAnchorType.Hilti1988A4:
+                case EAnchorType.BOLT_1988_A4_80:
                     productname += "1988 A4-80";
                     ETAtxt += " (ETA 13/0401)";
                     break;
-                case EAnchorType.Hilti1988A4Bolt:
+                case EAnchorType.BOLT_1988_A4_80_BOLT_A4:
                     productname += "1988 A4-80 Bolt A4";
                     ETAtxt += " (ETA 13/0401)";
                     break;
-                case EAnchorType.Hilti1985GV:
+                case EAnchorType.BOLT_1985_GV:
                     productname += "1985 GV";
                     ETAtxt += " (ETA 13/0401)";
                     break;
-                case EAnchorType.Hilti1980GV:
+                case EAnchorType.PLATE_1980_GV:
                     productname += "1980 GV";
                     ETAtxt += " (ETA 13/0401)";
                     break;
-                case EAnchorType.Hilti1980FV:
+                case EAnchorType.PLATE_1980_FV:
                     productname += "1980 FV";
                     ETAtxt += " (ETA 13/0401)";
                     break;
-                case EAnchorType.Hilti1980A4:
+                case EAnchorType.PLATE_1980_A4_80:
                     productname += "1980 A4-80";
                     ETAtxt += " (ETA 13/0401)";
                     break;
-                case EAnchorType.DalnonoHAB_H:
+                case EAnchorType.HAB_H:
                     productname = "DALNONO HAB H";
                     anchorname = "DALNONO Ankerbolzen";
                     break;
-                case EAnchorType.TWSGV:
+                case EAnchorType.TWS_GV:
                     productname += "TWS GV";
                     ETAtxt += " (ETA 13/0222)";
                     break;
                 // An undefined or unlisted anchor type returns an empty report. A new EAnchorType
                 // member therefore needs its own case here. The markup already started in sb is
                 // not returned, and ExitFlowDocument is not called.
-                case EAnchorType.Undefined:
+                case EAnchorType.None:
                 default:
                     return "";
             }
@@ -180,7 +174,7 @@ namespace GARSARIX.ViewModel
             var tmp = Subscript(",fi", "", false);
             // True only for fire loads. It adds the ",fi" index to the resistance and factor
             // symbols, adds the fire row, and hides the supplementary-reinforcement checks.
-            bool IsNewMoortalApproach = pos2report.Loads.ActiveLoad.Type == ELoadType.Fire;
+            bool IsNewMoortalApproach = pos2report.Loads.ActiveLoad.Type == ELoadType.FIRE;
             var rowlist1 = new List<string>() { GeneralResource.RSHef, "h" + Subscript("ef", "", false) };
             rowlist1.Add(pos2report.GarsarixAnchor.Hef.ToString("0.0", ci) + " [mm]");
             rowlist0 = rowlist1;
@@ -283,7 +277,7 @@ namespace GARSARIX.ViewModel
             // The concrete partial factor is printed as a literal, not read from the results: 1.00
             // for fire, 1.20 for extraordinary loads and 1.50 otherwise. Changing the factors used
             // in the calculation needs the same change here.
-            if (pos2report.Loads.ActiveLoad.Type == ELoadType.Fire)
+            if (pos2report.Loads.ActiveLoad.Type == ELoadType.FIRE)
             {
                 var rowlist7 = new List<string>
                 {
@@ -296,7 +290,7 @@ namespace GARSARIX.ViewModel
                 rowlist7.Add("1.00");
                 rowlist0 = rowlist7;
             }
-            else if (pos2report.Loads.ActiveLoad.Type == ELoadType.Extraordinary)
+            else if (pos2report.Loads.ActiveLoad.Type == ELoadType.EXTRAORDINARY)
             {
                 var rowlist7 = new List<string>
                 {
@@ -368,7 +362,7 @@ namespace GARSARIX.ViewModel
             var loadtypestr = MenuResource.StaticLoad;
             if (IsNewMoortalApproach)
                 loadtypestr = MenuResource.FireLoad;
-            else if (pos2report.Loads.ActiveLoad.Type == ELoadType.Extraordinary)
+            else if (pos2report.Loads.ActiveLoad.Type == ELoadType.EXTRAORDINARY)
                 loadtypestr = MenuResource.ExtraordinaryLoad;
 
             rowlist0 = new List<string> { MenuResource.LoadType, "", loadtypestr };
@@ -656,7 +650,7 @@ namespace GARSARIX.ViewModel
                 {
                     AddProofDetailsToReport_CENTS(results);
                 }
-                else if (pos2report.Common.DesignCode == EDesignCode.EC2)
+                else if (pos2report.Common.DesignCode == EDesignCode.EN_1992_4)
                 {
                     AddProofDetailsToReport_EC2(results);
                 }
@@ -729,7 +723,7 @@ namespace GARSARIX.ViewModel
                 tensionheaderstrings[0] = GeneralResource.RSPullOutFailure;
                 if (!results.VPOF.Relevant)
                 {
-                    if (pos2report.Common.DesignCode == EDesignCode.EC2)
+                    if (pos2report.Common.DesignCode == EDesignCode.EN_1992_4)
                         tensionpartlist.Add(new List<string>(tensionheaderstrings));
                     else
                     {
@@ -747,7 +741,7 @@ namespace GARSARIX.ViewModel
                         @"<Span Foreground=""Red"">"+results.VPOF.Beta.ToString("P", ci)+"</Span>"
                         :results.VPOF.Beta.ToString("P", ci))
                     };
-                    if (pos2report.Common.DesignCode == EDesignCode.EC2)
+                    if (pos2report.Common.DesignCode == EDesignCode.EN_1992_4)
                         tensionpartlist.Add(prlist);
                     else
                     {
@@ -844,7 +838,7 @@ namespace GARSARIX.ViewModel
                 }
             }
             #endregion
-            WriteTableBlock(4, "", tensionheaderrow, tensionpartlist, null, null, tablebcolor, tablefcolor);
+            WriteTableBlock(4, "", tensionheaderrow, tensionpartlist, null, null, tablebcolor, tablefcolor, true);
 
             var shearheaderrow = new List<string> {
                 GeneralResource.RSShearFailureMode,
@@ -921,7 +915,7 @@ namespace GARSARIX.ViewModel
                 tensionheaderstrings[0] = GeneralResource.RSConcreteEdgeFailure;
                 if (!results.VCEF.Relevant)
                 {
-                    if (pos2report.Common.DesignCode == EDesignCode.EC2)
+                    if (pos2report.Common.DesignCode == EDesignCode.EN_1992_4)
                         shearpartlist.Add(tensionheaderstrings);
                     else
                     {
@@ -943,28 +937,28 @@ namespace GARSARIX.ViewModel
                     var direction = "";
                     double maxBeta = 0;
 
-                    if (results.VCEF.Beta[0] > maxBeta && !(results.VRSSF.Edge == (ushort)Edge.Xpl))
+                    if (results.VCEF.Beta[0] > maxBeta && !(results.VRSSF.Edge == (ushort)EDistance.X_Pos))
                     {
                         iMaxBeta = 0;
                         maxBeta = results.VCEF.Beta[0];
                         direction = "+x";
                     }
 
-                    if (results.VCEF.Beta[1] > maxBeta && !(results.VRSSF.Edge == (ushort)Edge.Ymi))
+                    if (results.VCEF.Beta[1] > maxBeta && !(results.VRSSF.Edge == (ushort)EDistance.Y_Neg))
                     {
                         iMaxBeta = 1;
                         maxBeta = results.VCEF.Beta[1];
                         direction = "-y";
                     }
 
-                    if (results.VCEF.Beta[2] > maxBeta && !(results.VRSSF.Edge == (ushort)Edge.Xmi))
+                    if (results.VCEF.Beta[2] > maxBeta && !(results.VRSSF.Edge == (ushort)EDistance.X_Neg))
                     {
                         iMaxBeta = 2;
                         maxBeta = results.VCEF.Beta[2];
                         direction = "-x";
                     }
 
-                    if (results.VCEF.Beta[3] > maxBeta && !(results.VRSSF.Edge == (ushort)Edge.Ypl))
+                    if (results.VCEF.Beta[3] > maxBeta && !(results.VRSSF.Edge == (ushort)EDistance.Y_Pos))
                     {
                         iMaxBeta = 3;
                         maxBeta = results.VCEF.Beta[3];
@@ -983,7 +977,7 @@ namespace GARSARIX.ViewModel
                         (results.VCEF.Beta[iMaxBeta]>1?
                         @"<Span Foreground=""Red"">" +results.VCEF.Beta[iMaxBeta].ToString("P", ci)+"</Span>"
                         :results.VCEF.Beta[iMaxBeta].ToString("P", ci))            };
-                        if (pos2report.Common.DesignCode == EDesignCode.EC2)
+                        if (pos2report.Common.DesignCode == EDesignCode.EN_1992_4)
                             shearpartlist.Add(prlist1);
                         else
                         {
@@ -1013,7 +1007,7 @@ namespace GARSARIX.ViewModel
                     }
                     else
                     {
-                        if (pos2report.Common.DesignCode == EDesignCode.EC2)
+                        if (pos2report.Common.DesignCode == EDesignCode.EN_1992_4)
                             shearpartlist.Add(new List<string>(tensionheaderstrings));
                         else
                         {
@@ -1024,7 +1018,7 @@ namespace GARSARIX.ViewModel
                 }
             }
             #endregion
-            WriteTableBlock(4, "", shearheaderrow, shearpartlist, null, null, tablebcolor, tablefcolor);
+            WriteTableBlock(4, "", shearheaderrow, shearpartlist, null, null, tablebcolor, tablefcolor, true);
 
             // The supplementary shear reinforcement table appears only when that reinforcement is
             // selected, an edge is set and the load is not fire. Its header uses N symbols for
@@ -1072,7 +1066,7 @@ namespace GARSARIX.ViewModel
                     :results.VRSSF.Beta.ToString("P", ci)) };
                     shearpartlist1.Add(prlist);
                 }
-                WriteTableBlock(4, "", shearheaderrow1, shearpartlist1, null, null, tablebcolor, tablefcolor);
+                WriteTableBlock(4, "", shearheaderrow1, shearpartlist1, null, null, tablebcolor, tablefcolor, true);
 
             }
 
@@ -1189,7 +1183,7 @@ namespace GARSARIX.ViewModel
             #endregion
 
 
-            WriteTableBlock(4, "", c_headerrow, c_partlist, null, null, tablebcolor, tablefcolor);
+            WriteTableBlock(4, "", c_headerrow, c_partlist, null, null, tablebcolor, tablefcolor, true);
 
             WriteFLine(GeneralResource.RSNA);
             #endregion
@@ -1221,9 +1215,9 @@ namespace GARSARIX.ViewModel
                         ( pos2report.Geometry.Xmin- pos2report.GarsarixAnchor.Smin< -0.01) ||
                         ( pos2report.Geometry.Ymin- pos2report.GarsarixAnchor.Smin< -0.01) ||
                         ( pos2report.Geometry.R1[Linear.mm]< pos2report.GarsarixAnchor.Df*1.2 && 
-                            pos2report.Geometry.AnchorGroupLayoutNr!=AnchorGroupLayout.K00) ||
+                            pos2report.Geometry.AnchorGroupLayoutNr!=AnchorGroupLayout.Anchor_0) ||
                         ( pos2report.Geometry.R2[Linear.mm]<pos2report.GarsarixAnchor.Df*1.2 && 
-                            pos2report.Geometry.AnchorGroupLayoutNr!=AnchorGroupLayout.K00) ||
+                            pos2report.Geometry.AnchorGroupLayoutNr!=AnchorGroupLayout.Anchor_0) ||
                         ( pos2report.GarsarixAnchor.Hnom+pos2report.Basement.Cnom[Linear.mm]>pos2report.Basement.Thickness[Linear.mm])
                     )
                     {
@@ -1260,9 +1254,9 @@ namespace GARSARIX.ViewModel
                         ( pos2report.Geometry.Xmin- pos2report.GarsarixAnchor.Smin< -0.01) ||
                         ( pos2report.Geometry.Ymin- pos2report.GarsarixAnchor.Smin< -0.01) ||
                         ( pos2report.Geometry.R1[Linear.mm]< pos2report.GarsarixAnchor.Df*1.2 && 
-                            pos2report.Geometry.AnchorGroupLayoutNr!=AnchorGroupLayout.K00) ||
+                            pos2report.Geometry.AnchorGroupLayoutNr!=AnchorGroupLayout.Anchor_0) ||
                         ( pos2report.Geometry.R2[Linear.mm]<pos2report.GarsarixAnchor.Df*1.2 && 
-                            pos2report.Geometry.AnchorGroupLayoutNr!=AnchorGroupLayout.K00) ||
+                            pos2report.Geometry.AnchorGroupLayoutNr!=AnchorGroupLayout.Anchor_0) ||
                         ( pos2report.GarsarixAnchor.Hnom+pos2report.Basement.Cnom[Linear.mm]>pos2report.Basement.Thickness[Linear.mm])
                     )
                         WriteFLine(GeneralResource.NotAllSingleProofsAreSuccessful, "Red", true, "Center", "16", false);                   
@@ -1281,7 +1275,7 @@ namespace GARSARIX.ViewModel
             hintlines.Add(GeneralResource.RSHintLines1);
             // The stand-off hint appears only for anchor groups, not layout K00, with a positive
             // concrete strain.
-            if (pos2report != null && pos2report.Geometry.IsStandOff && pos2report.Geometry.AnchorGroupLayoutNr!= AnchorGroupLayout.K00 && results.RSEpsilonB>0)
+            if (pos2report != null && pos2report.Geometry.IsStandOff && pos2report.Geometry.AnchorGroupLayoutNr!= AnchorGroupLayout.Anchor_0 && results.RSEpsilonB>0)
             {
                 hintlines.Add("");
                 hintlines.Add(GeneralResource.StandOffHintReport);
@@ -1294,10 +1288,10 @@ namespace GARSARIX.ViewModel
             }
             // The fire hint is added when the fire load coincides with either the hole-filling
             // hint or the stand-off hint condition.
-            if(pos2report.Loads.ActiveLoad.Type==ELoadType.Fire
+            if(pos2report.Loads.ActiveLoad.Type==ELoadType.FIRE
                 && (pos2report.IsToFillHoles
                             || (pos2report.Geometry.IsStandOff 
-                                && pos2report.Geometry.AnchorGroupLayoutNr!= AnchorGroupLayout.K00
+                                && pos2report.Geometry.AnchorGroupLayoutNr!= AnchorGroupLayout.Anchor_0
                                 && results.RSEpsilonB>0)
                 ))hintlines.Add(GeneralResource.FireMoortalHint);
             hintlines.Add("");

@@ -1,4 +1,3 @@
-using GARSARIX.Services.Resources;
 using System;
 using System.Collections.Generic;
 using System.Text;

@@ -1,0 +1,110 @@
+using System.Windows.Xps.Packaging;
+using GARSARIX.Contracts;
+using GARSARIX.Services;
+using GARSARIX.ViewModel.Resources;
+using SellaVia.Measurement;
+
+namespace GARSARIX.ViewModel
+{
+    /// <summary>
+    /// The report of one calculated position after its design code, EN 1992-4 or CEN/TS 1992-4:
+    /// short, or full with the detailed proofs. CreateXpsReport writes it to a temporary XPS file
+    /// and keeps it open for showReport, which puts it out as the Report/ExportFormat setting says.
+    /// </summary>
+    public partial class ReportGenerator
+    {
+        private IPosition pos2report;
+        private XpsDocument xpsReport;
+        private string reportFileName = "";
+        private int pagestartnr = 1;
+        private int pagecount;
+        private string pagenrprefix = "";
+        private string pagenrsuffix = "";
+
+        public ReportGenerator(IPosition position, bool full)
+        {
+            pos2report = position;
+            bFull = full;
+        }
+
+        public override string HeaderText
+        {
+            get { return GeneralResource.ResultTitle; }
+        }
+
+        public IPosition Pos2Report
+        {
+            get { return pos2report; }
+            set { pos2report = value; }
+        }
+
+        /// <summary>The full report, with the detailed proofs; otherwise the short one.</summary>
+        public bool bFull { get; set; }
+
+        /// <summary>The number of the first page, so that reports of several positions number on.</summary>
+        public int PageStartNr
+        {
+            get { return pagestartnr; }
+            set { pagestartnr = value; }
+        }
+
+        public string PageNrPrefix
+        {
+            get { return pagenrprefix; }
+            set { pagenrprefix = value; }
+        }
+
+        public string PageNrSuffix
+        {
+            get { return pagenrsuffix; }
+            set { pagenrsuffix = value; }
+        }
+
+        /// <summary>The number of pages of the last report written.</summary>
+        public int PageCount
+        {
+            get { return pagecount; }
+            private set { pagecount = value; }
+        }
+
+        /// <summary>Marks the pages of a position whose design failed.</summary>
+        public bool Showwatermaker { get; set; }
+
+        /// <summary>The temporary XPS file of the last report written.</summary>
+        public string ReportFileName
+        {
+            get { return reportFileName; }
+            private set { reportFileName = value; }
+        }
+
+        public bool IsPlusVersionEnabled
+        {
+            get
+            {
+                IPlusService plus = ApplicationServices.getService<IPlusService>();
+                return plus != null && plus.Enabled;
+            }
+        }
+
+        /// <summary>
+        /// The position keeps the anchor's installation limits: edge distances of the active edges
+        /// at least cmin, spacings at least smin, the plate's edge distances at least 1.2 df (beside
+        /// a single anchor) and the member at least hnom + cnom thick.
+        /// </summary>
+        public bool IsBoundaryConditionOK
+        {
+            get
+            {
+                IGeometry geometry = pos2report.Geometry;
+                IGarsarixAnchor anchor = pos2report.GarsarixAnchor;
+                return !((geometry.Edges & 2) == 2 && geometry.C1[Linear.mm] < anchor.Cmin
+                    || (geometry.Edges & 8) == 8 && geometry.C2[Linear.mm] < anchor.Cmin
+                    || (geometry.Edges & 1) == 1 && geometry.C3[Linear.mm] < anchor.Cmin
+                    || (geometry.Edges & 4) == 4 && geometry.C4[Linear.mm] < anchor.Cmin
+                    || geometry.Xmin - anchor.Smin < -0.01 || geometry.Ymin - anchor.Smin < -0.01
+                    || (geometry.R1[Linear.mm] - anchor.Df * 1.2 < -0.01 || geometry.R2[Linear.mm] - anchor.Df * 1.2 < -0.01) && geometry.AnchorGroupLayoutNr != AnchorGroupLayout.Anchor_0
+                    || anchor.Hnom + pos2report.Basement.Cnom[Linear.mm] > pos2report.Basement.Thickness[Linear.mm]);
+            }
+        }
+    }
+}

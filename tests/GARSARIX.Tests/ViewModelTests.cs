@@ -1,0 +1,60 @@
+using System;
+using System.Collections.Generic;
+using GARSARIX.Contracts;
+using GARSARIX.Project;
+using GARSARIX.Services;
+using GARSARIX.ViewModel;
+using SellaVia.Measurement;
+using Xunit;
+
+namespace GARSARIX.Tests
+{
+    /// <summary>
+    /// The view models of 006 whose work needs no WPF, over the services as the program's start
+    /// registers them.
+    /// </summary>
+    [Collection("ApplicationServices")]
+    public class ViewModelTests : IDisposable
+    {
+        public ViewModelTests()
+        {
+            ApplicationServices.Load(new FactoryServiceFactory(), new ViewControllerFactory(), new DataElementServiceFactory());
+        }
+
+        /// <summary>
+        /// The view controller is disabled first, as the program does while it loads: the 3D pane
+        /// view model takes no model of null.
+        /// </summary>
+        public void Dispose()
+        {
+            ApplicationServices.getService<GARSARIX.Contracts.IViewController>().Enabled = false;
+            ApplicationServices.Destroy();
+        }
+
+        [Fact]
+        public void The3DPaneEditsEdgesThicknessAndLeverThroughTheModel()
+        {
+            var model = new GraphicPane3DViewModel();
+            var told = new List<string>();
+            model.PropertyChanged += (sender, e) => told.Add(e.PropertyName);
+            ApplicationServices.getService<GARSARIX.Contracts.IViewController>().Refresh();
+            IPosition position = model.Position;
+            Assert.Contains("IModel", told);
+
+            // A cleared edge distance clears the edge; switching the edge on again gives it R1 + 50.
+            model.C1 = -5;
+            Assert.Equal(-1, position.Geometry.C1[Linear.mm]);
+            Assert.Equal(0, model.Edges & 2);
+            model.Edges |= 2;
+            Assert.Equal(2, position.Geometry.Edges & 2);
+            Assert.Equal(position.Geometry.R1[Linear.mm] + 50, position.Geometry.C1[Linear.mm]);
+
+            model.BaseThick = 300;
+            model.Lever = 25;
+            Assert.Equal(300, position.Basement.Thickness[Linear.mm]);
+            Assert.Equal(25, position.Geometry.Lever[Linear.mm]);
+            Assert.Contains("Thickness", told);
+            Assert.Contains("Lever", told);
+        }
+    }
+}
