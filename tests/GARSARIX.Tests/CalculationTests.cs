@@ -31,7 +31,7 @@ namespace GARSARIX.Tests
         public CalculationTests()
         {
             ApplicationServices.Load(new FactoryServiceFactory(), new ViewControllerFactory(), new DataElementServiceFactory(),
-                                     new DataBaseServiceFactory(), new CalculationServiceFactory());
+                                     new DataBaseServiceFactory(), new PlusServiceFactory(), new CalculationServiceFactory());
             service = ApplicationServices.getService<ICalculationService>();
             service.attach(listener);
             position = service.Position;
@@ -205,9 +205,14 @@ namespace GARSARIX.Tests
         {
             position.Geometry.Edges = 2;
             position.Geometry.C1[Linear.mm] = 25;
+            // Plus is a purchase: no password unlocks it here, and a locked Plus cannot be enabled.
+            IPlusService plus = ApplicationServices.getService<IPlusService>();
+            Assert.False(plus.WillUnlock("0000-0000"));
+            plus.Enabled = true;
 
             service.Start();
 
+            Assert.False(plus.Enabled);
             Assert.Equal(0, listener.Started);
             Assert.Empty(position.Results.RSNedList);
             Assert.False(service.IsSuccessful);
