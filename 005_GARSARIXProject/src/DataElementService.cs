@@ -60,6 +60,8 @@ namespace GARSARIX.Project
             viewController = sender.GetService<GARSARIX.Contracts.IViewController>();
             if (Root.Elements.Count == 0)
                 Add(Root.CreateElement());
+            // The new position is no change of the user's: an untouched project is not saved on closing.
+            Root.Changed = false;
         }
 
         public void GetObjectData(SerializationInfo info, StreamingContext context)

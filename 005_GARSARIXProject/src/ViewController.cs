@@ -62,8 +62,10 @@ namespace GARSARIX.Project
         {
         }
 
+        /// <summary>The views go with the program, so they are told of no model of null.</summary>
         public void Dispose()
         {
+            Enabled = false;
             Model = null;
             views.Clear();
         }

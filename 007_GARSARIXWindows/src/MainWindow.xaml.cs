@@ -66,6 +66,7 @@ namespace GARSARIX.Windows
         {
             // This runs after the first render, when the 3D area has its actual size.
             ClientPage.ZoomGraphic3d();
+            base.OnContentRendered(e);
         }
 
         private void RadRibbonWindow_Loaded(object sender, RoutedEventArgs e)

@@ -13,6 +13,7 @@ using Telerik.Windows.Controls;
 using System.Windows;
 using System.Threading;
 using System.Globalization;
+using IViewController = GARSARIX.Contracts.IViewController;
 
 namespace GARSARIX.Windows
 {
@@ -85,11 +86,21 @@ namespace GARSARIX.Windows
 			// cleared.
 			if(m_loadSave.SecurityQuestion())
 			{
+				// As while loading, the views are told of no model until the new project has its
+				// first position: they show a position and take none of null.
+				IViewController vc = ApplicationServices.getService<IViewController>();
+				vc.Enabled = false;
 				ApplicationServices.getService<IDataElementService>().Root.Clear();
 				// An empty file name makes the title show "new.dmu".
 				m_loadSave.FileName="";
 				SetWindowText();
 				ApplicationServices.getService<IViewController>().Clear();
+				// The new project starts, as the program does, with one new position.
+				IDataElementService data = ApplicationServices.getService<IDataElementService>();
+				data.Add(data.Root.CreateElement());
+				data.Root.Changed = false;
+				vc.Enabled = true;
+				vc.Refresh();
 			}
 		}
         private void NewCmd_CanExecute(object sender, CanExecuteRoutedEventArgs e)

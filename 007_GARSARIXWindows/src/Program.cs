@@ -22,6 +22,7 @@ namespace GARSARIX.Windows
             // saved.
             AppDomain.CurrentDomain.UnhandledException += new UnhandledExceptionEventHandler
                 (CurrentDomain_UnhandledException);
+            Current.DispatcherUnhandledException += Current_DispatcherUnhandledException;
             Setting.Load(string.Empty, "Default");
 
             // WPF makes the first window created the application's MainWindow, so the main window

@@ -3,7 +3,7 @@ using GARSARIX.ViewModel;
 using GARSARIX.Windows.Commands;
 using SellaVia.ExceptionHandling;
 using SellaVia.SoftReg;
-using SellaVia.SoftReg.Auto;
+using SellaVia.SoftRegAuto;
 using System;
 using System.Reflection;
 using System.Windows;

@@ -18,7 +18,18 @@ namespace SellaVia.ExceptionHandling
 
         public void Save(string fileName)
         {
-            new XDocument(new XElement("ExceptionInfo", new XAttribute("Time", DateTime.Now.ToString("s")), ToXml(exception))).Save(fileName);
+            ToDocument().Save(fileName);
+        }
+
+        /// <summary>The details as the XML that Save writes.</summary>
+        public override string ToString()
+        {
+            return ToDocument().ToString();
+        }
+
+        private XDocument ToDocument()
+        {
+            return new XDocument(new XElement("ExceptionInfo", new XAttribute("Time", DateTime.Now.ToString("s")), ToXml(exception)));
         }
 
         private static XElement ToXml(Exception ex)

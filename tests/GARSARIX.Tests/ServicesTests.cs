@@ -98,19 +98,40 @@ namespace GARSARIX.Tests
         }
 
         [Fact]
-        public void ClearEmptiesTheProject()
+        public void NewProjectStartsWithOneNewPositionThatTheViewsShow()
         {
             AddPosition("Pos 2");
             Assert.True(data.Root.Changed);
+            var models = new List<IModel>();
+            ((INotifyPropertyChanged)viewController).PropertyChanged += (s, e) => models.Add(viewController.Model);
 
             // MainWindowViewModel.NewCmd_Executed
+            viewController.Enabled = false;
             data.Root.Clear();
             viewController.Clear();
+            data.Add(data.Root.CreateElement());
+            data.Root.Changed = false;
+            viewController.Enabled = true;
+            viewController.Refresh();
 
-            Assert.Empty(data.Root.Elements);
-            Assert.Null(data.Root.SelectedElement);
-            Assert.Null(viewController.Model);
+            var position = (IPosition)data.Root.Elements.Single();
+            Assert.Same(position, data.Root.SelectedElement);
+            Assert.Equal(new IModel[] { position }, models);
             Assert.False(data.Root.Changed);
+        }
+
+        [Fact]
+        public void ClosingAnUntouchedProjectAsksNothingAndTellsTheViewsNoModel()
+        {
+            // LoadSave.SecurityQuestion asks only about a changed project.
+            Assert.False(data.Root.Changed);
+            var view = new View();
+            viewController.Attach(view);
+
+            // MainWindowViewModel.Window_Closing
+            ApplicationServices.Destroy();
+
+            Assert.Empty(view.Names);
         }
 
         [Fact]

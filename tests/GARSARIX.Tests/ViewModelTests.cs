@@ -56,5 +56,16 @@ namespace GARSARIX.Tests
             Assert.Contains("Thickness", told);
             Assert.Contains("Lever", told);
         }
+
+        [Fact]
+        public void RegistrationPageRefusesAnAnswerKeyTheLicenceEngineDoesNotVerify()
+        {
+            var registration = new RegistrationViewModel();
+
+            Assert.False(registration.CheckAnswerKey(" 1a2b-3c4d "));
+            registration.Undo();
+
+            Assert.Equal(0, registration.RemainingTerm);
+        }
     }
 }

@@ -1,0 +1,23 @@
+using System;
+using GARSARIX.Calculation;
+using GARSARIX.Project;
+using GARSARIX.Services;
+using SellaVia.Kernel;
+
+namespace GARSARIX.Windows
+{
+    /// <summary>
+    /// The program's start: the services are created through their factories and registered, then
+    /// the program runs.
+    /// </summary>
+    static class Start
+    {
+        [STAThread]
+        static void Main(string[] args)
+        {
+            ApplicationServices.Load(new ViewControllerFactory(), new DataElementServiceFactory(), new FactoryServiceFactory(),
+                new CalculationServiceFactory(), new DataBaseServiceFactory(), new PlusServiceFactory());
+            ((IMain)new Program()).Main(args);
+        }
+    }
+}
