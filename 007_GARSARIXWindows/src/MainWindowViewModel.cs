@@ -76,6 +76,11 @@ namespace GARSARIX.Windows
                Commands.CommandProvider.cmdBAApproval,
                ApprovalBA_Executed);
             window.CommandBindings.Add(cbBAOpen);
+
+            CommandBinding cbRegistration = new CommandBinding(
+               Commands.CommandProvider.cmdRegistration,
+               Registration_Executed);
+            window.CommandBindings.Add(cbRegistration);
             
             // Runs last, after m_loadSave is set, so the title can read the current file name.
             SetWindowText();
@@ -217,6 +222,11 @@ namespace GARSARIX.Windows
             var hyperLink = new System.Windows.Documents.Hyperlink(new System.Windows.Documents.Run(pdfSource));
             string goTo = ((System.Windows.Documents.Run)hyperLink.Inlines.FirstInline).Text;
             Process.Start(goTo);
+        }
+
+        private void Registration_Executed(object sender, ExecutedRoutedEventArgs e)
+        {
+            new RegistrationPage { Owner = window }.ShowDialog();
         }
 
         public bool DataChanged()

@@ -31,6 +31,8 @@ namespace GARSARIX.Windows.Commands
 
         public static readonly RoutedUICommand cmdBAApproval = new RoutedUICommand("BA Approval", "cmdBAApproval", typeof(CommandProvider));
 
+        public static readonly RoutedUICommand cmdRegistration = new RoutedUICommand("Registration", "cmdRegistration", typeof(CommandProvider));
+
         /// <summary>
         /// The four instance-based commands are built here, once, and shared by every binding.
         /// </summary>
