@@ -1,5 +1,6 @@
 using System;
 using GARSARIX.Calculation;
+using GARSARIX.MergedReport;
 using GARSARIX.Project;
 using GARSARIX.Services;
 using SellaVia.Kernel;
@@ -16,7 +17,7 @@ namespace GARSARIX.Windows
         static void Main(string[] args)
         {
             ApplicationServices.Load(new ViewControllerFactory(), new DataElementServiceFactory(), new FactoryServiceFactory(),
-                new CalculationServiceFactory(), new DataBaseServiceFactory(), new PlusServiceFactory());
+                new CalculationServiceFactory(), new DataBaseServiceFactory(), new PlusServiceFactory(), new MergedReportServiceFactory());
             ((IMain)new Program()).Main(args);
         }
     }
