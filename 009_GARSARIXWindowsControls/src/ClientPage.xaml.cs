@@ -7,7 +7,6 @@ using SellaVia.Data;
 using SellaVia.Measurement;
 using GARSARIX.Contracts;
 using GARSARIX.ViewModel;
-using GARSARIX.DrawTools;
 using GARSARIX.Extended;
 using GARSARIX.Windows.Commands;
 using Telerik.Windows.Controls;

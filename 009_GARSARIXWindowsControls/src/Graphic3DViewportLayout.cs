@@ -19,6 +19,7 @@ using Point = System.Windows.Point;
 using GARSARIX.ViewModel;
 using GARSARIX.Contracts;
 using SellaVia.Measurement;
+using DrawToolsLib;
 
 namespace GARSARIX.Windows.Controls
 {
@@ -547,8 +548,9 @@ namespace GARSARIX.Windows.Controls
             try
             {
                 int n = this.model.AnchorPts.Count;
-                double oldWidth = this.model.AnchorPts[n - 1].X - this.model.AnchorPts[0].X;
-                double oldHeight = this.model.AnchorPts[n - 1].Y - this.model.AnchorPts[0].Y;
+                // The centre of the anchor bounds, which RebuildBasement moved to the origin.
+                double dx = (this.model.AnchorPts.Min(pt => pt.X) + this.model.AnchorPts.Max(pt => pt.X)) / 2;
+                double dy = (this.model.AnchorPts.Min(pt => pt.Y) + this.model.AnchorPts.Max(pt => pt.Y)) / 2;
 
                 // Grouping by Y, rounded to 0.1, counts the distinct rows, which is the number of
                 // anchors in each column. On a grid sorted by X, index colIndex * colSize is the
@@ -581,9 +583,8 @@ namespace GARSARIX.Windows.Controls
                 List<Point> ancPts = new List<Point>();
                 for (int i = 0; i < sortedXAnchorPts.Count; i++)
                 {
-                    // Points are mapped back to model coordinates using the width and height
-                    // measured before the shift.
-                    ancPts.Add(new Point(sortedXAnchorPts[i].X + oldWidth, oldHeight - sortedXAnchorPts[i].Y));
+                    // Points are mapped back to model coordinates by undoing the centring.
+                    ancPts.Add(new Point(sortedXAnchorPts[i].X + dx, dy - sortedXAnchorPts[i].Y));
                 }
 
                 PointCompareXY comparer = new PointCompareXY();
@@ -614,8 +615,9 @@ namespace GARSARIX.Windows.Controls
             {
 
                 int n = this.model.AnchorPts.Count;
-                double oldWidth = this.model.AnchorPts[n - 1].X - this.model.AnchorPts[0].X;
-                double oldHeight = this.model.AnchorPts[n - 1].Y - this.model.AnchorPts[0].Y;
+                // The centre of the anchor bounds, which RebuildBasement moved to the origin.
+                double dx = (this.model.AnchorPts.Min(pt => pt.X) + this.model.AnchorPts.Max(pt => pt.X)) / 2;
+                double dy = (this.model.AnchorPts.Min(pt => pt.Y) + this.model.AnchorPts.Max(pt => pt.Y)) / 2;
 
                 // This is the row counterpart of UpdateSXAt: grouping by X counts the columns.
                 // Index rowIndex * colSize is the first anchor of the row after the first, in the
@@ -647,7 +649,7 @@ namespace GARSARIX.Windows.Controls
                 List<Point2D> ancPts = new List<Point2D>(sortedXAnchorPts);
 
                 for (int i = 0; i < sortedXAnchorPts.Count; i++)
-                    ancPts[i] = new Point2D(sortedXAnchorPts[i].X + oldWidth, oldHeight - sortedXAnchorPts[i].Y);
+                    ancPts[i] = new Point2D(sortedXAnchorPts[i].X + dx, dy - sortedXAnchorPts[i].Y);
 
                 ancPts.Sort(xycompare);
 

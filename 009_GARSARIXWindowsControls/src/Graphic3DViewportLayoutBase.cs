@@ -12,7 +12,6 @@ using GARSARIX.Contracts;
 using GARSARIX.Windows.Commands;
 using GARSARIX.Windows.Views;
 using SellaVia.Measurement;
-using SellaVia.WPF.Controlls.Helper;
 using Region = devDept.Eyeshot.Entities.Region;
 
 namespace GARSARIX.Windows.Controls

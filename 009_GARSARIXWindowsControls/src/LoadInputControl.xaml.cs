@@ -140,11 +140,11 @@ namespace GARSARIX.Windows.Controls
             ELoadType loadType = (ELoadType)value;
             switch (loadType)
             {
-                case ELoadType.Standard:
+                case ELoadType.STATIC:
                     return 0;
-                case ELoadType.Netzlast:
+                case ELoadType.EXTRAORDINARY:
                     return 1;
-                case ELoadType.ZTV_ING:
+                case ELoadType.FIRE:
                     return 2;
                 default:
                     return 0;
@@ -162,16 +162,16 @@ namespace GARSARIX.Windows.Controls
                 switch (index)
                 {
                     case 0:
-                        return ELoadType.Standard;
+                        return ELoadType.STATIC;
                     case 1:
-                        return ELoadType.Netzlast;
+                        return ELoadType.EXTRAORDINARY;
                     case 2:
-                        return ELoadType.ZTV_ING;
+                        return ELoadType.FIRE;
                     default:
-                        return ELoadType.Standard;
+                        return ELoadType.STATIC;
                 }
             }
-            return ELoadType.Standard;
+            return ELoadType.STATIC;
         }
     }
 
@@ -192,7 +192,7 @@ namespace GARSARIX.Windows.Controls
 
             switch (loadType)
             {
-                case ELoadType.ZTV_ING:
+                case ELoadType.FIRE:
                     return true;
                 default:
                     return false;
@@ -206,12 +206,12 @@ namespace GARSARIX.Windows.Controls
             {
                 Boolean isZTVINgtype = (Boolean)value;
                 if (isZTVINgtype)
-                    return ELoadType.ZTV_ING;
+                    return ELoadType.FIRE;
                 else
-                    return ELoadType.Standard;
+                    return ELoadType.STATIC;
             }
             else
-                return ELoadType.Standard;
+                return ELoadType.STATIC;
         }
     }
 
@@ -253,7 +253,7 @@ namespace GARSARIX.Windows.Controls
 
             switch (loadType)
             {
-                case ELoadType.ZTV_ING:
+                case ELoadType.FIRE:
                     return LoadTypeToImageSourceConverter.BURN;
                 default:
                     return LoadTypeToImageSourceConverter.BURNOFF;
@@ -264,9 +264,9 @@ namespace GARSARIX.Windows.Controls
         {
             // Compares by reference, so only the cached BURN instance maps back to ZTV_ING.
             if (value == LoadTypeToImageSourceConverter.BURN)
-                return ELoadType.ZTV_ING;
+                return ELoadType.FIRE;
             else
-                return ELoadType.Standard;
+                return ELoadType.STATIC;
         }
     }
 

@@ -18,11 +18,11 @@ namespace GARSARIX.Windows.Controls
             EValidationMessageType messageType = (EValidationMessageType)value;
             switch (messageType)
             {
-                case EValidationMessageType.INFO:
+                case EValidationMessageType.Note:
                     return Brushes.Blue;
-                case EValidationMessageType.ERROR:
+                case EValidationMessageType.Error:
                     return Brushes.Red;
-                case EValidationMessageType.ALL:
+                case EValidationMessageType.Warning:
                     return Brushes.Black;
             }
             return Brushes.Black;
@@ -33,11 +33,11 @@ namespace GARSARIX.Windows.Controls
             // These checks compare references, so only the shared static brush instances match.
             // Any other brush maps to ALL.
             if (value == Brushes.Red)
-                return EValidationMessageType.ERROR;
+                return EValidationMessageType.Error;
             else if (value == Brushes.Yellow)
-                return EValidationMessageType.INFO;
+                return EValidationMessageType.Note;
             else
-                return EValidationMessageType.ALL;
+                return EValidationMessageType.Warning;
         }
 
         #endregion

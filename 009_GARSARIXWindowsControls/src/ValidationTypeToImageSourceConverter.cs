@@ -51,11 +51,11 @@ namespace GARSARIX.Windows.Controls
             EValidationMessageType messageType = (EValidationMessageType)value;
             switch (messageType)
             {
-                case EValidationMessageType.ALL:
+                case EValidationMessageType.Warning:
                     return NOTE;
-                case EValidationMessageType.INFO:
+                case EValidationMessageType.Note:
                     return WARNING;
-                case EValidationMessageType.ERROR:
+                case EValidationMessageType.Error:
                     return ERROR;
             }
             return ERROR;
@@ -66,11 +66,11 @@ namespace GARSARIX.Windows.Controls
             // These checks match the cached instances by reference, so any other image maps to
             // ERROR.
             if (value == NOTE)
-                return EValidationMessageType.ALL;
+                return EValidationMessageType.Warning;
             else if (value == WARNING)
-                return EValidationMessageType.INFO;
+                return EValidationMessageType.Note;
             else
-                return EValidationMessageType.ERROR;
+                return EValidationMessageType.Error;
         }
 
         #endregion

@@ -4,6 +4,7 @@ using System.Collections.Generic;
 using System.Linq;
 using System.Windows;
 using System.Windows.Controls;
+using System.Windows.Data;
 using System.Windows.Input;
 using Telerik.Windows.Controls.GridView;
 
@@ -20,6 +21,16 @@ namespace Telerik.Windows.Controls
         {
             get { return Visibility == Visibility.Visible; }
             set { Visibility = value ? Visibility.Visible : Visibility.Collapsed; }
+        }
+    }
+
+    /// <summary>A column that shows and edits as text the value DataMemberBinding binds.</summary>
+    public class GridViewDataColumn : DataGridTextColumn
+    {
+        public BindingBase DataMemberBinding
+        {
+            get { return Binding; }
+            set { Binding = value; }
         }
     }
 

@@ -1,0 +1,30 @@
+using System.Windows;
+using GARSARIX.Contracts;
+using GARSARIX.Services;
+
+namespace GARSARIX.Extended
+{
+    /// <summary>
+    /// Asks for the password of the Plus version. The Plus service checks it; a password it
+    /// accepts unlocks and enables the Plus version, any other is refused.
+    /// </summary>
+    public partial class PlusServiceWindow : Window
+    {
+        public PlusServiceWindow()
+        {
+            InitializeComponent();
+        }
+
+        private void OkButton_Click(object sender, RoutedEventArgs e)
+        {
+            IPlusService plusService = ApplicationServices.getService<IPlusService>();
+            if (plusService != null && plusService.WillUnlock(PasswordBox.Password))
+            {
+                plusService.Enabled = true;
+                DialogResult = true;
+            }
+            else
+                MessageBox.Show(this, "The password is not valid.", Title, MessageBoxButton.OK, MessageBoxImage.Warning);
+        }
+    }
+}
