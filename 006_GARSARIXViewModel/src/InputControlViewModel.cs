@@ -82,6 +82,8 @@ namespace GARSARIX.ViewModel
         public void AddGridview2ViewModel(RadGridView grid)
         {
             commitEdit = () => grid.CommitEdit();
+            // The grid shows the columns of the current design code from the start.
+            firePropertyChangedEvent("Common.DesignCode");
         }
 
         private void OnModelChanged(object sender, PropertyChangedEventArgs e)

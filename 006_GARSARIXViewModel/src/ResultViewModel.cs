@@ -11,6 +11,7 @@ namespace GARSARIX.ViewModel
     /// </summary>
     public class ResultViewModel : ResultViewModelBase, ICalculationCalculatedListener, ICalculationClearedListener
     {
+        private readonly ReportGenerator generator = new ReportGenerator(null, true);
         private string report = string.Empty;
 
         public ResultViewModel()
@@ -41,7 +42,8 @@ namespace GARSARIX.ViewModel
 
         public void OnCalculated(object sender, IResults result)
         {
-            Report = Position == null ? string.Empty : new ReportGenerator(Position, true).DetailReport();
+            generator.Pos2Report = Position;
+            Report = generator.DetailReport();
         }
 
         public void OnCleared(object sender, EventArgs e)
@@ -78,7 +80,7 @@ namespace GARSARIX.ViewModel
             if (Report == string.Empty || Position == null)
                 return;
             SellaVia.Setting.SetValue("Report", "ExportFormat", exportFormat);
-            ReportGenerator generator = new ReportGenerator(Position, true);
+            generator.Pos2Report = Position;
             generator.CreateXpsReport();
             generator.showReport();
         }

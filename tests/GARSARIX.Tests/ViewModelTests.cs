@@ -56,5 +56,48 @@ namespace GARSARIX.Tests
             Assert.Contains("Thickness", told);
             Assert.Contains("Lever", told);
         }
+        [Fact]
+        public void TheLoadGridHandsItsRowsBackToTheLoadCasesAndShowsTheColumnsOfTheDesignCode()
+        {
+            var grid = new InputControlViewModel();
+            var told = new List<string>();
+            grid.PropertyChanged += (sender, e) => told.Add(e.PropertyName);
+            IPosition position = grid.Position;
+
+            // An edited row reaches its load case only when the grid hands the rows back.
+            LoadCase row = grid.LoadCases[1];
+            row.Nd = 12.5;
+            row.Type = ELoadType.FIRE;
+            Assert.Equal(0, position.Loads.Pointloads[1].Nd[Pointload.kN]);
+            grid.LoadCases = grid.LoadCases;
+            Assert.Equal(12.5, position.Loads.Pointloads[1].Nd[Pointload.kN]);
+            Assert.Equal(ELoadType.FIRE, position.Loads.Pointloads[1].Type);
+
+            // A load changed elsewhere gives new rows.
+            position.Loads.Pointloads[0].Vx[Pointload.kN] = 3;
+            Assert.Contains("LoadCases", told);
+            Assert.Equal(3, grid.LoadCases[0].Vx);
+
+            // EN 1992-4 chooses the load type of each case, CEN/TS 1992-4 only marks fire cases.
+            position.Common.DesignCode = EDesignCode.EN_1992_4;
+            Assert.Contains("Common.DesignCode", told);
+            Assert.True(grid.IsLoadToadTypeVis);
+            Assert.False(grid.IsBurnVis);
+            position.Common.DesignCode = EDesignCode.CENTS;
+            Assert.False(grid.IsLoadToadTypeVis);
+            Assert.True(grid.IsBurnVis);
+        }
+
+        [Fact]
+        public void TheMessagePaneListsTheMessagesOfThePosition()
+        {
+            var page = new ClientPageViewModel();
+            var told = new List<string>();
+            page.PropertyChanged += (sender, e) => told.Add(e.PropertyName);
+
+            page.Position.Results.AddMsg(EValidationMessageType.Error, EValidationMessageID.MINTHICK, "thickness");
+            Assert.Contains("Messages", told);
+            Assert.Contains(page.Messages, message => message.Message == "thickness");
+        }
     }
 }
