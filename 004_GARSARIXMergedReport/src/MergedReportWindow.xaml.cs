@@ -53,6 +53,14 @@ namespace GARSARIX.MergedReport
 
         }
 
+        /// <summary>
+        /// The checked positions, in the order the tree shows them.
+        /// </summary>
+        public IEnumerable<ReportPos> PositionsToReport
+        {
+            get { return this.projects[0].PostionsToUse.Where(reportPos => reportPos.CheckState == System.Windows.Automation.ToggleState.On); }
+        }
+
         private void PDFReport_Click(object sender, RoutedEventArgs e)
         {
             // The caller reads ExportFormat after the dialog closes; DialogResult true tells it to

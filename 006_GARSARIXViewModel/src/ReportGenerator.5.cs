@@ -77,6 +77,16 @@ namespace GARSARIX.ViewModel
             private set { reportFileName = value; }
         }
 
+        /// <summary>
+        /// Takes an XPS report written elsewhere, such as the report over several positions, for
+        /// showReport to put out as if this generator had written it.
+        /// </summary>
+        public void OpenXpsReport(string fileName)
+        {
+            xpsReport = new XpsDocument(fileName, System.IO.FileAccess.ReadWrite);
+            ReportFileName = fileName;
+        }
+
         public bool IsPlusVersionEnabled
         {
             get
