@@ -76,6 +76,18 @@ namespace GARSARIX.Contracts
         /// </summary>
         HALFENi_GEWEIT_MESSING,
         /// <summary>
+        /// HexagonScrew
+        /// </summary>
+        HexagonScrew,
+        /// <summary>
+        /// Injection
+        /// </summary>
+        Injection,
+        /// <summary>
+        /// BoltWithWasher
+        /// </summary>
+        BoltWithWasher,
+        /// <summary>
         /// Max index plus one
         /// </summary>
         Max

@@ -575,10 +575,15 @@ namespace GARSARIX.ViewModel
 						}
 
 
-						// hmin is hnom + cnom; it would be 2*hef for hexagon screws, injection anchors
-						// and bolts with washer, none of which is among the anchor types. Example:
-						// h = 200, hmin = 160 gives (1.25)^(2/3) = 1.16.
+						// hmin is hnom + cnom, except for hexagon screws, injection anchors and
+						// bolts with washer, where it is 2*hef. Example: h = 200, hmin = 160 gives
+						// (1.25)^(2/3) = 1.16.
 						double h_min = pos2report.GarsarixAnchor.Hnom + pos2report.Basement.Cnom[Linear.mm];
+						if (pos2report.GarsarixAnchor.AnchorType == EAnchorType.HexagonScrew ||
+						    pos2report.GarsarixAnchor.AnchorType == EAnchorType.Injection || pos2report.GarsarixAnchor.AnchorType == EAnchorType.BoltWithWasher)
+						{
+							h_min = 2 * pos2report.GarsarixAnchor.Hef;
+						}
 						double h = pos2report.Basement.Thickness[Linear.mm];
 						tblRow = new List<string>();
 						tblRow.Add($"{SymbolCodes.psi}{Subscript("h,sp")}");
