@@ -46,6 +46,47 @@ Friend Module TestMachine
 
     Private ReadOnly UiWork As New Concurrent.BlockingCollection(Of Action)
     Private UiThread As Thread
+    Private UiStartFailure As Exception
+
+    Private Declare Function XOpenDisplay Lib "libX11.so.6" (Name As IntPtr) As IntPtr
+    Private Declare Function XCloseDisplay Lib "libX11.so.6" (Display As IntPtr) As Integer
+
+    ''' <summary>Makes sure that the forms find an X server: where the display that the test run was
+    ''' given (by xvfb-run) does not answer, an Xvfb of the tests' own is started on a display that
+    ''' it picks itself, and it ends with the test run's last connection.</summary>
+    Private Sub EnsureDisplay()
+        Dim display = XOpenDisplay(IntPtr.Zero)
+        If display <> IntPtr.Zero Then
+            XCloseDisplay(display)
+            Return
+        End If
+        Dim server = Process.Start(New ProcessStartInfo("Xvfb", "-displayfd 1 -nolisten tcp -terminate -screen 0 1280x1024x24") With {
+            .UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True})
+        Dim errors As New Text.StringBuilder
+        AddHandler server.ErrorDataReceived, Sub(sender, e)
+                                                 SyncLock errors
+                                                     errors.AppendLine(e.Data)
+                                                 End SyncLock
+                                             End Sub
+        server.BeginErrorReadLine()
+        Dim failed = $"DISPLAY {Environment.GetEnvironmentVariable("DISPLAY")} does not answer and Xvfb did not start: "
+        Dim number = server.StandardOutput.ReadLine()
+        If Not String.IsNullOrEmpty(number) Then
+            Environment.SetEnvironmentVariable("DISPLAY", ":" & number.Trim())
+            Environment.SetEnvironmentVariable("XAUTHORITY", Nothing)
+            ' The connection stays open, so that the server lives until the test run ends.
+            Dim watch = Stopwatch.StartNew()
+            While XOpenDisplay(IntPtr.Zero) = IntPtr.Zero
+                If watch.Elapsed.TotalSeconds > 20 Then Exit While
+                Thread.Sleep(100)
+            End While
+            If watch.Elapsed.TotalSeconds <= 20 Then Return
+        End If
+        server.WaitForExit(5000)
+        SyncLock errors
+            Throw New InvalidOperationException(failed & errors.ToString())
+        End SyncLock
+    End Sub
 
     ''' <summary>Runs a test on the one STA thread of the forms, as on the program's message loop
     ''' thread (Mono's forms synchronisation context belongs to the first thread that uses it), and
@@ -53,7 +94,12 @@ Friend Module TestMachine
     Public Sub OnUiThread(Test As Action)
         If UiThread Is Nothing Then
             UiThread = New Thread(Sub()
-                                      SynchronizationContext.SetSynchronizationContext(New WindowsFormsSynchronizationContext())
+                                      Try
+                                          EnsureDisplay()
+                                          SynchronizationContext.SetSynchronizationContext(New WindowsFormsSynchronizationContext())
+                                      Catch ex As Exception
+                                          UiStartFailure = ex
+                                      End Try
                                       For Each work In UiWork.GetConsumingEnumerable()
                                           work()
                                       Next
@@ -65,6 +111,7 @@ Friend Module TestMachine
         Using done As New ManualResetEventSlim()
             UiWork.Add(Sub()
                            Try
+                               If UiStartFailure IsNot Nothing Then Throw New InvalidOperationException($"the forms could not start on DISPLAY {Environment.GetEnvironmentVariable("DISPLAY")}", UiStartFailure)
                                Test()
                            Catch ex As Exception
                                failure = ex
