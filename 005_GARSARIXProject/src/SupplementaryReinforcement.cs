@@ -8,18 +8,61 @@ using SellaVia;
 namespace GARSARIX.Project
 {
     /// <summary>
-    /// Supplementary tension reinforcement under the anchor heads: bar diameter (mm), yield stress
-    /// (N/mm2), shape, bond condition and number of legs, saved as a SupReT element. Equals compares
-    /// that text.
+    /// Supplementary reinforcement: bar diameter (mm), yield stress (N/mm2), shape, bond condition
+    /// and number of legs, saved as a SupRe{kind} element of Re{kind}_ values. Equals compares that
+    /// text.
     /// </summary>
     [Serializable]
-    class SupplementaryReinforcementT : NotifyPropertyChanged, ISupplementaryReinforcementT
+    abstract class SupplementaryReinforcement : NotifyPropertyChanged
     {
-        private double ds;
-        private double fyk;
-        private int shape;
-        private int bond;
-        private int count;
+        private readonly string kind;
+        protected double ds;
+        protected double fyk;
+        protected int shape;
+        protected int bond;
+        protected int count;
+
+        protected SupplementaryReinforcement(string kind)
+        {
+            this.kind = kind;
+        }
+
+        public string GetXMLValues()
+        {
+            string re = "Re" + kind + "_";
+            StringBuilder str = new StringBuilder();
+            str.Append("<SupRe" + kind + ">");
+            str.Append(XML.ValueString(re + "Ds", ds.ToString()));
+            str.Append(XML.ValueString(re + "Fyk", fyk.ToString()));
+            str.Append(XML.ValueString(re + "Shape", shape.ToString()));
+            str.Append(XML.ValueString(re + "Bond", bond.ToString()));
+            str.Append(XML.ValueString(re + "Count", count.ToString()));
+            str.Append("</SupRe" + kind + ">");
+            return str.ToString();
+        }
+
+        /// <summary>Expects the parent of the SupRe{kind} element; loading raises no change notifications.</summary>
+        public void SetXMLValues(XmlNode xmlNode)
+        {
+            xmlNode = xmlNode?.SelectSingleNode("SupRe" + kind);
+            if (xmlNode == null)
+                return;
+            string re = "Re" + kind + "_";
+            ds = xmlNode.SelectSingleNode(re + "Ds").GetAttributes("value", 0.0);
+            fyk = xmlNode.SelectSingleNode(re + "Fyk").GetAttributes("value", 0.0);
+            shape = xmlNode.SelectSingleNode(re + "Shape").GetAttributes("value", 0);
+            bond = xmlNode.SelectSingleNode(re + "Bond").GetAttributes("value", 0);
+            count = xmlNode.SelectSingleNode(re + "Count").GetAttributes("value", 0);
+        }
+    }
+
+    /// <summary>
+    /// Supplementary tension reinforcement under the anchor heads, saved as a SupReT element.
+    /// </summary>
+    [Serializable]
+    class SupplementaryReinforcementT : SupplementaryReinforcement, ISupplementaryReinforcementT
+    {
+        public SupplementaryReinforcementT() : base("T") { }
 
         public double ReT_Ds { get => ds; set => setValue(ref ds, value, "ReT_Ds"); }
         public double ReT_Fyk { get => fyk; set => setValue(ref fyk, value, "ReT_Fyk"); }
@@ -31,32 +74,6 @@ namespace GARSARIX.Project
         {
             return obj != null && string.Equals(GetXMLValues(), obj.GetXMLValues());
         }
-
-        public string GetXMLValues()
-        {
-            StringBuilder str = new StringBuilder();
-            str.Append("<SupReT>");
-            str.Append(XML.ValueString("ReT_Ds", ds.ToString()));
-            str.Append(XML.ValueString("ReT_Fyk", fyk.ToString()));
-            str.Append(XML.ValueString("ReT_Shape", shape.ToString()));
-            str.Append(XML.ValueString("ReT_Bond", bond.ToString()));
-            str.Append(XML.ValueString("ReT_Count", count.ToString()));
-            str.Append("</SupReT>");
-            return str.ToString();
-        }
-
-        /// <summary>Expects the parent of the SupReT element; loading raises no change notifications.</summary>
-        public void SetXMLValues(XmlNode xmlNode)
-        {
-            xmlNode = xmlNode?.SelectSingleNode("SupReT");
-            if (xmlNode == null)
-                return;
-            ds = xmlNode.SelectSingleNode("ReT_Ds").GetAttributes("value", 0.0);
-            fyk = xmlNode.SelectSingleNode("ReT_Fyk").GetAttributes("value", 0.0);
-            shape = xmlNode.SelectSingleNode("ReT_Shape").GetAttributes("value", 0);
-            bond = xmlNode.SelectSingleNode("ReT_Bond").GetAttributes("value", 0);
-            count = xmlNode.SelectSingleNode("ReT_Count").GetAttributes("value", 0);
-        }
     }
 
     /// <summary>
@@ -64,13 +81,9 @@ namespace GARSARIX.Project
     /// saved as a SupReS element.
     /// </summary>
     [Serializable]
-    class SupplementaryReinforcementS : NotifyPropertyChanged, ISupplementaryReinforcementS
+    class SupplementaryReinforcementS : SupplementaryReinforcement, ISupplementaryReinforcementS
     {
-        private double ds;
-        private double fyk;
-        private int shape;
-        private int bond;
-        private int count;
+        public SupplementaryReinforcementS() : base("S") { }
 
         public double ReS_Ds { get => ds; set => setValue(ref ds, value, "ReS_Ds"); }
         public double ReS_Fyk { get => fyk; set => setValue(ref fyk, value, "ReS_Fyk"); }
@@ -81,32 +94,6 @@ namespace GARSARIX.Project
         public bool Equals(ISupplementaryReinforcementS obj)
         {
             return obj != null && string.Equals(GetXMLValues(), obj.GetXMLValues());
-        }
-
-        public string GetXMLValues()
-        {
-            StringBuilder str = new StringBuilder();
-            str.Append("<SupReS>");
-            str.Append(XML.ValueString("ReS_Ds", ds.ToString()));
-            str.Append(XML.ValueString("ReS_Fyk", fyk.ToString()));
-            str.Append(XML.ValueString("ReS_Shape", shape.ToString()));
-            str.Append(XML.ValueString("ReS_Bond", bond.ToString()));
-            str.Append(XML.ValueString("ReS_Count", count.ToString()));
-            str.Append("</SupReS>");
-            return str.ToString();
-        }
-
-        /// <summary>Expects the parent of the SupReS element; loading raises no change notifications.</summary>
-        public void SetXMLValues(XmlNode xmlNode)
-        {
-            xmlNode = xmlNode?.SelectSingleNode("SupReS");
-            if (xmlNode == null)
-                return;
-            ds = xmlNode.SelectSingleNode("ReS_Ds").GetAttributes("value", 0.0);
-            fyk = xmlNode.SelectSingleNode("ReS_Fyk").GetAttributes("value", 0.0);
-            shape = xmlNode.SelectSingleNode("ReS_Shape").GetAttributes("value", 0);
-            bond = xmlNode.SelectSingleNode("ReS_Bond").GetAttributes("value", 0);
-            count = xmlNode.SelectSingleNode("ReS_Count").GetAttributes("value", 0);
         }
     }
 }
