@@ -35,16 +35,7 @@ namespace SellaVia
         public static T GetValue<T>(string section, string key, T defaultValue)
         {
             XElement value = Find(section, key);
-            if (value == null)
-                return defaultValue;
-            try
-            {
-                return (T)Convert.ChangeType(value.Value, typeof(T), CultureInfo.InvariantCulture);
-            }
-            catch (Exception ex) when (ex is FormatException || ex is InvalidCastException || ex is OverflowException)
-            {
-                return defaultValue;
-            }
+            return value == null ? defaultValue : XML.ChangeType(value.Value, defaultValue, CultureInfo.InvariantCulture);
         }
 
         public static void SetValue(string section, string key, object value)

@@ -20,11 +20,15 @@ namespace SellaVia
         public static T GetAttributes<T>(this XmlNode node, string attribute, T defaultValue)
         {
             XmlAttribute att = node == null || node.Attributes == null ? null : node.Attributes[attribute];
-            if (att == null)
-                return defaultValue;
+            return att == null ? defaultValue : ChangeType(att.Value, defaultValue, CultureInfo.CurrentCulture);
+        }
+
+        /// <summary>Converts the text to T in the culture; a value that does not parse gives the default.</summary>
+        internal static T ChangeType<T>(string text, T defaultValue, IFormatProvider culture)
+        {
             try
             {
-                return (T)Convert.ChangeType(att.Value, typeof(T), CultureInfo.CurrentCulture);
+                return (T)Convert.ChangeType(text, typeof(T), culture);
             }
             catch (Exception ex) when (ex is FormatException || ex is InvalidCastException || ex is OverflowException)
             {
