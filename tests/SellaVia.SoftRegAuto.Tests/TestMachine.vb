@@ -76,11 +76,10 @@ Friend Module TestMachine
             Environment.SetEnvironmentVariable("XAUTHORITY", Nothing)
             ' The connection stays open, so that the server lives until the test run ends.
             Dim watch = Stopwatch.StartNew()
-            While XOpenDisplay(IntPtr.Zero) = IntPtr.Zero
-                If watch.Elapsed.TotalSeconds > 20 Then Exit While
+            Do
+                If XOpenDisplay(IntPtr.Zero) <> IntPtr.Zero Then Return
                 Thread.Sleep(100)
-            End While
-            If watch.Elapsed.TotalSeconds <= 20 Then Return
+            Loop While watch.Elapsed.TotalSeconds < 20
         End If
         server.WaitForExit(5000)
         SyncLock errors
