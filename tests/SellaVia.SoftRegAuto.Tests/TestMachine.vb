@@ -49,17 +49,14 @@ Friend Module TestMachine
     Private UiStartFailure As Exception
 
     Private Declare Function XOpenDisplay Lib "libX11.so.6" (Name As IntPtr) As IntPtr
-    Private Declare Function XCloseDisplay Lib "libX11.so.6" (Display As IntPtr) As Integer
 
     ''' <summary>Makes sure that the forms find an X server: where the display that the test run was
     ''' given (by xvfb-run) does not answer, an Xvfb of the tests' own is started on a display that
     ''' it picks itself, and it ends with the test run's last connection.</summary>
     Private Sub EnsureDisplay()
-        Dim display = XOpenDisplay(IntPtr.Zero)
-        If display <> IntPtr.Zero Then
-            XCloseDisplay(display)
-            Return
-        End If
+        ' A connection that answers stays open: an X server resets when its last client leaves, and
+        ' refuses the forms' connection while it does.
+        If XOpenDisplay(IntPtr.Zero) <> IntPtr.Zero Then Return
         Dim server = Process.Start(New ProcessStartInfo("Xvfb", "-displayfd 1 -nolisten tcp -terminate -screen 0 1280x1024x24") With {
             .UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True})
         Dim errors As New Text.StringBuilder
