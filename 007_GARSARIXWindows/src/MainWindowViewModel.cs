@@ -84,6 +84,10 @@ namespace GARSARIX.Windows
             
             // Runs last, after m_loadSave is set, so the title can read the current file name.
             SetWindowText();
+            // A restart after a crash gets the restoration the crash saved (Program) as its argument.
+            string[] args = Environment.GetCommandLineArgs();
+            if (args.Length > 1)
+                LoadFile(args[1]);
         }
         private void NewCmd_Executed(object sender, ExecutedRoutedEventArgs e)
 		{

@@ -71,9 +71,11 @@ namespace GARSARIX.Windows
 
         private void Current_DispatcherUnhandledException(object sender, System.Windows.Threading.DispatcherUnhandledExceptionEventArgs e)
         {
+            string restoration = null;
             try
             {
-                ApplicationServices.getService<IDataElementService>().Root.SaveRestoration();
+                // The restart hands the restoration on as its argument; the main window loads it.
+                restoration = "\"" + ApplicationServices.getService<IDataElementService>().Root.SaveRestoration() + "\"";
             }
             catch
             {
@@ -84,6 +86,7 @@ namespace GARSARIX.Windows
             // Restart app
             frmExceptionInfo.UnhandledException = true;
             frmExceptionInfo.ShowAppRestartCheckBox = true;
+            frmExceptionInfo.RestartArguments = restoration;
             frmExceptionInfo.ShowReportErrorLabel = true;
             // Debug app
             frmExceptionInfo.ShowDebugButton = true;

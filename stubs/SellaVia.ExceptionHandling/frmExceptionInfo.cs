@@ -37,6 +37,9 @@ namespace SellaVia.ExceptionHandling
 
         public bool ShowDebugButton { get; set; }
 
+        /// <summary>The command line arguments the restarted program gets; none when null.</summary>
+        public string RestartArguments { get; set; }
+
         protected override void OnLoad(EventArgs e)
         {
             Text = UnhandledException ? "Unhandled error: the program ends" : "Error";
@@ -51,7 +54,7 @@ namespace SellaVia.ExceptionHandling
         {
             base.OnFormClosed(e);
             if (restartCheckBox.Checked)
-                Process.Start(Assembly.GetEntryAssembly().Location);
+                Process.Start(Assembly.GetEntryAssembly().Location, RestartArguments);
         }
     }
 }
