@@ -46,7 +46,7 @@ namespace GARSARIX.MergedReport
 
             cancelled = false;
             GraphicImagen imagen = new GraphicImagen();
-            ReportGenerator generator = new ReportGenerator(null, true);
+            ReportGenerator generator = new ReportGenerator(null, true) { PageStartNr = window.PageStartNr };
             List<XpsDocument> reports = new List<XpsDocument>();
             List<string> reportFiles = new List<string>();
             MergedReportProgress progress = new MergedReportProgress { Owner = window.Owner };

@@ -61,6 +61,12 @@ namespace GARSARIX.MergedReport
             get { return this.projects[0].PostionsToUse.Where(reportPos => reportPos.CheckState == System.Windows.Automation.ToggleState.On); }
         }
 
+        /// <summary>The number of the merged report's first page; 1 when the spinner holds none.</summary>
+        public int PageStartNr
+        {
+            get { return (int)(this.starNrSpinner.Value ?? 1); }
+        }
+
         private void PDFReport_Click(object sender, RoutedEventArgs e)
         {
             // The caller reads ExportFormat after the dialog closes; DialogResult true tells it to

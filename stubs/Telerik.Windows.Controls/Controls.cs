@@ -60,6 +60,12 @@ namespace Telerik.Windows.Controls
     /// <summary>A numeric input; the stand-in is a plain text box.</summary>
     public class RadNumericUpDown : TextBox
     {
+        /// <summary>The number in the box; null when it holds none.</summary>
+        public double? Value
+        {
+            get { double value; return double.TryParse(Text, out value) ? value : (double?)null; }
+            set { Text = value.ToString(); }
+        }
     }
 
     public class RadListBox : ListBox
