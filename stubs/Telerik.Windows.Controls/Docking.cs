@@ -2,6 +2,7 @@
 // the sides of a DockPanel around the document host, pane groups as tab controls, panes as tabs.
 // Panes cannot be dragged; the layout saved and loaded is which panes are hidden and which tab
 // each group shows.
+using System;
 using System.IO;
 using System.Linq;
 using System.Windows;
@@ -78,8 +79,9 @@ namespace Telerik.Windows.Controls
             foreach (XElement group in layout.Elements("RadPaneGroup"))
             {
                 RadPaneGroup match = groups.FirstOrDefault(g => g.Name == (string)group.Attribute("Name"));
+                // A layout saved before the tabs were laid out holds -1; a group then shows its first tab.
                 if (match != null)
-                    match.SelectedIndex = (int)group.Attribute("SelectedIndex");
+                    match.SelectedIndex = Math.Max((int)group.Attribute("SelectedIndex"), 0);
             }
         }
 
