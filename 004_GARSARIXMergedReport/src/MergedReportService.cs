@@ -47,6 +47,7 @@ namespace GARSARIX.MergedReport
             cancelled = false;
             GraphicImagen imagen = new GraphicImagen();
             ReportGenerator generator = new ReportGenerator(null, true);
+            generator.TakeReportSettings();
             List<XpsDocument> reports = new List<XpsDocument>();
             List<string> reportFiles = new List<string>();
             MergedReportProgress progress = new MergedReportProgress { Owner = window.Owner };

@@ -70,6 +70,20 @@ namespace GARSARIX.ViewModel
         /// <summary>Marks the pages of a position whose design failed.</summary>
         public bool Showwatermaker { get; set; }
 
+        /// <summary>
+        /// Takes the report choices of the main window, which the "Report" settings keep under the
+        /// names of these members: full or short report, first page number, prefix and suffix of
+        /// the page numbers, and the mark of failed designs.
+        /// </summary>
+        public void TakeReportSettings()
+        {
+            bFull = SellaVia.Setting.GetValue("Report", nameof(bFull), true);
+            PageStartNr = SellaVia.Setting.GetValue("Report", nameof(PageStartNr), 1);
+            PageNrPrefix = SellaVia.Setting.GetValue("Report", nameof(PageNrPrefix), "");
+            PageNrSuffix = SellaVia.Setting.GetValue("Report", nameof(PageNrSuffix), "");
+            Showwatermaker = SellaVia.Setting.GetValue("Report", nameof(Showwatermaker), false);
+        }
+
         /// <summary>The temporary XPS file of the last report written.</summary>
         public string ReportFileName
         {

@@ -1,13 +1,21 @@
 using System;
+using System.Collections.Generic;
+using System.ComponentModel;
+using System.Data;
+using System.Linq;
 using GARSARIX.Contracts;
+using GARSARIX.Services;
 using GARSARIX.ViewModel.Resources;
+using SellaVia.Measurement;
 
 namespace GARSARIX.ViewModel
 {
     /// <summary>
     /// The result pane: the report of the current position as FlowDocument XAML, written when its
     /// calculation has finished and emptied when the results are cleared or another position is
-    /// chosen. The shown report is put out by Preview, Print, PdfOutput and XpsOutput.
+    /// chosen. The shown report is put out by Preview, Print, PdfOutput and XpsOutput. The main
+    /// window's ribbon binds to it too: the inputs of the selected position, which it writes to
+    /// the position, and the report choices, which the "Report" settings keep for every report.
     /// </summary>
     public class ResultViewModel : ResultViewModelBase, ICalculationCalculatedListener, ICalculationClearedListener
     {
@@ -23,6 +31,9 @@ namespace GARSARIX.ViewModel
                 if (e.PropertyName == "IModel")
                     Report = string.Empty;
             };
+            var notifier = ViewController as INotifyPropertyChanged;
+            if (notifier != null)
+                notifier.PropertyChanged += OnPositionInputChanged;
         }
 
         public override string HeaderText
@@ -43,6 +54,7 @@ namespace GARSARIX.ViewModel
         public void OnCalculated(object sender, IResults result)
         {
             generator.Pos2Report = Position;
+            generator.TakeReportSettings();
             Report = generator.DetailReport();
         }
 
@@ -81,8 +93,252 @@ namespace GARSARIX.ViewModel
                 return;
             SellaVia.Setting.SetValue("Report", "ExportFormat", exportFormat);
             generator.Pos2Report = Position;
+            generator.TakeReportSettings();
             generator.CreateXpsReport();
             generator.showReport();
         }
+
+        #region The ribbon's inputs: the selected position's concrete, reinforcement, fire and design values, and the report choices
+
+        private IList<string> concretes;
+
+        /// <summary>The concrete classes the database holds.</summary>
+        public IList<string> Concretes
+        {
+            get
+            {
+                var database = ApplicationServices.getService<IDataBaseService>();
+                if (concretes == null && database != null)
+                    concretes = database.readDataTable("select Description from TAB_CONCRETES", "TAB_CONCRETES").Rows
+                        .Cast<DataRow>().Select(row => (string)row["Description"]).ToList();
+                return concretes;
+            }
+        }
+
+        public string Concrete
+        {
+            get => Position?.Basement.Concrete;
+            set => Position.Basement.Concrete = value;
+        }
+
+        public bool IsCracked
+        {
+            get => Position?.Basement.IsCracked ?? false;
+            set => Position.Basement.IsCracked = value;
+        }
+
+        /// <summary>The thickness of the member in mm.</summary>
+        public double Thickness
+        {
+            get => Position?.Basement.Thickness[Linear.mm] ?? 0;
+            set => Position.Basement.Thickness[Linear.mm] = value;
+        }
+
+        /// <summary>The concrete cover in mm.</summary>
+        public double ConcreteCover
+        {
+            get => Position?.Basement.Cnom[Linear.mm] ?? 0;
+            set => Position.Basement.Cnom[Linear.mm] = value;
+        }
+
+        /// <summary>1: dense reinforcement, 0: wide reinforcement (the factors psi_re of the cores).</summary>
+        public int Reinforcement
+        {
+            get => Position?.Basement.Reinforcement ?? 0;
+            set => Position.Basement.Reinforcement = value;
+        }
+
+        public bool IsSplittingReinforced
+        {
+            get => Position?.Basement.IsSplittingReinforced ?? false;
+            set => Position.Basement.IsSplittingReinforced = value;
+        }
+
+        /// <summary>0: none, 1: straight edge reinforcement, 2: straight edge reinforcement and stirrups.</summary>
+        public int EdgeReinforcement
+        {
+            get => Position?.Basement.EdgeReinforcement ?? 0;
+            set => Position.Basement.EdgeReinforcement = value;
+        }
+
+        /// <summary>Supplementary reinforcement for tension.</summary>
+        public bool IsSupplementaryReinforced
+        {
+            get => Position?.Basement.IsSupplementaryReinforced ?? false;
+            set => Position.Basement.IsSupplementaryReinforced = value;
+        }
+
+        /// <summary>Supplementary reinforcement for shear.</summary>
+        public bool IsSupplementaryReinforcedShear
+        {
+            get => Position?.Basement.IsSupplementaryReinforcedShear ?? false;
+            set => Position.Basement.IsSupplementaryReinforcedShear = value;
+        }
+
+        /// <summary>No supplementary reinforcement: setting it removes both.</summary>
+        public bool IsNotSupplementaryReinforced
+        {
+            get => !IsSupplementaryReinforced && !IsSupplementaryReinforcedShear;
+            set
+            {
+                if (value)
+                    IsSupplementaryReinforced = IsSupplementaryReinforcedShear = false;
+            }
+        }
+
+        /// <summary>The bar diameter in mm, the yield strength in N/mm², the shape (0 hooked, 1
+        /// straight), the bond (0 good, 1 medium) and the number of legs of the supplementary
+        /// reinforcement for tension; ReS_ the same for shear.</summary>
+        public double ReT_Ds
+        {
+            get => Position?.SupReT.ReT_Ds ?? 0;
+            set => Position.SupReT.ReT_Ds = value;
+        }
+
+        public double ReT_Fyk
+        {
+            get => Position?.SupReT.ReT_Fyk ?? 0;
+            set => Position.SupReT.ReT_Fyk = value;
+        }
+
+        public int ReT_Shape
+        {
+            get => Position?.SupReT.ReT_Shape ?? 0;
+            set => Position.SupReT.ReT_Shape = value;
+        }
+
+        public int ReT_Bond
+        {
+            get => Position?.SupReT.ReT_Bond ?? 0;
+            set => Position.SupReT.ReT_Bond = value;
+        }
+
+        public int ReT_Count
+        {
+            get => Position?.SupReT.ReT_Count ?? 0;
+            set => Position.SupReT.ReT_Count = value;
+        }
+
+        public double ReS_Ds
+        {
+            get => Position?.SupReS.ReS_Ds ?? 0;
+            set => Position.SupReS.ReS_Ds = value;
+        }
+
+        public double ReS_Fyk
+        {
+            get => Position?.SupReS.ReS_Fyk ?? 0;
+            set => Position.SupReS.ReS_Fyk = value;
+        }
+
+        public int ReS_Shape
+        {
+            get => Position?.SupReS.ReS_Shape ?? 0;
+            set => Position.SupReS.ReS_Shape = value;
+        }
+
+        public int ReS_Bond
+        {
+            get => Position?.SupReS.ReS_Bond ?? 0;
+            set => Position.SupReS.ReS_Bond = value;
+        }
+
+        public int ReS_Count
+        {
+            get => Position?.SupReS.ReS_Count ?? 0;
+            set => Position.SupReS.ReS_Count = value;
+        }
+
+        /// <summary>The fire duration of the active load case.</summary>
+        public FireDuration FireDuration
+        {
+            get => Position?.Loads.ActiveLoad.Fireload.Duration ?? FireDuration.R30;
+            set => Position.Loads.ActiveLoad.Fireload.Duration = value;
+        }
+
+        /// <summary>Fire from more than one side in the active load case.</summary>
+        public bool Multiside
+        {
+            get => Position?.Loads.ActiveLoad.Fireload.Multiside ?? false;
+            set => Position.Loads.ActiveLoad.Fireload.Multiside = value;
+        }
+
+        /// <summary>The permitted maximum utilisation in percent.</summary>
+        public double PermittedMaxUtilisation
+        {
+            get => Position?.Results.PermittedMaxUtilisation ?? 0;
+            set => Position.Results.PermittedMaxUtilisation = value;
+        }
+
+        /// <summary>
+        /// The full report, with the detailed proofs, or the short one, for every report of a
+        /// position and the merged report. The report shown is written anew.
+        /// </summary>
+        public bool FullReport
+        {
+            get
+            {
+                generator.TakeReportSettings();
+                return generator.bFull;
+            }
+            set
+            {
+                SellaVia.Setting.SetValue("Report", nameof(ReportGenerator.bFull), value);
+                if (CalculationService != null && Position != null && CalculationService.SelectedCalculationCore != null)
+                    CalculationService.ShowResults();
+            }
+        }
+
+        /// <summary>The page settings of the reports: the number of the first page, the prefix and
+        /// suffix of the page numbers, and the mark on the pages of a failed design.</summary>
+        public int PageStartNr
+        {
+            get
+            {
+                generator.TakeReportSettings();
+                return generator.PageStartNr;
+            }
+            set => SellaVia.Setting.SetValue("Report", nameof(ReportGenerator.PageStartNr), value);
+        }
+
+        public string PageNrPrefix
+        {
+            get
+            {
+                generator.TakeReportSettings();
+                return generator.PageNrPrefix;
+            }
+            set => SellaVia.Setting.SetValue("Report", nameof(ReportGenerator.PageNrPrefix), value);
+        }
+
+        public string PageNrSuffix
+        {
+            get
+            {
+                generator.TakeReportSettings();
+                return generator.PageNrSuffix;
+            }
+            set => SellaVia.Setting.SetValue("Report", nameof(ReportGenerator.PageNrSuffix), value);
+        }
+
+        public bool Showwatermaker
+        {
+            get
+            {
+                generator.TakeReportSettings();
+                return generator.Showwatermaker;
+            }
+            set => SellaVia.Setting.SetValue("Report", nameof(ReportGenerator.Showwatermaker), value);
+        }
+
+        /// <summary>Another position, or a change of the values above, is shown.</summary>
+        private void OnPositionInputChanged(object sender, PropertyChangedEventArgs e)
+        {
+            string name = e.PropertyName;
+            if (name == "IModel" || name.StartsWith("Basement.") || name.StartsWith("SupRe") || name.StartsWith("Loads.") || name == "Results.PermittedMaxUtilisation")
+                firePropertyChangedEvent(string.Empty);
+        }
+
+        #endregion
     }
 }

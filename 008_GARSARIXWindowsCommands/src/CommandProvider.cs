@@ -21,6 +21,11 @@ namespace GARSARIX.Windows.Commands
         /// </summary>
         public static readonly RoutedUICommand cmdResetLayout = new RoutedUICommand("Reset Window Layout", "cmdResetLayout", typeof(CommandProvider));
 
+        /// <summary>Show the panes of the project explorer and of the project; the client page binds them.</summary>
+        public static readonly RoutedUICommand cmdShowProjectExplorer = new RoutedUICommand("Project Explorer", "cmdShowProjectExplorer", typeof(CommandProvider));
+
+        public static readonly RoutedUICommand cmdShowProject = new RoutedUICommand("Project", "cmdShowProject", typeof(CommandProvider));
+
         public static readonly RoutedUICommand cmdContacts = new RoutedUICommand("Contacts", "cmdContacts", typeof(CommandProvider));
 
         public static readonly RoutedUICommand cmdDalnonoHome = new RoutedUICommand("DALNONO-Home", "cmdDalnonoHome", typeof(CommandProvider));
