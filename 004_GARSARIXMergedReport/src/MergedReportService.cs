@@ -46,7 +46,10 @@ namespace GARSARIX.MergedReport
 
             cancelled = false;
             GraphicImagen imagen = new GraphicImagen();
-            ReportGenerator generator = new ReportGenerator(null, true) { PageStartNr = window.PageStartNr };
+            ReportGenerator generator = new ReportGenerator(null, true);
+            generator.TakeReportSettings();
+            // The merged report's own first page number (the window's spinner) stands over the setting's.
+            generator.PageStartNr = window.PageStartNr;
             List<XpsDocument> reports = new List<XpsDocument>();
             List<string> reportFiles = new List<string>();
             MergedReportProgress progress = new MergedReportProgress { Owner = window.Owner };
