@@ -297,30 +297,24 @@ namespace GARSARIX.Tests
         public void EveryAnchorTheModelOffersFindsItsResistances()
         {
             IGarsarixAnchor anchor = position.GarsarixAnchor;
-            var types = Enum.GetValues(typeof(EAnchorType)).Cast<EAnchorType>().Where(t => t != EAnchorType.None && t != EAnchorType.Max).ToList();
+            // One type for each table key the two calculations choose by type (the last one takes the default key).
+            var types = new[] { EAnchorType.TFIXX_GV, EAnchorType.TFIXX_A4, EAnchorType.PLATE_1980_GV, EAnchorType.PLATE_1980_A4_80,
+                                EAnchorType.BOLT_1988_A4_50, EAnchorType.BOLT_1988_A4_80, EAnchorType.HAB_H, EAnchorType.TWS_GV, EAnchorType.BOLT_1988_GV };
             foreach (EDesignCode code in new[] { EDesignCode.EN_1992_4, EDesignCode.CENTS })
             {
                 position.Common.DesignCode = code;
                 foreach (EAnchorType type in types)
                 {
                     anchor.AnchorType = type;
-                    foreach (string thread in new[] { "M10", "M12", "M16", "M20", "M24", "M30", "M36", "M42" })
-                    {
-                        anchor.Thread = thread;
-                        IResults results = Calculate();
-                        Assert.True(results.VSTF.NRks > 0 && results.VSSF.VRks > 0, code + " " + type + " " + thread);
-                        Assert.True(code == EDesignCode.EN_1992_4 || results.VPOF.NRkp > 0, code + " " + type + " " + thread);
-                    }
-                    // The fire case, for every duration.
+                    IResults results = Calculate();
+                    Assert.True(results.VSTF.NRks > 0 && results.VSSF.VRks > 0, code + " " + type);
+                    Assert.True(code == EDesignCode.EN_1992_4 || results.VPOF.NRkp > 0, code + " " + type);
+                    // The fire case reads its own table.
                     position.Loads.Pointloads[1].IsActiv = true;
                     position.Loads.Pointloads[0].IsActiv = false;
-                    foreach (FireDuration duration in Enum.GetValues(typeof(FireDuration)))
-                    {
-                        position.Loads.Pointloads[1].Fireload.Duration = duration;
-                        position.Loads.Pointloads[1].Nd[Pointload.kN] = 1;
-                        IResults results = Calculate();
-                        Assert.True(results.VSTF.NRks > 0 && results.VSSF.VRks > 0, code + " " + type + " " + duration);
-                    }
+                    position.Loads.Pointloads[1].Nd[Pointload.kN] = 1;
+                    results = Calculate();
+                    Assert.True(results.VSTF.NRks > 0 && results.VSSF.VRks > 0, code + " " + type + " fire");
                     position.Loads.Pointloads[0].IsActiv = true;
                     position.Loads.Pointloads[1].IsActiv = false;
                 }

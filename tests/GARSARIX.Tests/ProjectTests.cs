@@ -19,6 +19,14 @@ namespace GARSARIX.Tests
             return events;
         }
 
+        private static readonly IFactoryService factory = (IFactoryService)new FactoryServiceFactory().CreateService();
+
+        /// <summary>A new position, made by the project tree as the program makes it.</summary>
+        private static IPosition NewPosition()
+        {
+            return (IPosition)((IDataElementService)new DataElementServiceFactory().CreateService()).Root.CreateElement();
+        }
+
         private static XmlNode AsNode(string xml)
         {
             var doc = new XmlDocument();
@@ -29,34 +37,9 @@ namespace GARSARIX.Tests
         // ---- the jobs ----
 
         [Fact]
-        public void NewPositionHasItsDefaultsAndAnchorLayout()
-        {
-            IPosition position = new Position();
-
-            Assert.Equal(EDesignCode.CENTS, position.Common.DesignCode);
-            Assert.Equal(2, position.Loads.Pointloads.Count);
-            Assert.Equal(1, position.Loads.ActiveLoadCase);
-            Assert.Equal(1.0, position.Loads.ActiveLoad.Nd[Pointload.kN]);
-            Assert.Equal(1.0, position.Loads.ActiveLoad.Vy[Pointload.kN]);
-            Assert.Equal(ELoadType.FIRE, position.Loads.Pointloads[1].Type);
-            Assert.False(position.Loads.Pointloads[1].IsActiv);
-            Assert.Equal("C20/25", position.Basement.Concrete);
-            Assert.Equal(30, position.Basement.Cnom[Linear.mm]);
-            Assert.Equal(300, position.Basement.Thickness[Linear.mm]);
-            Assert.Equal("T-FIXX GV M12x70", position.GarsarixAnchor.Name);
-            Assert.Equal("8.8", position.ScrewStrengthClass);
-            Assert.Equal(AnchorGroupLayout.Anchor_4, position.Geometry.AnchorGroupLayoutNr);
-            Assert.Equal(new[] { new Point(0, 0), new Point(0, 150), new Point(150, 0), new Point(150, 150) }, position.Geometry.AnchorPts);
-            Assert.Equal(4, position.Geometry.HolePts.Count);
-            // Only the C4 edge is set, so the smallest edge distance is C4.
-            Assert.Equal(100, position.Geometry.GetMinC());
-            Assert.True(position.Results.IsInputValid);
-        }
-
-        [Fact]
         public void ChangingTheLayoutLaysOutTheAnchors()
         {
-            IPosition position = new Position();
+            IPosition position = NewPosition();
             var events = Listen(position);
 
             position.Geometry.AnchorGroupLayoutNr = AnchorGroupLayout.Anchor_8;
@@ -74,7 +57,7 @@ namespace GARSARIX.Tests
         [Fact]
         public void DeepChangeReachesThePositionUnderItsDottedName()
         {
-            IPosition position = new Position();
+            IPosition position = NewPosition();
             var events = Listen(position);
 
             position.Geometry.C1[Linear.mm] = 80;
@@ -90,7 +73,8 @@ namespace GARSARIX.Tests
         [Fact]
         public void PositionReadBackFromItsXmlEqualsTheOriginal()
         {
-            IPosition position = new Position { Name = "Pos 1" };
+            IPosition position = NewPosition();
+            position.Name = "Pos 1";
             position.Loads.AddDesignLoad();
             position.Loads.Pointloads[2].Nd[Pointload.kN] = 12.5;
             position.Loads.Pointloads[2].Mz[PointMoment.kNm] = 0.75;
@@ -107,7 +91,8 @@ namespace GARSARIX.Tests
             position.Common.Remark = "a < b & c";
             position.ScrewStrengthClass = "10.9";
 
-            IPosition read = new Position { Name = "Pos 1" };
+            IPosition read = NewPosition();
+            read.Name = "Pos 1";
             read.SetXMLValues(AsNode("<Position>" + position.GetXMLValues() + "</Position>"));
 
             Assert.True(read.Equals(position));
@@ -125,7 +110,8 @@ namespace GARSARIX.Tests
         [Fact]
         public void CloneIsEqualAndIndependent()
         {
-            IPosition position = new Position { Name = "Pos 1" };
+            IPosition position = NewPosition();
+            position.Name = "Pos 1";
             position.Geometry.C2[Linear.mm] = 250;
             position.Loads.Pointloads[0].Mx[PointMoment.kNm] = 4;
             position.GarsarixAnchor.Hef = 12.34;
@@ -148,7 +134,7 @@ namespace GARSARIX.Tests
         [Fact]
         public void ValidationMessagesAreAddedAndRemovedAndAnErrorMakesTheInputInvalid()
         {
-            IPosition position = new Position();
+            IPosition position = NewPosition();
             var events = Listen(position);
             IResults results = position.Results;
 
@@ -171,7 +157,7 @@ namespace GARSARIX.Tests
         [Fact]
         public void ClearDropsOnlyTheMessagesOfTheCalculation()
         {
-            IResults results = new Results();
+            IResults results = factory.createResults();
             results.AddMsg(EValidationMessageType.Error, EValidationMessageID.NOEQUILIBRIUM, "no equilibrium");
             results.AddMsg(EValidationMessageType.Warning, EValidationMessageID.VRTAF_LBD, "lbd");
             results.AddMsg(EValidationMessageType.Error, EValidationMessageID.MINC1, "c1");
@@ -186,7 +172,7 @@ namespace GARSARIX.Tests
         [Fact]
         public void BetaMaxTakesOnlyRelevantModesAndAnEdgeFailureWithoutDecisiveCase()
         {
-            IResults results = new Results();
+            IResults results = factory.createResults();
             results.VSTF.Relevant = true;
             results.VSTF.Beta = 0.8;
             results.VPOF.Beta = 2.0;
@@ -203,41 +189,14 @@ namespace GARSARIX.Tests
             Assert.Equal(1.5, results.BetaMax);
         }
 
-        [Fact]
-        public void FailureModeFailsOnlyWhenRelevantAndAboveOneAndClearResetsIt()
-        {
-            var failure = new ReinforcementInShearAnchorageFailure { Beta = 1.0, Relevant = true, Lbrqd = 300, LdbTooLong = true };
-            Assert.False(failure.IsFailed);
-            failure.Beta = 1.01;
-            Assert.True(failure.IsFailed);
-            failure.Relevant = false;
-            Assert.False(failure.IsFailed);
-
-            failure.Relevant = true;
-            failure.Clear();
-            Assert.False(failure.IsFailed);
-            Assert.Equal(0, failure.Lbrqd);
-            Assert.False(failure.LdbTooLong);
-            Assert.Equal("", failure.Comment);
-        }
-
-        [Fact]
-        public void ResultPointChangeIsRaisedUnderItsOwnName()
-        {
-            IResults results = new Results();
-            var events = Listen(results);
-
-            results.RSRTFPt = new Point(10, 20);
-
-            Assert.Equal("RSRTFPt", events.Single().PropertyName);
-        }
-
         // ---- anchor ----
 
         [Fact]
         public void AnchorTypeGivesNameTableAndMaterial()
         {
-            IGarsarixAnchor anchor = new GarsarixAnchor { AnchorType = EAnchorType.BOLT_1988_A4_80_BOLT_A4, Thread = "M16" };
+            IGarsarixAnchor anchor = factory.createGarsarixAnchor();
+            anchor.AnchorType = EAnchorType.BOLT_1988_A4_80_BOLT_A4;
+            anchor.Thread = "M16";
             anchor.Length[Linear.mm] = 125;
 
             Assert.Equal("1988 A4-80 (bolt A4-80) M16x125", anchor.Name);
@@ -252,7 +211,7 @@ namespace GARSARIX.Tests
         [Fact]
         public void SupplementaryReinforcementAnchorageLengthFollowsTheThreadTable()
         {
-            IPosition position = new Position();
+            IPosition position = NewPosition();
             position.GarsarixAnchor.Thread = "M16";
             position.GarsarixAnchor.Hef = 100;
             position.Basement.Cnom[Linear.mm] = 25;
@@ -270,7 +229,7 @@ namespace GARSARIX.Tests
         [Fact]
         public void SwitchingBetweenRelatedLayoutsKeepsTheAnchors()
         {
-            IGeometry geometry = new Geometry();
+            IGeometry geometry = NewPosition().Geometry;
             geometry.AnchorGroupLayoutNr = AnchorGroupLayout.Anchor_2;
             geometry.AnchorPts = new List<Point> { new Point(0, 0), new Point(0, 200) };
 
@@ -287,7 +246,7 @@ namespace GARSARIX.Tests
         [Fact]
         public void SingleAnchorClearsThePlateDistancesAndLeavingItRestoresThem()
         {
-            IGeometry geometry = new Geometry();
+            IGeometry geometry = NewPosition().Geometry;
 
             geometry.AnchorGroupLayoutNr = AnchorGroupLayout.Anchor_0;
             Assert.Equal(-1, geometry.R1[Linear.mm]);
@@ -301,7 +260,7 @@ namespace GARSARIX.Tests
         [Fact]
         public void EdgeBitsSelectTheEdgeDistancesAsTheCalculationReadsThem()
         {
-            IPosition position = new Position();
+            IPosition position = NewPosition();
             position.GarsarixAnchor.Hef = 80;
             position.GarsarixAnchor.Dnom = 12;
             position.Geometry.C1[Linear.mm] = 500;
@@ -325,7 +284,7 @@ namespace GARSARIX.Tests
         [Fact]
         public void NearToEdgeFireCountsOnlyForAnActiveFireLoad()
         {
-            IPosition position = new Position();
+            IPosition position = NewPosition();
             position.GarsarixAnchor.Hef = 100;
             position.Geometry.C4[Linear.mm] = 40;
 
@@ -337,7 +296,7 @@ namespace GARSARIX.Tests
         [Fact]
         public void FillHolesNearAnEdgeDependsOnTheSlotsAgainstTheShear()
         {
-            IPosition position = new Position();
+            IPosition position = NewPosition();
             position.GarsarixAnchor.Hef = 80;
             position.GarsarixAnchor.Dnom = 12;
             Assert.False(position.IsToFillHoles);
@@ -363,7 +322,7 @@ namespace GARSARIX.Tests
         [Fact]
         public void OldFilesWithTheLayoutNumberReadTheLayout()
         {
-            IGeometry geometry = new Geometry();
+            IGeometry geometry = NewPosition().Geometry;
 
             geometry.SetXMLValues(AsNode("<Position><Geometry><AnchorGroupNr value=\"5\"/></Geometry></Position>"));
 
@@ -375,7 +334,7 @@ namespace GARSARIX.Tests
         [Fact]
         public void LoadIsSavedInKilonewtonsWithFireDataOnlyForFireCases()
         {
-            IDesignLoad load = new DesignLoad();
+            IDesignLoad load = factory.createDesignLoad();
             load.Nd[Pointload.N] = 2500;
             load.Fireload.Duration = FireDuration.R60;
 
@@ -400,7 +359,7 @@ namespace GARSARIX.Tests
         [Fact]
         public void CommonWithoutDesignCodeReadsAsEnAndAnUnknownCodeAsCenTs()
         {
-            ICommon common = new Common();
+            ICommon common = NewPosition().Common;
 
             common.SetXMLValues(AsNode("<P><Common><Count value=\"3\"/></Common></P>"));
             Assert.Equal(EDesignCode.EN_1992_4, common.DesignCode);

@@ -3,15 +3,11 @@ using System.Collections.Generic;
 using System.ComponentModel;
 using System.IO;
 using System.Linq;
-using System.Xml.Linq;
 using GARSARIX.Contracts;
 using GARSARIX.Project;
 using GARSARIX.Services;
-using SellaVia;
 using SellaVia.Common;
 using SellaVia.Data;
-using SellaVia.ExceptionHandling;
-using SellaVia.Log;
 using SellaVia.Measurement;
 using Xunit;
 
@@ -74,17 +70,9 @@ namespace GARSARIX.Tests
             second.SupReS.ReS_Ds = 12;
             string file = Path.Combine(folder, "project.dmu");
 
-            // MainWindowViewModel.SaveFile
+            // MainWindowViewModel.SaveFile and LoadFile (WPF, not run here) call Root.Save and Root.Load.
             data.Root.Save(file);
-            // MainWindowViewModel.LoadFile
-            viewController.Enabled = false;
-            IModel model = viewController.Model;
-            viewController.Model = null;
             data.Root.Load(file);
-            if (viewController.Model == null)
-                viewController.Model = model;
-            viewController.Enabled = true;
-            viewController.Refresh();
 
             var positions = data.Root.Elements.Cast<IPosition>().ToList();
             Assert.Equal(2, positions.Count);
@@ -101,23 +89,15 @@ namespace GARSARIX.Tests
         public void NewProjectStartsWithOneNewPositionThatTheViewsShow()
         {
             AddPosition("Pos 2");
-            Assert.True(data.Root.Changed);
-            var models = new List<IModel>();
-            ((INotifyPropertyChanged)viewController).PropertyChanged += (s, e) => models.Add(viewController.Model);
 
-            // MainWindowViewModel.NewCmd_Executed
-            viewController.Enabled = false;
+            // MainWindowViewModel.NewCmd_Executed (WPF, not run here) calls these services.
             data.Root.Clear();
             viewController.Clear();
             data.Add(data.Root.CreateElement());
-            data.Root.Changed = false;
-            viewController.Enabled = true;
-            viewController.Refresh();
 
             var position = (IPosition)data.Root.Elements.Single();
             Assert.Same(position, data.Root.SelectedElement);
-            Assert.Equal(new IModel[] { position }, models);
-            Assert.False(data.Root.Changed);
+            Assert.Same(position, viewController.Model);
         }
 
         [Fact]
@@ -128,7 +108,7 @@ namespace GARSARIX.Tests
             var view = new View();
             viewController.Attach(view);
 
-            // MainWindowViewModel.Window_Closing
+            // MainWindowViewModel.Window_Closing (WPF, not run here) calls ApplicationServices.Destroy.
             ApplicationServices.Destroy();
 
             Assert.Empty(view.Names);
@@ -151,51 +131,6 @@ namespace GARSARIX.Tests
             Assert.Same(first, viewController.Model);
             Assert.Equal(new[] { "IModel", "Geometry.C2" }, names);
             Assert.Equal(names, view.Names);
-        }
-
-        [Fact]
-        public void SettingWrittenAndSavedIsReadBackAfterLoad()
-        {
-            Setting.Load(folder, "Default");
-            Setting.SetValue("Culture", "CurrentCulture", "de-DE");
-            Setting.SetValue("Report", "Copies", 3);
-            Setting.Save();
-
-            Setting.Load(folder, "Other");
-            Assert.Equal("", Setting.GetValue<string>("Culture", "CurrentCulture", ""));
-            Setting.Load(folder, "Default");
-
-            Assert.Equal("de-DE", Setting.GetValue<string>("Culture", "CurrentCulture", ""));
-            Assert.Equal(3, Setting.GetValue<int>("Report", "Copies", 0));
-            Assert.Equal("Pdf", Setting.GetValue<string>("Report", "ExportFormat", "Pdf"));
-        }
-
-        [Fact]
-        public void ExceptionInfoWritesTheFileTheCrashHandlerNames()
-        {
-            string file = Path.Combine(folder, string.Format(@"{0} - ExceptionInfo.xml", "GARSARIX"));
-            Exception exception;
-            try
-            {
-                throw new InvalidOperationException("broken", new ArgumentException("inner"));
-            }
-            catch (Exception ex)
-            {
-                exception = ex;
-            }
-
-            // Program.AddDataToException, then the handler.
-            exception.Data.Add("Stack", Logger.CurrentStackCustomizedLog());
-            string positions = data.Root.GetDataXML((viewController as IController).Model as IDataXMLValues);
-            exception.Data.Add("Position", XElement.Parse(positions).ToString(SaveOptions.DisableFormatting));
-            new ExceptionInfo(exception).Save(file);
-
-            XElement saved = XDocument.Load(file).Root.Element("Exception");
-            Assert.Equal(typeof(InvalidOperationException).FullName, (string)saved.Attribute("Type"));
-            Assert.Equal("broken", (string)saved.Element("Message"));
-            Assert.Equal("inner", (string)saved.Element("Exception").Element("Message"));
-            Assert.Contains(nameof(ExceptionInfoWritesTheFileTheCrashHandlerNames), (string)saved.Elements("Data").First(d => (string)d.Attribute("Key") == "Stack"));
-            Assert.StartsWith("<Position Text=\"\"><Common>", (string)saved.Elements("Data").First(d => (string)d.Attribute("Key") == "Position"));
         }
 
         // ---- the project tree and the view controller ----

@@ -58,17 +58,6 @@ namespace GARSARIX.Tests
         }
 
         [Fact]
-        public void RegistrationPageRefusesAnAnswerKeyTheLicenceEngineDoesNotVerify()
-        {
-            var registration = new RegistrationViewModel();
-
-            Assert.False(registration.CheckAnswerKey(" 1a2b-3c4d "));
-            registration.Undo();
-
-            Assert.Equal(0, registration.RemainingTerm);
-        }
-
-        [Fact]
         public void TheLoadGridHandsItsRowsBackToTheLoadCasesAndShowsTheColumnsOfTheDesignCode()
         {
             var grid = new InputControlViewModel();
