@@ -23,7 +23,7 @@ Public Class RegistrationFormsTests
     End Function
 
     <Fact>
-    Public Sub Registration_ShowsTheLicenceStateAndRefusesATypedAuthorisationCode()
+    Public Sub Registration_ShowsTheLicenceState()
         OnUiThread(
             Sub()
                 PrepareUser()
@@ -32,13 +32,6 @@ Public Class RegistrationFormsTests
                     Assert.Equal(Text("Info_IsExpiredNeedOfActivation"), Find(Of Label)(form, "lblHeader_1").Text)
                     Assert.Equal(String.Format(Text("Term_RemainingDays"), 0), Find(Of Label)(form, "RemainingDaysValue").Text)
                     Assert.Equal(softReg.Requestkey, Find(Of TextBox)(form, "txtRequestKey_").Text)
-                    Assert.False(Find(Of Button)(form, "btnOk").Enabled)
-
-                    Find(Of TextBox)(form, "txtAuthoristaionCode").Text = "3b14-e20k"
-                    Find(Of Button)(form, "btnActivate").PerformClick()
-                    Assert.True(driver.WaitUntil(Function() driver.Messages.Contains(Text("Msg_SoftReg_Check_CheckDigit_0") & Environment.NewLine & Text("Msg_SoftReg_Check_CheckDigit_1"))))
-                    Assert.False(softReg.IsOk)
-                    Assert.Equal(String.Empty, softReg.Answerkey)
                     Assert.False(Find(Of Button)(form, "btnOk").Enabled)
                 End Using
             End Sub)

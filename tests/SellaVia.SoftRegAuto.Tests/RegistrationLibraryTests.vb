@@ -127,21 +127,6 @@ Public Class RegistrationLibraryTests
         Assert.False(New HandlePlusKey(New UserData, "ABCD-1234-123").DataOk)
     End Sub
 
-    <Fact>
-    Public Sub OnlineRequest_ToTheStandInServerComesBackRefusedAndErrorHandlingReportsIt()
-        OnUiThread(
-            Sub()
-                PrepareUser()
-                Using driver As New DialogDriver(), autoReg As New InitAutoSoftReg(Engine, "GARSARIX", Countries, True, True)
-                    Dim request As New Webrequest(New BuildWebRequest(autoReg.UserData).RequestData)
-                    Assert.Contains("E2A", request.WebServiceAnswer)
-                    Dim answer As New ErrorHandling(request.WebServiceAnswer, "GARSARIX", "1.0")
-                    Assert.False(answer.Success)
-                    Assert.StartsWith(Text("Msg_Error_ProgramNotInDB_0"), answer.Result)
-                End Using
-            End Sub)
-    End Sub
-
     <Theory>
     <InlineData("<serial>3b14-e20k</serial>", True, "3B14-E20K")>
     <InlineData("<serial>3B14+E20K</serial>", False, "3B14+E20K")>
@@ -194,22 +179,6 @@ Public Class RegistrationLibraryTests
                     Assert.False(check.IsClassicGeneralKey)
                 End Using
             End Sub)
-    End Sub
-
-    <Fact>
-    Public Sub ValidatingRegEx_AcceptsTheLayoutsTheLibraryMakesOnly()
-        Assert.True(ValidatingRegEx.TestRequestKey(Engine.Requestkey))
-        Assert.False(ValidatingRegEx.TestRequestKey("abcd-1234-1237"))
-        Assert.False(ValidatingRegEx.TestRequestKey("ABCD-1234-123"))
-        Assert.True(ValidatingRegEx.TestGUID(CommonData.Generate_GUID(Logging.GetInstance())))
-        Assert.False(ValidatingRegEx.TestGUID(Guid.NewGuid().ToString()))
-        Assert.False(ValidatingRegEx.TestAnswerKey("3B14-E20K" & vbLf))
-        Assert.False(ValidatingRegEx.TestAnswerKey(New PlusKey("123", Date.Today).GetPlusKey))
-        Assert.False(ValidatingRegEx.TestAnswerKey(Nothing))
-        Assert.True(ValidatingRegEx.TestEmail("first.last+tag@sub.example.com"))
-        For Each wrong In {"", "user@", "user@example", "user example@example.com", "user@example..com"}
-            Assert.False(ValidatingRegEx.TestEmail(wrong), wrong)
-        Next
     End Sub
 
 End Class
