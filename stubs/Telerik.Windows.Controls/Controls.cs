@@ -16,7 +16,7 @@ namespace Telerik.Windows.Controls
     /// <summary>The main window of a ribbon application.</summary>
     public class RadRibbonWindow : Window
     {
-        public static bool IsWindowsThemeEnabled { get; set; } = true;
+        public static bool IsWindowsThemeEnabled { get; set; }
     }
 
     public class Theme

@@ -1,7 +1,7 @@
 // Stand-in for the devDept Eyeshot 3D viewport control (a renderer; not available). Model is a
 // plain WPF control that holds the scene the program builds (entities, labels, materials), its
-// view settings and its toolbar; it renders no 3D scene, so nothing lies under the mouse and an
-// image written from it is blank.
+// view settings and its toolbar; it renders no 3D scene, so it keeps no view, nothing lies under
+// the mouse, the default toolbar buttons do nothing and an image written from it is blank.
 using System;
 using System.Collections.Generic;
 using System.Windows;
@@ -17,7 +17,6 @@ namespace devDept.Eyeshot
 {
     public class Model : System.Windows.Controls.ContentControl, IDisposable
     {
-        private Camera camera = new Camera();
         private readonly OriginSymbol originSymbol = new OriginSymbol();
 
         public Model()
@@ -60,8 +59,8 @@ namespace devDept.Eyeshot
 
         public System.Drawing.Color SelectionColor { get; set; }
 
-        /// <summary>The mouse action chosen on the toolbar; None while the mouse picks.</summary>
-        public actionType ActionMode { get; set; }
+        /// <summary>The mouse action chosen on the toolbar; None, as the default buttons do nothing.</summary>
+        public actionType ActionMode { get; }
 
         /// <summary>The pixel size of the first viewport; setting it sizes the control too.</summary>
         public System.Drawing.Size Size
@@ -124,43 +123,31 @@ namespace devDept.Eyeshot
 
         public void SetView(viewType view)
         {
-            camera.View = view;
-            camera.Left = 0;
-            camera.Down = 0;
         }
 
-        /// <summary>Turns the view by degrees to the left.</summary>
         public void RotateLeft(double degrees)
         {
-            camera.Left += degrees;
         }
 
         public void RotateDown(double degrees)
         {
-            camera.Down += degrees;
         }
 
         public void ZoomFit()
         {
-            camera.Zoom = 1;
-            camera.PanDown = 0;
         }
 
-        /// <summary>Zooms out by percent.</summary>
         public void ZoomOut(double percent)
         {
-            camera.Zoom /= 1 + percent / 100;
         }
 
-        /// <summary>Moves the view down by pixels.</summary>
         public void PanDown(double pixels)
         {
-            camera.PanDown += pixels;
         }
 
         public void SaveView(out Camera savedCamera)
         {
-            savedCamera = camera.Copy();
+            savedCamera = new Camera();
         }
 
         /// <summary>The mouse position on the control.</summary>
@@ -207,26 +194,6 @@ namespace devDept.Eyeshot
         {
             Entities.Clear();
             Labels.Clear();
-        }
-
-        /// <summary>The actions of the default toolbar buttons.</summary>
-        internal void ToolBarButtonClicked(ToolBarButton button)
-        {
-            switch (button.Name)
-            {
-                case "Home":
-                    SetView(viewType.Top);
-                    ZoomFit();
-                    break;
-                case "ZoomFit":
-                    ZoomFit();
-                    break;
-                default:
-                    actionType action = (actionType)Enum.Parse(typeof(actionType), button.Name);
-                    ActionMode = ActionMode == action ? actionType.None : action;
-                    break;
-            }
-            Invalidate();
         }
     }
 
@@ -284,11 +251,7 @@ namespace devDept.Eyeshot
             Panel = new System.Windows.Controls.StackPanel { Orientation = System.Windows.Controls.Orientation.Horizontal, HorizontalAlignment = HorizontalAlignment.Left };
             ToolBarButtonList defaults = new ToolBarButtonList(this);
             foreach (string name in new[] { "Home", "ZoomWindow", "Zoom", "Pan", "Rotate", "ZoomFit" })
-            {
-                ToolBarButton button = new ToolBarButton(null, name, name, ToolBarButton.styleType.PushButton, true);
-                button.Click += (sender, e) => owner.ToolBarButtonClicked((ToolBarButton)sender);
-                defaults.Add(button);
-            }
+                defaults.Add(new ToolBarButton(null, name, name, ToolBarButton.styleType.PushButton, true));
             Buttons = defaults;
         }
 
@@ -379,18 +342,18 @@ namespace devDept.Eyeshot
 
     public class Grid
     {
-        public bool Visible { get; set; } = true;
+        public bool Visible { get; set; }
 
         public bool AutoSize { get; set; }
 
-        public bool AutoStep { get; set; } = true;
+        public bool AutoStep { get; set; }
 
-        public double Step { get; set; } = 10;
+        public double Step { get; set; }
     }
 
     public class CoordinateSystemIcon
     {
-        public bool Visible { get; set; } = true;
+        public bool Visible { get; set; }
 
         public Brush ArrowColorX { get; set; }
 
@@ -399,22 +362,12 @@ namespace devDept.Eyeshot
 
     public class OriginSymbol
     {
-        public bool Visible { get; set; } = true;
+        public bool Visible { get; set; }
     }
 
-    /// <summary>A saved view: direction, turns, zoom and pan.</summary>
+    /// <summary>A saved view; the stand-in keeps no view.</summary>
     public class Camera
     {
-        internal viewType View;
-        internal double Left;
-        internal double Down;
-        internal double Zoom = 1;
-        internal double PanDown;
-
-        internal Camera Copy()
-        {
-            return (Camera)MemberwiseClone();
-        }
     }
 
     public class EntityList : List<Entity>
@@ -521,11 +474,7 @@ namespace devDept.Eyeshot
 
     public enum actionType
     {
-        None,
-        ZoomWindow,
-        Zoom,
-        Pan,
-        Rotate
+        None
     }
 }
 
