@@ -238,15 +238,16 @@ Public Class EmailHandling
 
     ''' <summary>
     ''' With OfflineRequest False, builds the URI body and starts the mail program. With it True,
-    ''' builds the plain-text body and offers to save it to a file.
+    ''' builds the plain-text body and offers to save it to a file. True when the mail program
+    ''' started or the request was saved.
     ''' </summary>
-    Public Shared Sub SendEmailWithRequestForRegistration(_UserData As UserData,
+    Public Shared Function SendEmailWithRequestForRegistration(_UserData As UserData,
                                                           UserDataEx_ As UserDataEx,
                                                           requestForProgramName As String,
                                                           _SoftReg As IHDSoftReg,
                                                           FlagEmailOnlineStatus As Boolean,
                                                           Optional NoEmailClient As Boolean = False,
-                                                          Optional OfflineRequest As Boolean = False)
+                                                          Optional OfflineRequest As Boolean = False) As Boolean
 
         Dim MailBody As String = String.Empty
 
@@ -305,16 +306,16 @@ Public Class EmailHandling
                 OfflineRequest = True Then
                 MailBody = String.Empty
                 MailBody = BuildMailBody(_UserData, UserDataEx_, _SoftReg, FlagEmailOnlineStatus, True)
-                TrySaveRegistrationRequestToFile(MailBody)
+                _EmailWasSend = TrySaveRegistrationRequestToFile(MailBody) OrElse _EmailWasSend
             End If
-
-    End Sub
+        Return _EmailWasSend
+    End Function
 
     ''' <summary>
     ''' A null or empty body shows nothing. The confirmation and Explorer only follow when the
-    ''' dialog reports a save.
+    ''' dialog reports a save, and only then is True returned.
     ''' </summary>
-    Public Shared Sub TrySaveRegistrationRequestToFile(_mailBody As String)
+    Public Shared Function TrySaveRegistrationRequestToFile(_mailBody As String) As Boolean
 
         If Not String.IsNullOrEmpty(_mailBody) Then
 
@@ -338,9 +339,10 @@ Public Class EmailHandling
                 End Try
 
             End If
+            Return dlg.Saved
         End If
-
-    End Sub
+        Return False
+    End Function
 
     ''' <summary>
     ''' Reads the Shared STR_newLine, so the line breaks in this body depend on the last

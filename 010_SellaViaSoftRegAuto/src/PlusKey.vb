@@ -109,8 +109,9 @@ Public Class PlusKey
 
   Private Sub SetPlusKey()
     Try
-      ' This replaces the encoded date (characters 3 and 5–7, skipping the "+") with the decoded
-      ' date and appends a fresh check digit.
+      ' The check character is checked on the key as typed. Then this replaces the encoded date
+      ' (characters 3 and 5–7, skipping the "+") with the decoded date and a fresh check digit.
+      _CheckDigitOk = CheckDigitProofed(_PlusKey)
       _PlusKey = String.Format("{0}{1}",
                                String.Format("{0}{1}", _PlusKey.Substring(0, 3), EncodeDate(_PlusKey)).ToUpper(),
                                CheckDigitCode(String.Format("{0}{1}", _PlusKey.Substring(0, 3), EncodeDate(_PlusKey)).ToUpper()))
@@ -149,14 +150,13 @@ Public Class PlusKey
   End Property
 
   ''' <summary>
-  ''' This returns True only when both checks pass. Both flags are set either way.
+  ''' This returns True only when both checks pass. Both flags are set either way, the check
+  ''' digit's by SetPlusKey.
   ''' </summary>
   Private Function CheckPlusKey() As Boolean
     If _PlusKeyFailed Then Return False
 
     _ProgramIdCheckOk = VerifyCorrektProgramID()
-
-    _CheckDigitOk = CheckDigitProofed(_PlusKey)
 
     If _ProgramIdCheckOk AndAlso _CheckDigitOk Then
       CheckPlusKey = _CheckDigitOk

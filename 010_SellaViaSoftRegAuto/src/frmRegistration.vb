@@ -479,7 +479,7 @@ Public Class frmRegistration
             ' This applies when the prompt is enabled and the term is at or below
             ' LimitDaysUserDefined. Above 3 days the user is asked, and No ends here. At 3 days or
             ' fewer the request runs without asking. Without the prompt, the request runs directly
-            ' in the ElseIf branch.
+            ' in the ElseIf branch, if the user allows automatic registration.
             If (_SoftReg.RemainingTerm <= _UserDataEx.LimitDaysUserDefined AndAlso
                  _UserDataEx.PromtUserBeforeCheck = True) Then
 
@@ -508,12 +508,7 @@ Public Class frmRegistration
                     RequestWebservice_Handle_UserDefinedWarningTreshold()
                 End If
 
-                ' This also runs after Yes and after the 3-day branch. The IsBusy guard in the
-                ' called method makes it do nothing while the first call's request is still
-                ' running.
-                RequestWebservice_Handle_UserDefinedWarningTreshold()
-
-            ElseIf _SoftReg.RemainingTerm <= _UserDataEx.LimitDaysUserDefined Then
+            ElseIf _SoftReg.RemainingTerm <= _UserDataEx.LimitDaysUserDefined AndAlso _UserData?.UseWebservice Then
                 RequestWebservice_Handle_UserDefinedWarningTreshold()
             Else
                 ' Nothing else to do
@@ -1029,6 +1024,7 @@ Public Class frmRegistration
     Private Sub ProcessActivation(Optional ByVal HasPlusKey As Boolean = False)
         ProgressBar.Visible = False
         AuthorisationCode = txtAuthoristaionCode.Text.Trim()
+        Dim WasActivatedWithPluskey As Boolean = ActivatedWithPluskey
 
         If Not String.IsNullOrEmpty(AuthorisationCode) Then
             Try
@@ -1098,6 +1094,7 @@ Public Class frmRegistration
 
                 Else
                     _log.WriteLogEntry($"Activation #1309 with {AuthorisationCode} code failed.", LogEntryType.Info_, "")
+                    ActivatedWithPluskey = WasActivatedWithPluskey
                     DisplayCurrentRegInfo()
                     ' From the splash form, a failed code disables OK until a later success
                     ' re-enables it in SuccessfullyActivated.
@@ -1162,11 +1159,9 @@ Public Class frmRegistration
             ' to ProcessActivation.
             If plusKey.CheckDigitOk AndAlso plusKey.ProgramIdCheckOk Then
                 txtAuthoristaionCode.Text = plusKey.Get_AuthorisationKeyFromPlusKey.ToString().ToUpper()
-
-                ProcessActivation(True)
-                _log.WriteLogEntry($"Activation with pluskey {AuthorisationCode} code successfully activated.", LogEntryType.Info_, "")
-
-                ' Set Flag
+                ' ProcessActivation verifies the derived code once, and takes the flag back when
+                ' the activation fails.
+                AuthorisationCode = txtAuthoristaionCode.Text
                 ActivatedWithPluskey = True
 
             Else
@@ -1475,7 +1470,7 @@ Public Class frmRegistration
             If Not String.IsNullOrEmpty(_3rdPartySoftwareName) Then
                 ProgramName = _3rdPartySoftwareName
             End If
-            EmailHandling.SendEmailWithRequestForRegistration(_UserData,
+            Dim HandedOver As Boolean = EmailHandling.SendEmailWithRequestForRegistration(_UserData,
                                                               _UserDataEx,
                                                               ProgramName,
                                                               _SoftReg,
@@ -1484,9 +1479,9 @@ Public Class frmRegistration
                                                               _GlobalEnvironment.UserWantOfflineRequest)
 
             DisplayCurrentRegInfo()
-            ' The consent timestamp is written after the mail has been handed over, for offline
-            ' requests as well.
-            WriteTimeStampSubmittedToDalnonoDSGVO()
+            ' The consent timestamp is written after the mail has been handed over or the offline
+            ' request saved.
+            If HandedOver Then WriteTimeStampSubmittedToDalnonoDSGVO()
         Catch ex As Exception
             _log.WriteLogEntry($"Requesting via email failed() {ex.GetType()}", LogEntryType.Exception_, "")
             MessageBox.Show(ex.Message.ToString(), My.Resources.MsgBox_Caption, MessageBoxButtons.OK, MessageBoxIcon.Error)

@@ -495,10 +495,12 @@ Public Class frmUserData
     End Sub
 
     ''' <summary>
-    ''' Changing the country disables OK until Apply is pressed again.
+    ''' Changing the country disables OK until Apply is pressed again; an OK that was enabled
+    ''' hands over to Apply.
     ''' </summary>
     Private Sub cboCountry_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cboCountry.SelectedIndexChanged
         _CountryIndex = cboCountry.SelectedIndex
+        btnApply.Enabled = btnApply.Enabled OrElse btnOk.Enabled
         btnOk.Enabled = False
 
     End Sub
@@ -611,6 +613,11 @@ Public Class frmUserData
                 PanelEmail.BackColor = Color.CornflowerBlue
                 txtval_Email.BackColor = Color.FromArgb(230, 236, 247)
             End If
+        End If
+        ' An invalid address takes OK back until Apply accepts a valid one.
+        If ErrorProviderEmail.GetError(PanelEmail) <> String.Empty Then
+            btnApply.Enabled = btnApply.Enabled OrElse btnOk.Enabled
+            btnOk.Enabled = False
         End If
 
     End Sub

@@ -34,13 +34,13 @@ Module Program
         Loop
     End Sub
 
-    ''' <summary>The fields of the posted form. BuildWebRequest does not URL-encode its values, so
-    ''' each pair is split at its first "=" and taken as it stands.</summary>
+    ''' <summary>The fields of the posted form: each pair is split at its first "=" and its value
+    ''' URL-decoded, as BuildWebRequest encodes it.</summary>
     Private Function ReadForm(Body As String) As Dictionary(Of String, String)
         Dim fields As New Dictionary(Of String, String)
         For Each pair In Body.Split("&"c)
             Dim i = pair.IndexOf("="c)
-            If i > 0 Then fields(pair.Substring(0, i)) = pair.Substring(i + 1)
+            If i > 0 Then fields(pair.Substring(0, i)) = WebUtility.UrlDecode(pair.Substring(i + 1))
         Next
         Return fields
     End Function

@@ -12,7 +12,7 @@ Public Class RegistrationFormsTests
 
     ''' <summary>Does the host's part, with the web service stand-in as the server, and shows the
     ''' registration dialog.</summary>
-    Private Shared Function OpenRegistration(Driver As DialogDriver, SoftReg As IHDSoftReg, FromSplash As Boolean) As frmRegistration
+    Friend Shared Function OpenRegistration(Driver As DialogDriver, SoftReg As IHDSoftReg, FromSplash As Boolean) As frmRegistration
         Using New InitAutoSoftReg(SoftReg, "GARSARIX", New List(Of String), True, True)
         End Using
         Dim form As New frmRegistration(SoftReg, FromSplash, True)
