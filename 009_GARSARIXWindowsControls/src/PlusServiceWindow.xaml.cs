@@ -1,6 +1,7 @@
 using System.Windows;
 using GARSARIX.Contracts;
 using GARSARIX.Services;
+using GARSARIX.ViewModel.Resources;
 
 namespace GARSARIX.Extended
 {
@@ -24,7 +25,7 @@ namespace GARSARIX.Extended
                 DialogResult = true;
             }
             else
-                MessageBox.Show(this, "The password is not valid.", Title, MessageBoxButton.OK, MessageBoxImage.Warning);
+                MessageBox.Show(this, GeneralResource.PasswordNotValid, Title, MessageBoxButton.OK, MessageBoxImage.Warning);
         }
     }
 }

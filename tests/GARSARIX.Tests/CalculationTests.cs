@@ -11,6 +11,10 @@ using GARSARIX.Services;
 using SellaVia.Measurement;
 using Xunit;
 
+// The language tests switch the process's default cultures for a moment, which tests running
+// beside them would read.
+[assembly: CollectionBehavior(DisableTestParallelization = true)]
+
 namespace GARSARIX.Tests
 {
     /// <summary>
@@ -344,6 +348,31 @@ namespace GARSARIX.Tests
             Assert.False(listener.Calculated.WaitOne(0));
             Assert.Equal(cleared + 1, listener.Cleared);
             Assert.False(service.IsSuccessful);
+        }
+
+        [Fact]
+        public void GermanChosenThroughTheLanguageChangeGivesGermanMenuAndCalculationTexts()
+        {
+            CultureInfo before = Thread.CurrentThread.CurrentUICulture, beforeCulture = Thread.CurrentThread.CurrentCulture;
+            try
+            {
+                // German chosen in the language list runs the command that CommandProvider.cmdCultureChange holds.
+                new GARSARIX.Windows.Commands.LanguageChangeCommand().Execute(new CultureInfo("de-DE"));
+                Assert.Equal("Datei", GARSARIX.ViewModel.Resources.MenuResource.FileMenuFile);
+
+                position.Loads.ActiveLoad.Nd[Pointload.kN] = 0;
+                position.Loads.ActiveLoad.Mx[PointMoment.kNm] = 10;
+                IResults results = Calculate();
+
+                Assert.Equal("Kein Gleichgewicht gefunden: Die Ankerplatte kann die Lasten nicht aufnehmen.", results.MessageList.Single().Message);
+            }
+            finally
+            {
+                Thread.CurrentThread.CurrentUICulture = before;
+                CultureInfo.DefaultThreadCurrentUICulture = null;
+                Thread.CurrentThread.CurrentCulture = beforeCulture;
+                CultureInfo.DefaultThreadCurrentCulture = null;
+            }
         }
     }
 }

@@ -19,7 +19,7 @@ namespace GARSARIX.Tests
         [Fact]
         public void LanguageChangeSwitchesTheUICultureAndTellsItsListeners()
         {
-            CultureInfo before = Thread.CurrentThread.CurrentUICulture;
+            CultureInfo before = Thread.CurrentThread.CurrentUICulture, beforeCulture = Thread.CurrentThread.CurrentCulture;
             var command = new LanguageChangeCommand();
             string told = null;
             command.CanExecuteChanged += (sender, e) => told = Thread.CurrentThread.CurrentUICulture.Name;
@@ -32,6 +32,8 @@ namespace GARSARIX.Tests
             {
                 Thread.CurrentThread.CurrentUICulture = before;
                 CultureInfo.DefaultThreadCurrentUICulture = null;
+                Thread.CurrentThread.CurrentCulture = beforeCulture;
+                CultureInfo.DefaultThreadCurrentCulture = null;
             }
         }
     }

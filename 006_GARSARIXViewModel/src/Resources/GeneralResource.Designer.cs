@@ -482,6 +482,18 @@ namespace GARSARIX.ViewModel.Resources {
             }
         }
         
+        public static string Password {
+            get {
+                return ResourceManager.GetString("Password", resourceCulture);
+            }
+        }
+        
+        public static string PasswordNotValid {
+            get {
+                return ResourceManager.GetString("PasswordNotValid", resourceCulture);
+            }
+        }
+        
         public static string PLATEONCONCRETE {
             get {
                 return ResourceManager.GetString("PLATEONCONCRETE", resourceCulture);
