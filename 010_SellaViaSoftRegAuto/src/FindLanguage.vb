@@ -27,9 +27,9 @@ Public Class FindLanguage
                 ' every subfolder match. Only the last path segment is stored, for example
                 ' "de-DE".
                 If directory.Contains("-") Or
-                    directory.Contains("\ru") Or
-                    directory.Contains("\es") Then
-                    result.Add(directory.Substring(directory.LastIndexOf("\") + 1))
+                    directory.Contains(IO.Path.DirectorySeparatorChar & "ru") Or
+                    directory.Contains(IO.Path.DirectorySeparatorChar & "es") Then
+                    result.Add(directory.Substring(directory.LastIndexOf(IO.Path.DirectorySeparatorChar) + 1))
                 End If
                 directories.Push(directory)
             Next

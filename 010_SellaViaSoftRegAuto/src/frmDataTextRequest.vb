@@ -13,7 +13,7 @@ Public Class frmDataTextRequest
         .Anchor = AnchorStyles.Left Or AnchorStyles.Right Or AnchorStyles.Top}
     Private ReadOnly btnSave As New Button With {.Name = "btnSave", .Text = My.Resources.Term_OK, .Location = New Point(388, 8),
         .Anchor = AnchorStyles.Right Or AnchorStyles.Top}
-    Private ReadOnly btnCancel As New Button With {.Name = "btnCancel", .Text = "Cancel", .Location = New Point(470, 8),
+    Private ReadOnly btnCancel As New Button With {.Name = "btnCancel", .Text = My.Resources.Term_Cancel, .Location = New Point(470, 8),
         .Anchor = AnchorStyles.Right Or AnchorStyles.Top, .DialogResult = DialogResult.Cancel}
 
     Public Sub New(RequestText As String)

@@ -199,4 +199,18 @@ Public Class RegistrationFormsTests
             End Sub)
     End Sub
 
+    <Fact>
+    Public Sub LanguageSelector_EnablesTheLanguageWhoseSatelliteFolderStandsBesideTheLibrary()
+        OnUiThread(
+            Sub()
+                Dim found = New FindLanguage().Result
+                Assert.Contains("de-DE", found)
+                Using form As New frmLanguageSelector(found)
+                    form.Show()
+                    Assert.True(Find(Of Button)(form, "btnDe").Enabled)
+                    Assert.False(Find(Of Button)(form, "btnFR").Enabled)
+                End Using
+            End Sub)
+    End Sub
+
 End Class

@@ -1145,6 +1145,15 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized string.
         '''</summary>
+        Friend ReadOnly Property Term_Cancel() As String
+            Get
+                Return ResourceManager.GetString("Term_Cancel", resourceCulture)
+            End Get
+        End Property
+
+        '''<summary>
+        '''  Looks up a localized string.
+        '''</summary>
         Friend ReadOnly Property Term_Email_Company() As String
             Get
                 Return ResourceManager.GetString("Term_Email_Company", resourceCulture)
