@@ -57,6 +57,17 @@ namespace GARSARIX.Calculation
             }
         }
 
+        public DataTable readDataTable(string sql, string tableName, params object[] values)
+        {
+            using (var command = connection.CreateCommand())
+            {
+                command.CommandText = sql;
+                for (int i = 0; i < values.Length; i++)
+                    command.Parameters.AddWithValue("@p" + i, values[i]);
+                return Read(command, tableName);
+            }
+        }
+
         private static DataTable Read(SqliteCommand command, string tableName)
         {
             var table = new DataTable(tableName);

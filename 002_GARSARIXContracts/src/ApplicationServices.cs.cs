@@ -7,8 +7,8 @@ namespace GARSARIX.Services
     using SellaVia.Common;
 
     /// <summary>
-    /// The program's service locator. It creates every service through its factory, then tells each
-    /// service that all are loaded.
+    /// The program's service locator. It creates every service through its factory; LoadFinished
+    /// then tells each service that all are loaded.
     /// </summary>
     public class ApplicationService : IApplicationService
     {
@@ -22,6 +22,11 @@ namespace GARSARIX.Services
             CurrentRuntime = runtimeCount++;
             foreach (IServiceFactory factory in factories)
                 services.Add(factory.CreateService());
+        }
+
+        /// <summary>Tells every service that all are loaded.</summary>
+        internal void LoadFinished()
+        {
             foreach (GARSARIX.Contracts.IService service in services.OfType<GARSARIX.Contracts.IService>())
                 service.OnApplicationServiceLoadFinished(this);
         }
@@ -45,7 +50,9 @@ namespace GARSARIX.Services
 
         public IApplicationService CreateNewRuntime()
         {
-            return new ApplicationService(factories);
+            var runtime = new ApplicationService(factories);
+            runtime.LoadFinished();
+            return runtime;
         }
 
         public void OnApplicationServiceLoadFinished(IApplicationService sender)
@@ -72,7 +79,11 @@ namespace GARSARIX.Services
         /// </summary>
         public static IApplicationService Load(params IServiceFactory[] factories)
         {
-            current = new ApplicationService(factories);
+            var runtime = new ApplicationService(factories);
+            // Current before the services are told, so that what they make then finds the others
+            // here (the start's position reads its anchor's product values).
+            current = runtime;
+            runtime.LoadFinished();
             return current;
         }
 

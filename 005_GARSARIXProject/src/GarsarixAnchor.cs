@@ -1,9 +1,11 @@
 using System;
 using System.ComponentModel;
+using System.Data;
 using System.Diagnostics;
 using System.Text;
 using System.Xml;
 using GARSARIX.Contracts;
+using GARSARIX.Services;
 
 using SellaVia;
 using SellaVia.Data;
@@ -20,8 +22,8 @@ namespace GARSARIX.Project
     class GarsarixAnchor : NotifyPropertyChanged, IGarsarixAnchor, System.Runtime.Serialization.ISerializable
     {
         /// <summary>
-        /// A new anchor is a TFIXX_GV with an M12 thread and a 70 mm length, and all other values
-        /// are 0.
+        /// A new anchor is a TFIXX_GV with an M12 thread and a 70 mm length, with the values of that
+        /// row of its product table (all 0 without the database service).
         /// </summary>
         private EAnchorType anchorType = EAnchorType.TFIXX_GV;
         private string thread = "M12";
@@ -41,6 +43,7 @@ namespace GARSARIX.Project
         {
             length = new MeasurementProperty<Linear>("Length");
             length[Linear.mm] = 70;
+            ReadProductValues();
         }
 
         /// <summary>
@@ -79,6 +82,7 @@ namespace GARSARIX.Project
                     var n = value;
                     this.anchorType = n;
                     this.firePropertyChanged("AnchorType", o, n);
+                    ReadProductValues();
                 }
             }
         }
@@ -94,6 +98,7 @@ namespace GARSARIX.Project
                     var n = value;
                     this.thread = n;
                     this.firePropertyChanged("Thread", o, n);
+                    ReadProductValues();
                 }
             }
         }
@@ -127,6 +132,7 @@ namespace GARSARIX.Project
                         changed1.PropertyChanged += this.OnPropertyChanged;
                     }
                     this.firePropertyChanged("Length", o, n);
+                    ReadProductValues();
                 }
             }
         }
@@ -149,6 +155,7 @@ namespace GARSARIX.Project
                     var n = value;
                     length[Linear.mm] = n;
                     this.firePropertyChanged("Len", o, n);
+                    ReadProductValues();
                 }
             }
         }
@@ -297,6 +304,32 @@ namespace GARSARIX.Project
                     this.firePropertyChanged("K3", o, n);
                 }
             }
+        }
+
+        /// <summary>
+        /// Takes the product values of the row of its type's table (TabName) that holds its thread
+        /// and length, read through the database service. Without the service or such a row the
+        /// values stay. A saved project keeps what it saved: its values are set after these three.
+        /// </summary>
+        private void ReadProductValues()
+        {
+            IDataBaseService dataBase = ApplicationServices.getService<IDataBaseService>();
+            if (dataBase == null || thread == null || length == null || TabName == "")
+                return;
+            DataTable table = dataBase.readDataTable("select * from " + TabName + " where M = @p0 and Length = @p1", TabName, thread, Len);
+            if (table.Rows.Count == 0)
+                return;
+            DataRow row = table.Rows[0];
+            Hef = (double)row["Hef"];
+            Hnom = (double)row["Hnom"];
+            Smin = (double)row["Smin"];
+            Cmin = (double)row["Cmin"];
+            Df = (double)row["Df"];
+            AS = (double)row["AS"];
+            AH = (double)row["AH"];
+            Dnom = (double)row["Dnom"];
+            Lf = (double)row["Lf"];
+            K3 = (double)row["K3"];
         }
 
         /// <summary>
