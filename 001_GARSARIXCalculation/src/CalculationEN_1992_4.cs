@@ -544,7 +544,9 @@ namespace GARSARIX.Calculation
                         VRsserdGroup = ReinforcementSteelFailure(newResults);
                         if (VRsserdGroup > permittedMaxUtilisationPercent) continue;
 
-                        // Verankerung der Bewehrung
+                        // Verankerung der Bewehrung. This passes Position.GarsarixAnchor instead of the
+                        // candidate anchor, as CEN/TS does; ReinforcementAnchorageFailure does not read
+                        // its anchor argument, so the result is the same.
                         FraurauGroup = ReinforcementAnchorageFailure(Position.GarsarixAnchor, newResults);
                         if (FraurauGroup > permittedMaxUtilisationPercent) continue;
 

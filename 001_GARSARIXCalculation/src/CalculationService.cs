@@ -77,9 +77,9 @@ namespace GARSARIX.Calculation
         {
             get
             {
-                // The core is created lazily from the position's design code.
-                if (calculationCore == null)
-                    SetCalculationCore();
+                // The core is created lazily from the position's design code, and replaced when
+                // the position's design code is another one's.
+                SetCalculationCore();
                 return calculationCore;
             }
         }
@@ -300,6 +300,9 @@ namespace GARSARIX.Calculation
             switch (propertyName)
             {
                 case "IModel":
+                    // Another position may have another design code, and so another core.
+                    if (Position != null)
+                        SetCalculationCore();
                     return;        // kein Reset notwendig. OnApplicationServiceLoadFinished('IViewService sender') ist vorher erfolgt
                 case "Common.DesignCode":
                     SetCalculationCore();
