@@ -52,6 +52,7 @@ namespace GARSARIX.Windows.Controls
             ApprovalsMenu.Header = MenuResource.Approvals;
             TFIXXItem.Header = MenuResource.ApprovalsDesc_TFIXX;
             BAItem.Header = MenuResource.ApprovalsDesc_BA;
+            UpdateAnchorMenu();
         }
 
         /// <summary>Applies the pending input of the current position and tells what it finds.</summary>
