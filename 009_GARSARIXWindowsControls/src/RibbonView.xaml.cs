@@ -56,6 +56,7 @@ namespace GARSARIX.Windows.Controls
             TFIXXItem.Header = MenuResource.ApprovalsDesc_TFIXX;
             BAItem.Header = MenuResource.ApprovalsDesc_BA;
             UpdateInputTexts();
+            UpdateAnchorTab();
         }
 
         /// <summary>Applies the pending input of the current position and tells what it finds.</summary>
