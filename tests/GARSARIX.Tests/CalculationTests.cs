@@ -267,6 +267,47 @@ namespace GARSARIX.Tests
         }
 
         [Fact]
+        public void SmallMomentsLeaveEveryAnchorInTensionAsOnARigidPlate()
+        {
+            position.Geometry.AnchorGroupLayoutNr = AnchorGroupLayout.Anchor_4;
+            IDesignLoad load = position.Loads.ActiveLoad;
+            load.Nd[Pointload.kN] = 12.5;
+            load.Mx[PointMoment.kNm] = 0.3;
+            load.My[PointMoment.kNm] = 0.1;
+
+            IResults results = Calculate();
+
+            // The anchors (0,0), (0,150), (150,0), (150,150) on the plan whose y points down lie at
+            // x = ∓75, y = ±75 about the plate middle with y upwards: Σx² = Σy² = 4·75² = 22500 mm².
+            // F = N/4 + Mx·y/Σy² − My·x/Σx² = 3.125 ± 300·75/22500 ± 100·75/22500 = 3.125 ± 1 ± 1/3 kN.
+            double[] expected = { 3.125 + 1 + 1 / 3.0, 3.125 - 1 + 1 / 3.0, 3.125 + 1 - 1 / 3.0, 3.125 - 1 - 1 / 3.0 };
+            Assert.Equal(4, results.RSNedList.Count);
+            for (int i = 0; i < 4; i++)
+                Assert.Equal(expected[i], results.RSNedList[i], 3);
+            Assert.Equal(0, results.RSNedCon);
+        }
+
+        [Fact]
+        public void ACompressedZoneUnderTensionAndMomentEndsInEquilibrium()
+        {
+            // On a rigid plate the lower anchors would take 3.125 − 1200·75/22500 = −0.875 kN: the
+            // concrete under the plate is pressed instead.
+            position.Geometry.AnchorGroupLayoutNr = AnchorGroupLayout.Anchor_4;
+            IDesignLoad load = position.Loads.ActiveLoad;
+            load.Nd[Pointload.kN] = 12.5;
+            load.Mx[PointMoment.kNm] = 1.2;
+
+            IResults results = Calculate();
+
+            // A search cut off by its cap leaves the forces at 0 or reports no equilibrium.
+            Assert.True(service.IsSuccessful);
+            Assert.True(results.RSNedCon < 0);
+            Assert.Equal(12.5, results.RSNedList.Sum() + results.RSNedCon, 2);
+            Assert.InRange(results.RSNedGroup * results.RSRTFPt.Y + results.RSNedCon * results.RSRCFPt.Y, 1199, 1201);
+            Assert.InRange(results.RSNedGroup * results.RSRTFPt.X + results.RSNedCon * results.RSRCFPt.X, -1, 1);
+        }
+
+        [Fact]
         public void BlowOutNearAnEdgeCountsTheSpacingAlongThatEdge()
         {
             position.Common.DesignCode = EDesignCode.EN_1992_4;
