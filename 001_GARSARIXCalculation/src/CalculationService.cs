@@ -77,9 +77,9 @@ namespace GARSARIX.Calculation
         {
             get
             {
-                // The core is created lazily from the position's design code, and replaced when
-                // the position's design code is another one's.
-                SetCalculationCore();
+                // The core is created lazily from the position's design code.
+                if (calculationCore == null)
+                    SetCalculationCore();
                 return calculationCore;
             }
         }
