@@ -14,7 +14,7 @@ namespace GARSARIX.Project
     /// <summary>
     /// Concrete base of the design: class, cover, thickness, reinforcement and cracking flags. Cnom
     /// and Thickness are measurement objects whose own change events are passed on to this
-    /// instance's listeners once the property setters have hooked them. Equality, saving and
+    /// instance's listeners once the constructors or the property setters have hooked them. Equality, saving and
     /// loading all work on the XML text form.
     /// </summary>
     [Serializable]
@@ -42,6 +42,11 @@ namespace GARSARIX.Project
 
             cnom[Linear.mm] = 30;
             thickness[Linear.mm] = 300;
+
+            // Hooked as the property setters hook them, but after the start values are set, so
+            // later edits of Cnom and Thickness reach this instance's listeners.
+            cnom.PropertyChanged += this.OnPropertyChanged;
+            thickness.PropertyChanged += this.OnPropertyChanged;
         }
 
         /// <summary>
@@ -313,7 +318,7 @@ namespace GARSARIX.Project
         /// Expects the parent of the Basement element, not the element itself. A null node or a
         /// missing Basement child leaves every value unchanged. A missing child element falls back
         /// to the value given in its call. Fields are assigned directly, so loading raises no
-        /// change notifications.
+        /// change notifications, except those Cnom and Thickness pass on for a changed length.
         /// </summary>
         public void SetXMLValues(XmlNode xmlNode)
         {

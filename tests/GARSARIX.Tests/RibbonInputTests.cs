@@ -87,6 +87,21 @@ namespace GARSARIX.Tests
         }
 
         [Fact]
+        public void ThicknessEditedInTheRibbonClearsTheResultsAndMarksTheProjectChanged()
+        {
+            Calculate();
+            IDataElementService data = ApplicationServices.getService<IDataElementService>();
+            data.Root.Changed = false;
+
+            ribbon.Thickness = 250;
+
+            Assert.False(ribbon.CalculationService.IsSuccessful);
+            Assert.Empty(ribbon.Position.Results.RSNedList);
+            // LoadSave.SecurityQuestion asks before closing a changed project.
+            Assert.True(data.Root.Changed);
+        }
+
+        [Fact]
         public void ShortOrFullReportChosenInTheRibbonIsWritten()
         {
             string fullTitle = "D. " + GeneralResource.RSProofOverviewTitle;
