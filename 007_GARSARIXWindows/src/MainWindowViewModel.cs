@@ -84,10 +84,6 @@ namespace GARSARIX.Windows
             
             // Runs last, after m_loadSave is set, so the title can read the current file name.
             SetWindowText();
-            // A restart after a crash gets the restoration the crash saved (Program) as its argument.
-            string[] args = Environment.GetCommandLineArgs();
-            if (args.Length > 1)
-                LoadFile(args[1]);
         }
         private void NewCmd_Executed(object sender, ExecutedRoutedEventArgs e)
 		{
@@ -242,7 +238,7 @@ namespace GARSARIX.Windows
 			// An empty restoration name means "load m_loadSave.FileName".
 			return LoadFile(string.Empty);
 		}
-        private bool LoadFile(string restorationFileName)
+        internal bool LoadFile(string restorationFileName)
         {
             window.Cursor = System.Windows.Input.Cursors.Wait;
             try

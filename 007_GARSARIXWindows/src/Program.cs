@@ -37,6 +37,10 @@ namespace GARSARIX.Windows
             if (!splashScreenWindow.Aborted)
             {
                 mainWindow.Show();
+                // A restart after a crash gets the restoration the crash saved as its argument. It
+                // is loaded only now that the splash has let the program start.
+                if (args.Length > 0)
+                    ((MainWindowViewModel)mainWindow.DataContext).LoadFile(args[0]);
                 // Run returns when the application shuts down. Settings are saved after that, and
                 // also after an abort.
                 this.Run();
