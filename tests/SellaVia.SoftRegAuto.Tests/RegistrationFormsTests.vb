@@ -196,13 +196,26 @@ Public Class RegistrationFormsTests
     Public Sub LanguageSelector_EnablesTheLanguageWhoseSatelliteFolderStandsBesideTheLibrary()
         OnUiThread(
             Sub()
+                PrepareUser()
                 Dim found = New FindLanguage().Result
                 Assert.Contains("de-DE", found)
                 Using form As New frmLanguageSelector(found)
                     form.Show()
                     Assert.True(Find(Of Button)(form, "btnDe").Enabled)
                     Assert.False(Find(Of Button)(form, "btnFR").Enabled)
+                    Find(Of Button)(form, "btnDe").PerformClick()
                 End Using
+                Dim english = New System.Resources.ResourceManager("SellaVia.SoftRegAuto.Resources", GetType(UserData).Assembly) _
+                    .GetString("Term_RemainingDays", Globalization.CultureInfo.InvariantCulture)
+                Assert.NotEqual(english, Text("Term_RemainingDays"))
+                ' After German, English is offered again (each opening of the language panel makes a new
+                ' selector) and shows the neutral English texts.
+                Using form As New frmLanguageSelector(found)
+                    form.Show()
+                    Find(Of Button)(form, "btnGb").PerformClick()
+                End Using
+                Assert.Equal("en-GB", Thread.CurrentThread.CurrentUICulture.Name)
+                Assert.Equal(english, Text("Term_RemainingDays"))
             End Sub)
     End Sub
 
