@@ -1,7 +1,7 @@
 // Example: the 2D drawing of DrawToolsLib for the position the program starts with. The services
 // are loaded as the program's start loads them; the position's layout comes through its 2D view
-// model, and its concrete basement, anchor group and a dimension line over the plate's width are
-// drawn on a WPF canvas. WPF does not run under Mono: on Linux this is built, not run.
+// model, and its anchor group, which draws the concrete, the plate and their dimension lines
+// itself, is drawn on a WPF canvas. WPF does not run under Mono: on Linux this is built, not run.
 using System;
 using System.Collections.Generic;
 using System.Linq;
@@ -25,19 +25,20 @@ namespace DrawToolsExample
             ApplicationServices.Load(new FactoryServiceFactory(), new ViewControllerFactory(), new DataElementServiceFactory());
             Graphic2DViewModel layout = new Graphic2DViewModel();
             int edges = layout.Position.Geometry.Edges;
+            // An open side (its bit not set in Edges, or no distance: −1) gets the fallback distance
+            // that the program's 3D pane puts there (Graphic3DViewportLayoutBase).
+            double r1 = layout.R1 > 50 ? layout.R1 + 50 : 100;
+            double r2 = layout.R2 > 50 ? layout.R2 + 50 : 100;
+            double c1 = (edges & 2) == 2 && layout.C1 > 0 ? layout.C1 : r1;
+            double c2 = (edges & 8) == 8 && layout.C2 > 0 ? layout.C2 : r2;
+            double c3 = (edges & 1) == 1 && layout.C3 > 0 ? layout.C3 : r1;
+            double c4 = (edges & 4) == 4 && layout.C4 > 0 ? layout.C4 : r2;
 
-            GraphicsAnchorGroup anchorGroup = new GraphicsAnchorGroup(layout.AnchorPts.ToList(), layout.R1, layout.R2, layout.C1, layout.C2, layout.C3, layout.C4,
+            GraphicsAnchorGroup anchorGroup = new GraphicsAnchorGroup(layout.AnchorPts.ToList(), layout.R1, layout.R2, c1, c2, c3, c4,
                 edges, 0, new List<double>(), false, 1.0, Colors.Black, 1.0, layout.HolePts.ToList());
-            GraphicsConcretBasement basement = new GraphicsConcretBasement(anchorGroup.Left - layout.C3, anchorGroup.Top - layout.C4,
-                layout.C1, layout.C2, layout.C3, layout.C4, anchorGroup.Rectangle.Width, anchorGroup.Rectangle.Height, edges, 1.0, Colors.Black, 1.0);
-            double plateBottom = anchorGroup.Bottom + layout.R2;
-            GraphicsDimLineBase dimLine = new GraphicsDimLineBase(new Point(anchorGroup.Left - layout.R1, plateBottom), new Point(anchorGroup.Right + layout.R1, plateBottom),
-                new Point(anchorGroup.Left - layout.R1, plateBottom + 40), 1.0, Colors.Blue, 1.0);
 
-            GraphicsCanvas canvas = new GraphicsCanvas { RenderTransform = new TranslateTransform(60 - basement.Left, 60 - basement.Top) };
-            canvas.Add(basement);
+            GraphicsCanvas canvas = new GraphicsCanvas { RenderTransform = new TranslateTransform(60 - anchorGroup.Left + c3, 60 - anchorGroup.Top + c4) };
             canvas.Add(anchorGroup);
-            canvas.Add(dimLine);
             application.Run(new Window { Title = "DrawToolsLib: " + layout.Position.Name, Width = 700, Height = 700, Content = canvas });
             ApplicationServices.Destroy();
         }
