@@ -133,6 +133,30 @@ namespace GARSARIX.Calculation {
             }
         }
 
+        /// <summary>
+        /// The key of the anchor type in the steel tables (their column TYP), the rows of steel
+        /// tension and shear; unknown types take the plain "Bolt" rows.
+        /// </summary>
+        public virtual string SteelType(EAnchorType anchorType) {
+            switch(anchorType) {
+                case EAnchorType.TFIXX_GV:
+                case EAnchorType.TFIXX_A4:
+                    return "T-FIXX";
+                case EAnchorType.PLATE_1980_A4_80:
+                case EAnchorType.BOLT_1988_A4_80:
+                case EAnchorType.BOLT_1988_A4_80_BOLT_A4:
+                    return "Bolt-A4-80";
+                case EAnchorType.BOLT_1988_A4_50:
+                    return "Bolt-A4-50";
+                case EAnchorType.HAB_H:
+                    return "HAB";
+                case EAnchorType.TWS_GV:
+                    return "TWS";
+                default:
+                    return "Bolt";
+            }
+        }
+
         public void Clear() {
             isCleared = true;
             Position?.Results?.Clear();

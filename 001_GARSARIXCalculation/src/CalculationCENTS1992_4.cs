@@ -51,6 +51,12 @@ namespace GARSARIX.Calculation
             }
         }
 
+        /// <summary>In this core TWS takes the plain "Bolt" rows.</summary>
+        public override string SteelType(EAnchorType anchorType)
+        {
+            return anchorType == EAnchorType.TWS_GV ? "Bolt" : base.SteelType(anchorType);
+        }
+
         /// <summary>
         /// Escapes a value that is written into a double quoted SQL literal.
         /// </summary>
@@ -238,7 +244,7 @@ namespace GARSARIX.Calculation
 
                 GetTensileLoadAndShearLoadOfAnchor(Position.Results);
 
-                string sBolt = "";
+                string sBolt = SteelType(Position.GarsarixAnchor.AnchorType);
                 string sPlate = "";
                 string sBolt_SV = "";
                 // The table keys differ per anchor type. sBolt selects rows for steel tension and
@@ -247,44 +253,36 @@ namespace GARSARIX.Calculation
                 switch (Position.GarsarixAnchor.AnchorType)
                 {
                     case EAnchorType.TFIXX_GV:
-                        sBolt = "T-FIXX";
                         sPlate = "T-FIXX-GV";
                         sBolt_SV = "T-FIXX";
                         break;
                     case EAnchorType.TFIXX_A4:
-                        sBolt = "T-FIXX";
                         sPlate = "T-FIXX-A4";
                         sBolt_SV = "T-FIXX";
                         break;
                     case EAnchorType.PLATE_1980_GV:
                     case EAnchorType.PLATE_1980_FV:
-                        sBolt = "Bolt";
                         sPlate = "Plate";
                         sBolt_SV = "Bolt";
                         break;
                     case EAnchorType.PLATE_1980_A4_80:
-                        sBolt = "Bolt-A4-80";
                         sPlate = "Plate";
                         sBolt_SV = "Bolt-A4-80";
                         break;
                     case EAnchorType.BOLT_1988_A4_50:
-                        sBolt = "Bolt-A4-50";
                         sPlate = "Bolt";
                         sBolt_SV = "Bolt-A4-50";
                         break;
                     case EAnchorType.BOLT_1988_A4_80_BOLT_A4:
                     case EAnchorType.BOLT_1988_A4_80:
-                        sBolt = "Bolt-A4-80";
                         sPlate = "Bolt";
                         sBolt_SV = "Bolt-A4-80";
                         break;
                     case EAnchorType.HAB_H:
-                        sBolt = "HAB";
                         sPlate = "HAB";
                         sBolt_SV = "HAB";
                         break;
                     default:
-                        sBolt = "Bolt";
                         sPlate = "Bolt";
                         sBolt_SV = "Bolt";
                         break;
@@ -451,57 +449,49 @@ namespace GARSARIX.Calculation
                     // read, so the position's class string needs at least two characters.
                     string sScrewClass = "8.8";
 
-                    string sBolt = "";
+                    string sBolt = SteelType(anchor.AnchorType);
                     string sPlate = "";
                     string sBolt_SV = "";
                     switch (anchor.AnchorType)
                     {
                         case EAnchorType.TFIXX_GV:
-                            sBolt = "T-FIXX";
                             sPlate = "T-FIXX-GV";
                             sBolt_SV = "T-FIXX";
                             sScrewClass = Position.ScrewStrengthClass.Substring(0, 2) == "A4" ? "8.8" : Position.ScrewStrengthClass;
                             break;
                         case EAnchorType.TFIXX_A4:
-                            sBolt = "T-FIXX";
                             sPlate = "T-FIXX-A4";
                             sBolt_SV = "T-FIXX";
                             sScrewClass = Position.ScrewStrengthClass.Substring(0, 2) == "A4" ? Position.ScrewStrengthClass : "A4-80";
                             break;
                         case EAnchorType.PLATE_1980_GV:
                         case EAnchorType.PLATE_1980_FV:
-                            sBolt = "Bolt";
                             sPlate = "Plate";
                             sBolt_SV = "Bolt";
                             sScrewClass = Position.ScrewStrengthClass.Substring(0, 2) == "A4" ? "8.8" : Position.ScrewStrengthClass;
                             break;
                         case EAnchorType.PLATE_1980_A4_80:
-                            sBolt = "Bolt-A4-80";
                             sPlate = "Plate";
                             sBolt_SV = "Bolt-A4-80";
                             sScrewClass = "A4-80";
                             break;
                         case EAnchorType.BOLT_1988_A4_50:
-                            sBolt = "Bolt-A4-50";
                             sPlate = "Bolt";
                             sBolt_SV = "Bolt-A4-50";
                             sScrewClass = Position.ScrewStrengthClass.Substring(0, 2) == "A4" ? Position.ScrewStrengthClass : "A4-80";
                             break;
                         case EAnchorType.BOLT_1988_A4_80_BOLT_A4:
                         case EAnchorType.BOLT_1988_A4_80:
-                            sBolt = "Bolt-A4-80";
                             sPlate = "Bolt";
                             sBolt_SV = "Bolt-A4-80";
                             sScrewClass = "A4-80";
                             break;
                         case EAnchorType.HAB_H:
-                            sBolt = "HAB";
                             sPlate = "HAB";
                             sBolt_SV = "HAB";
                             sScrewClass = "WB";
                             break;
                         default:
-                            sBolt = "Bolt";
                             sPlate = "Bolt";
                             sBolt_SV = "Bolt";
                             sScrewClass = Position.ScrewStrengthClass.Substring(0, 2) == "A4" ? "8.8" : Position.ScrewStrengthClass;

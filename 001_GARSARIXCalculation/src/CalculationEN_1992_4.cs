@@ -173,62 +173,53 @@ namespace GARSARIX.Calculation
 
                 GetTensileLoadAndShearLoadOfAnchor(Position.Results);
 
-                string ftype, mtype, shearfailure, shearType = "";
+                string ftype = SteelType(Position.GarsarixAnchor.AnchorType), mtype, shearfailure, shearType = "";
 
                 switch (Position.GarsarixAnchor.AnchorType)
                 {
                     case EAnchorType.TFIXX_GV:
-                        ftype = "T-FIXX";
                         mtype = "T-FIXX-GV";
                         shearfailure = "T-FIXX";
                         shearType = "T-FIXX";
                         break;
                     case EAnchorType.TFIXX_A4:
-                        ftype = "T-FIXX";
                         mtype = "T-FIXX-A4";
                         shearfailure = "T-FIXX";
                         shearType = "T-FIXX-A4";
                         break;
                     case EAnchorType.PLATE_1980_GV:
                     case EAnchorType.PLATE_1980_FV:
-                        ftype = "Bolt";
                         mtype = "Plate";
                         shearfailure = "Bolt";
                         shearType = "Bolt";
                         break;
                     case EAnchorType.PLATE_1980_A4_80:
-                        ftype = "Bolt-A4-80";
                         mtype = "Plate";
                         shearfailure = "Bolt-A4-80";
                         shearType = "Bolt-A4-80";
                         break;
                     case EAnchorType.BOLT_1988_A4_50:
-                        ftype = "Bolt-A4-50";
                         mtype = "Bolt";
                         shearfailure = "Bolt-A4-50";
                         shearType = "Bolt-A4-50";
                         break;
                     case EAnchorType.BOLT_1988_A4_80:
                     case EAnchorType.BOLT_1988_A4_80_BOLT_A4:
-                        ftype = "Bolt-A4-80";
                         mtype = "Bolt";
                         shearfailure = "Bolt-A4-80";
                         shearType = "Bolt-A4-80";
                         break;
                     case EAnchorType.HAB_H:
-                        ftype = "HAB";
                         mtype = "HAB";
                         shearfailure = "HAB";
                         shearType = "HAB";
                         break;
                     case EAnchorType.TWS_GV:
-                        ftype = "TWS";
                         mtype = "TWS-GV";
                         shearfailure = "TWS";
                         shearType = "TWS-GV";
                         break;
                     default:
-                        ftype = "Bolt";
                         mtype = "Bolt";
                         shearfailure = "Bolt";
                         shearType = "Bolt";
@@ -410,7 +401,7 @@ namespace GARSARIX.Calculation
 
                     // Zugkraefte und Querkraefte der Anker
                     GetTensileLoadAndShearLoadOfAnchor(newResults);
-                    string ftype;
+                    string ftype = SteelType(anker.AnchorType);
                     string mtype;
                     string screwClass;
                     string shearfailure;
@@ -418,7 +409,6 @@ namespace GARSARIX.Calculation
                     {
                         case EAnchorType.TFIXX_GV:
                         {
-                            ftype = "T-FIXX";
                             mtype = "T-FIXX-GV";
                             shearfailure = "T-FIXX";
                             // The first two characters pick the steel family, so
@@ -430,7 +420,6 @@ namespace GARSARIX.Calculation
                         }
                         case EAnchorType.TFIXX_A4:
                         {
-                            ftype = "T-FIXX";
                             mtype = "T-FIXX-A4";
                             shearfailure = "T-FIXX";
                             screwClass = Position.ScrewStrengthClass.Substring(0, 2) == "A4" ? Position.ScrewStrengthClass : "A4-80";
@@ -439,7 +428,6 @@ namespace GARSARIX.Calculation
                         case EAnchorType.PLATE_1980_GV:
                         case EAnchorType.PLATE_1980_FV:
                         {
-                            ftype = "Bolt";
                             mtype = "Plate";
                             shearfailure = "Bolt";
                             screwClass = Position.ScrewStrengthClass.Substring(0, 2) == "A4" ? "8.8" : Position.ScrewStrengthClass;
@@ -447,7 +435,6 @@ namespace GARSARIX.Calculation
                         }
                         case EAnchorType.PLATE_1980_A4_80:
                         {
-                            ftype = "Bolt-A4-80";
                             mtype = "Plate";
                             shearfailure = "Bolt-A4-80";
                             screwClass = "A4-80";
@@ -455,7 +442,6 @@ namespace GARSARIX.Calculation
                         }
                         case EAnchorType.BOLT_1988_A4_50:
                         {
-                            ftype = "Bolt-A4-50";
                             mtype = "Bolt";
                             shearfailure = "Bolt-A4-50";
                             screwClass = Position.ScrewStrengthClass.Substring(0, 2) == "A4" ? Position.ScrewStrengthClass : "A4-80";
@@ -464,7 +450,6 @@ namespace GARSARIX.Calculation
                         case EAnchorType.BOLT_1988_A4_80:
                         case EAnchorType.BOLT_1988_A4_80_BOLT_A4:
                         {
-                            ftype = "Bolt-A4-80";
                             mtype = "Bolt";
                             shearfailure = "Bolt-A4-80";
                             screwClass = "A4-80";
@@ -472,7 +457,6 @@ namespace GARSARIX.Calculation
                         }
                         case EAnchorType.HAB_H:
                         {
-                            ftype = "HAB";
                             mtype = "HAB";
                             shearfailure = "HAB";
                             screwClass = "WB";
@@ -480,7 +464,6 @@ namespace GARSARIX.Calculation
                         }
                         case EAnchorType.TWS_GV:
                         {
-                            ftype = "TWS";
                             mtype = "TWS-GV";
                             shearfailure = "TWS";
                             screwClass = Position.ScrewStrengthClass.Substring(0, 2) == "A4" ? "5.6" : Position.ScrewStrengthClass;
@@ -488,7 +471,6 @@ namespace GARSARIX.Calculation
                         }
                         default:
                         {
-                            ftype = "Bolt";
                             mtype = "Bolt";
                             shearfailure = "Bolt";
                             screwClass = Position.ScrewStrengthClass.Substring(0, 2) == "A4" ? "8.8" : Position.ScrewStrengthClass;
@@ -544,9 +526,7 @@ namespace GARSARIX.Calculation
                         VRsserdGroup = ReinforcementSteelFailure(newResults);
                         if (VRsserdGroup > permittedMaxUtilisationPercent) continue;
 
-                        // Verankerung der Bewehrung. This passes Position.GarsarixAnchor instead of the
-                        // candidate anchor, as CEN/TS does; ReinforcementAnchorageFailure does not read
-                        // its anchor argument, so the result is the same.
+                        // Verankerung der Bewehrung
                         FraurauGroup = ReinforcementAnchorageFailure(Position.GarsarixAnchor, newResults);
                         if (FraurauGroup > permittedMaxUtilisationPercent) continue;
 

@@ -14,6 +14,8 @@ namespace GARSARIX.Contracts
         void Cancel();
         void Clear();
         void Calculate(IPosition position);
+        /// <summary>The key of the anchor type in the steel tables (TYP of TAB_N_Rks) that this core reads.</summary>
+        string SteelType(EAnchorType anchorType);
         /// <summary>
         /// Multi design 
         /// </summary>

@@ -102,7 +102,7 @@ namespace GARSARIX.MergedReport
         private void Window_Loaded(object sender, RoutedEventArgs e)
         {
             // The first page number starts from the page settings' (File > Page settings).
-            this.starNrSpinner.Value = Setting.GetValue("Report", "PageStartNr", 1);
+            this.starNrSpinner.Value = Setting.GetValue("Report", nameof(ReportGenerator.PageStartNr), 1);
 
             this.PosTreeView.SelectedItem = (this.PosTreeView.ItemsSource as List<ProjectToReport>)[0];
         }

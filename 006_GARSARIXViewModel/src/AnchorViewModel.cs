@@ -92,7 +92,7 @@ namespace GARSARIX.ViewModel
         /// <summary>The lengths in mm that the type's table holds for the thread.</summary>
         public IList<double> Lengths
         {
-            get { return Column<double>(Table == null ? null : "select Length from " + Table + " where M = @p0", Thread); }
+            get { return LengthsOf(Thread); }
         }
 
         public double Length
@@ -105,10 +105,15 @@ namespace GARSARIX.ViewModel
             }
         }
 
-        /// <summary>The screw classes that the steel table holds for the anchor's type and thread.</summary>
+        /// <summary>The screw classes that the steel table holds for the anchor's type and thread, under the key of the position's core.</summary>
         public IList<string> ScrewClasses
         {
-            get { return Column<string>(Anchor == null ? null : "select distinct Screw_Class from TAB_N_Rks where TYP = @p0 and M = @p1", SteelType(AnchorType), Thread); }
+            get
+            {
+                if (Anchor == null || CalculationService == null)
+                    return new List<string>();
+                return Column<string>("select distinct Screw_Class from TAB_N_Rks where TYP = @p0 and M = @p1", CalculationService.SelectedCalculationCore.SteelType(AnchorType), Thread);
+            }
         }
 
         public string ScrewStrengthClass
@@ -189,7 +194,7 @@ namespace GARSARIX.ViewModel
             var available = new List<IGarsarixAnchor>();
             foreach (string thread in Threads)
             {
-                foreach (double length in Column<double>("select Length from " + Table + " where M = @p0", thread))
+                foreach (double length in LengthsOf(thread))
                 {
                     IGarsarixAnchor anchor = FactoryService.createGarsarixAnchor();
                     anchor.AnchorType = Anchor.AnchorType;
@@ -226,6 +231,11 @@ namespace GARSARIX.ViewModel
                 Anchor.Len = lengths[0];
         }
 
+        private IList<double> LengthsOf(string thread)
+        {
+            return Column<double>(Table == null ? null : "select Length from " + Table + " where M = @p0", thread);
+        }
+
         /// <summary>The first column of the query's rows, its values given as @p0, @p1, ….</summary>
         private static List<T> Column<T>(string sql, params object[] values)
         {
@@ -241,35 +251,13 @@ namespace GARSARIX.ViewModel
             return Math.Max(1, int.Parse(layout.ToString().Split('_')[1]));
         }
 
-        /// <summary>The key of the anchor type in the steel tables, as the EN 1992-4 core selects it.</summary>
-        private static string SteelType(EAnchorType type)
-        {
-            switch (type)
-            {
-                case EAnchorType.TFIXX_GV:
-                case EAnchorType.TFIXX_A4:
-                    return "T-FIXX";
-                case EAnchorType.PLATE_1980_A4_80:
-                case EAnchorType.BOLT_1988_A4_80:
-                case EAnchorType.BOLT_1988_A4_80_BOLT_A4:
-                    return "Bolt-A4-80";
-                case EAnchorType.BOLT_1988_A4_50:
-                    return "Bolt-A4-50";
-                case EAnchorType.HAB_H:
-                    return "HAB";
-                case EAnchorType.TWS_GV:
-                    return "TWS";
-                default:
-                    return "Bolt";
-            }
-        }
-
         /// <summary>The members follow the position: another one, its anchor, screw class, layout and plate.</summary>
         private void OnModelChanged(object sender, PropertyChangedEventArgs e)
         {
             switch (e.PropertyName)
             {
                 case "IModel":
+                case "Common.DesignCode":
                 case "GarsarixAnchor":
                 case "GarsarixAnchor.AnchorType":
                 case "GarsarixAnchor.Thread":

@@ -117,68 +117,68 @@ namespace GARSARIX.ViewModel
 
         public string Concrete
         {
-            get => Position?.Basement.Concrete;
-            set => Position.Basement.Concrete = value;
+            get { return Position?.Basement.Concrete; }
+            set { Position.Basement.Concrete = value; }
         }
 
         public bool IsCracked
         {
-            get => Position?.Basement.IsCracked ?? false;
-            set => Position.Basement.IsCracked = value;
+            get { return Position?.Basement.IsCracked ?? false; }
+            set { Position.Basement.IsCracked = value; }
         }
 
         /// <summary>The thickness of the member in mm.</summary>
         public double Thickness
         {
-            get => Position?.Basement.Thickness[Linear.mm] ?? 0;
-            set => Position.Basement.Thickness[Linear.mm] = value;
+            get { return Position?.Basement.Thickness[Linear.mm] ?? 0; }
+            set { Position.Basement.Thickness[Linear.mm] = value; }
         }
 
         /// <summary>The concrete cover in mm.</summary>
         public double ConcreteCover
         {
-            get => Position?.Basement.Cnom[Linear.mm] ?? 0;
-            set => Position.Basement.Cnom[Linear.mm] = value;
+            get { return Position?.Basement.Cnom[Linear.mm] ?? 0; }
+            set { Position.Basement.Cnom[Linear.mm] = value; }
         }
 
         /// <summary>1: dense reinforcement, 0: wide reinforcement (the factors psi_re of the cores).</summary>
         public int Reinforcement
         {
-            get => Position?.Basement.Reinforcement ?? 0;
-            set => Position.Basement.Reinforcement = value;
+            get { return Position?.Basement.Reinforcement ?? 0; }
+            set { Position.Basement.Reinforcement = value; }
         }
 
         public bool IsSplittingReinforced
         {
-            get => Position?.Basement.IsSplittingReinforced ?? false;
-            set => Position.Basement.IsSplittingReinforced = value;
+            get { return Position?.Basement.IsSplittingReinforced ?? false; }
+            set { Position.Basement.IsSplittingReinforced = value; }
         }
 
         /// <summary>0: none, 1: straight edge reinforcement, 2: straight edge reinforcement and stirrups.</summary>
         public int EdgeReinforcement
         {
-            get => Position?.Basement.EdgeReinforcement ?? 0;
-            set => Position.Basement.EdgeReinforcement = value;
+            get { return Position?.Basement.EdgeReinforcement ?? 0; }
+            set { Position.Basement.EdgeReinforcement = value; }
         }
 
         /// <summary>Supplementary reinforcement for tension.</summary>
         public bool IsSupplementaryReinforced
         {
-            get => Position?.Basement.IsSupplementaryReinforced ?? false;
-            set => Position.Basement.IsSupplementaryReinforced = value;
+            get { return Position?.Basement.IsSupplementaryReinforced ?? false; }
+            set { Position.Basement.IsSupplementaryReinforced = value; }
         }
 
         /// <summary>Supplementary reinforcement for shear.</summary>
         public bool IsSupplementaryReinforcedShear
         {
-            get => Position?.Basement.IsSupplementaryReinforcedShear ?? false;
-            set => Position.Basement.IsSupplementaryReinforcedShear = value;
+            get { return Position?.Basement.IsSupplementaryReinforcedShear ?? false; }
+            set { Position.Basement.IsSupplementaryReinforcedShear = value; }
         }
 
         /// <summary>No supplementary reinforcement: setting it removes both.</summary>
         public bool IsNotSupplementaryReinforced
         {
-            get => !IsSupplementaryReinforced && !IsSupplementaryReinforcedShear;
+            get { return !IsSupplementaryReinforced && !IsSupplementaryReinforcedShear; }
             set
             {
                 if (value)
@@ -191,83 +191,83 @@ namespace GARSARIX.ViewModel
         /// reinforcement for tension; ReS_ the same for shear.</summary>
         public double ReT_Ds
         {
-            get => Position?.SupReT.ReT_Ds ?? 0;
-            set => Position.SupReT.ReT_Ds = value;
+            get { return Position?.SupReT.ReT_Ds ?? 0; }
+            set { Position.SupReT.ReT_Ds = value; }
         }
 
         public double ReT_Fyk
         {
-            get => Position?.SupReT.ReT_Fyk ?? 0;
-            set => Position.SupReT.ReT_Fyk = value;
+            get { return Position?.SupReT.ReT_Fyk ?? 0; }
+            set { Position.SupReT.ReT_Fyk = value; }
         }
 
         public int ReT_Shape
         {
-            get => Position?.SupReT.ReT_Shape ?? 0;
-            set => Position.SupReT.ReT_Shape = value;
+            get { return Position?.SupReT.ReT_Shape ?? 0; }
+            set { Position.SupReT.ReT_Shape = value; }
         }
 
         public int ReT_Bond
         {
-            get => Position?.SupReT.ReT_Bond ?? 0;
-            set => Position.SupReT.ReT_Bond = value;
+            get { return Position?.SupReT.ReT_Bond ?? 0; }
+            set { Position.SupReT.ReT_Bond = value; }
         }
 
         public int ReT_Count
         {
-            get => Position?.SupReT.ReT_Count ?? 0;
-            set => Position.SupReT.ReT_Count = value;
+            get { return Position?.SupReT.ReT_Count ?? 0; }
+            set { Position.SupReT.ReT_Count = value; }
         }
 
         public double ReS_Ds
         {
-            get => Position?.SupReS.ReS_Ds ?? 0;
-            set => Position.SupReS.ReS_Ds = value;
+            get { return Position?.SupReS.ReS_Ds ?? 0; }
+            set { Position.SupReS.ReS_Ds = value; }
         }
 
         public double ReS_Fyk
         {
-            get => Position?.SupReS.ReS_Fyk ?? 0;
-            set => Position.SupReS.ReS_Fyk = value;
+            get { return Position?.SupReS.ReS_Fyk ?? 0; }
+            set { Position.SupReS.ReS_Fyk = value; }
         }
 
         public int ReS_Shape
         {
-            get => Position?.SupReS.ReS_Shape ?? 0;
-            set => Position.SupReS.ReS_Shape = value;
+            get { return Position?.SupReS.ReS_Shape ?? 0; }
+            set { Position.SupReS.ReS_Shape = value; }
         }
 
         public int ReS_Bond
         {
-            get => Position?.SupReS.ReS_Bond ?? 0;
-            set => Position.SupReS.ReS_Bond = value;
+            get { return Position?.SupReS.ReS_Bond ?? 0; }
+            set { Position.SupReS.ReS_Bond = value; }
         }
 
         public int ReS_Count
         {
-            get => Position?.SupReS.ReS_Count ?? 0;
-            set => Position.SupReS.ReS_Count = value;
+            get { return Position?.SupReS.ReS_Count ?? 0; }
+            set { Position.SupReS.ReS_Count = value; }
         }
 
         /// <summary>The fire duration of the active load case.</summary>
         public FireDuration FireDuration
         {
-            get => Position?.Loads.ActiveLoad.Fireload.Duration ?? FireDuration.R30;
-            set => Position.Loads.ActiveLoad.Fireload.Duration = value;
+            get { return Position?.Loads.ActiveLoad.Fireload.Duration ?? FireDuration.R30; }
+            set { Position.Loads.ActiveLoad.Fireload.Duration = value; }
         }
 
         /// <summary>Fire from more than one side in the active load case.</summary>
         public bool Multiside
         {
-            get => Position?.Loads.ActiveLoad.Fireload.Multiside ?? false;
-            set => Position.Loads.ActiveLoad.Fireload.Multiside = value;
+            get { return Position?.Loads.ActiveLoad.Fireload.Multiside ?? false; }
+            set { Position.Loads.ActiveLoad.Fireload.Multiside = value; }
         }
 
         /// <summary>The permitted maximum utilisation in percent.</summary>
         public double PermittedMaxUtilisation
         {
-            get => Position?.Results.PermittedMaxUtilisation ?? 0;
-            set => Position.Results.PermittedMaxUtilisation = value;
+            get { return Position?.Results.PermittedMaxUtilisation ?? 0; }
+            set { Position.Results.PermittedMaxUtilisation = value; }
         }
 
         /// <summary>
@@ -276,11 +276,7 @@ namespace GARSARIX.ViewModel
         /// </summary>
         public bool FullReport
         {
-            get
-            {
-                generator.TakeReportSettings();
-                return generator.bFull;
-            }
+            get { return SellaVia.Setting.GetValue("Report", nameof(ReportGenerator.bFull), true); }
             set
             {
                 SellaVia.Setting.SetValue("Report", nameof(ReportGenerator.bFull), value);
@@ -293,42 +289,26 @@ namespace GARSARIX.ViewModel
         /// suffix of the page numbers, and the mark on the pages of a failed design.</summary>
         public int PageStartNr
         {
-            get
-            {
-                generator.TakeReportSettings();
-                return generator.PageStartNr;
-            }
-            set => SellaVia.Setting.SetValue("Report", nameof(ReportGenerator.PageStartNr), value);
+            get { return SellaVia.Setting.GetValue("Report", nameof(ReportGenerator.PageStartNr), 1); }
+            set { SellaVia.Setting.SetValue("Report", nameof(ReportGenerator.PageStartNr), value); }
         }
 
         public string PageNrPrefix
         {
-            get
-            {
-                generator.TakeReportSettings();
-                return generator.PageNrPrefix;
-            }
-            set => SellaVia.Setting.SetValue("Report", nameof(ReportGenerator.PageNrPrefix), value);
+            get { return SellaVia.Setting.GetValue("Report", nameof(ReportGenerator.PageNrPrefix), ""); }
+            set { SellaVia.Setting.SetValue("Report", nameof(ReportGenerator.PageNrPrefix), value); }
         }
 
         public string PageNrSuffix
         {
-            get
-            {
-                generator.TakeReportSettings();
-                return generator.PageNrSuffix;
-            }
-            set => SellaVia.Setting.SetValue("Report", nameof(ReportGenerator.PageNrSuffix), value);
+            get { return SellaVia.Setting.GetValue("Report", nameof(ReportGenerator.PageNrSuffix), ""); }
+            set { SellaVia.Setting.SetValue("Report", nameof(ReportGenerator.PageNrSuffix), value); }
         }
 
         public bool Showwatermaker
         {
-            get
-            {
-                generator.TakeReportSettings();
-                return generator.Showwatermaker;
-            }
-            set => SellaVia.Setting.SetValue("Report", nameof(ReportGenerator.Showwatermaker), value);
+            get { return SellaVia.Setting.GetValue("Report", nameof(ReportGenerator.Showwatermaker), false); }
+            set { SellaVia.Setting.SetValue("Report", nameof(ReportGenerator.Showwatermaker), value); }
         }
 
         /// <summary>Another position, or a change of the values above, is shown.</summary>

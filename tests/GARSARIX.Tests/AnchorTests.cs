@@ -36,7 +36,7 @@ namespace GARSARIX.Tests
             ApplicationServices.Destroy();
         }
 
-        public void OnCalculated(object sender, IResults result)
+        void ICalculationCalculatedListener.OnCalculated(object sender, IResults result)
         {
             calculated.Set();
         }

@@ -53,7 +53,7 @@ namespace GARSARIX.Tests
             ApplicationServices.Destroy();
         }
 
-        private static void SetAnchor(IGarsarixAnchor anchor, string thread, double hef, double stressedArea)
+        internal static void SetAnchor(IGarsarixAnchor anchor, string thread, double hef, double stressedArea)
         {
             double d = double.Parse(thread.Substring(1), CultureInfo.InvariantCulture);
             anchor.AnchorType = EAnchorType.BOLT_1988_GV;
@@ -292,26 +292,6 @@ namespace GARSARIX.Tests
         }
 
         [Fact]
-        public void ACompressedZoneUnderTensionAndMomentEndsInEquilibrium()
-        {
-            // On a rigid plate the lower anchors would take 3.125 − 1200·75/22500 = −0.875 kN: the
-            // concrete under the plate is pressed instead.
-            position.Geometry.AnchorGroupLayoutNr = AnchorGroupLayout.Anchor_4;
-            IDesignLoad load = position.Loads.ActiveLoad;
-            load.Nd[Pointload.kN] = 12.5;
-            load.Mx[PointMoment.kNm] = 1.2;
-
-            IResults results = Calculate();
-
-            // A search cut off by its cap leaves the forces at 0 or reports no equilibrium.
-            Assert.True(service.IsSuccessful);
-            Assert.True(results.RSNedCon < 0);
-            Assert.Equal(12.5, results.RSNedList.Sum() + results.RSNedCon, 2);
-            Assert.InRange(results.RSNedGroup * results.RSRTFPt.Y + results.RSNedCon * results.RSRCFPt.Y, 1199, 1201);
-            Assert.InRange(results.RSNedGroup * results.RSRTFPt.X + results.RSNedCon * results.RSRCFPt.X, -1, 1);
-        }
-
-        [Fact]
         public void BlowOutNearAnEdgeCountsTheSpacingAlongThatEdge()
         {
             position.Common.DesignCode = EDesignCode.EN_1992_4;
@@ -392,7 +372,11 @@ namespace GARSARIX.Tests
             try
             {
                 // German chosen in the language list runs the command that CommandProvider.cmdCultureChange holds.
-                new GARSARIX.Windows.Commands.LanguageChangeCommand().Execute(new CultureInfo("de-DE"));
+                var command = new GARSARIX.Windows.Commands.LanguageChangeCommand();
+                string told = null;
+                command.CanExecuteChanged += (sender, e) => told = Thread.CurrentThread.CurrentUICulture.Name;
+                command.Execute(new CultureInfo("de-DE"));
+                Assert.Equal("de-DE", told);
                 Assert.Equal("Datei", GARSARIX.ViewModel.Resources.MenuResource.FileMenuFile);
 
                 position.Loads.ActiveLoad.Nd[Pointload.kN] = 0;

@@ -1,6 +1,4 @@
 using System;
-using System.Globalization;
-using System.Threading;
 using GARSARIX.Calculation;
 using GARSARIX.Contracts;
 using GARSARIX.Project;
@@ -10,34 +8,6 @@ using Xunit;
 
 namespace GARSARIX.Tests
 {
-    /// <summary>
-    /// The commands of 008 whose work needs no WPF; CommandProvider itself builds routed commands,
-    /// which need WPF, so the commands are made here as it makes them.
-    /// </summary>
-    public class CommandsTests
-    {
-        [Fact]
-        public void LanguageChangeSwitchesTheUICultureAndTellsItsListeners()
-        {
-            CultureInfo before = Thread.CurrentThread.CurrentUICulture, beforeCulture = Thread.CurrentThread.CurrentCulture;
-            var command = new LanguageChangeCommand();
-            string told = null;
-            command.CanExecuteChanged += (sender, e) => told = Thread.CurrentThread.CurrentUICulture.Name;
-            try
-            {
-                command.Execute(new CultureInfo("de-DE"));
-                Assert.Equal("de-DE", told);
-            }
-            finally
-            {
-                Thread.CurrentThread.CurrentUICulture = before;
-                CultureInfo.DefaultThreadCurrentUICulture = null;
-                Thread.CurrentThread.CurrentCulture = beforeCulture;
-                CultureInfo.DefaultThreadCurrentCulture = null;
-            }
-        }
-    }
-
     /// <summary>
     /// The calculation command asks the registered services, as the 3D pane's Calculate button does.
     /// </summary>

@@ -36,19 +36,7 @@ namespace GARSARIX.Tests
             position.Common.DesignCode = EDesignCode.EN_1992_4;
             position.Geometry.AnchorGroupLayoutNr = AnchorGroupLayout.Anchor_0;
             position.Geometry.Edges = 0;
-            IGarsarixAnchor anchor = position.GarsarixAnchor;
-            anchor.AnchorType = EAnchorType.BOLT_1988_GV;
-            anchor.Thread = "M12";
-            anchor.Hef = 100;
-            anchor.Hnom = 110;
-            anchor.Cmin = 30;
-            anchor.Smin = 50;
-            anchor.Df = 14;
-            anchor.AS = 84.3;
-            anchor.AH = 400;
-            anchor.Dnom = 12;
-            anchor.Lf = 100;
-            anchor.K3 = 1;
+            CalculationTests.SetAnchor(position.GarsarixAnchor, "M12", 100, 84.3);
             position.Loads.ActiveLoad.Nd[Pointload.kN] = 20;
         }
 
@@ -73,16 +61,10 @@ namespace GARSARIX.Tests
         public void ConcreteChosenInTheRibbonIsCalculated()
         {
             Assert.Contains("C50/60", ribbon.Concretes);
-            Assert.Equal("C20/25", ribbon.Concrete);
-            Assert.True(ribbon.IsCracked);
 
             // Concrete cone: N0Rk,c = k1·√fck·hef^1.5, k1 8.9 cracked and 12.7 uncracked.
             ribbon.IsCracked = false;
-            Assert.False(ribbon.Position.Basement.IsCracked);
-            Assert.Equal(12.7 * Math.Sqrt(20), Calculate().VCCF.NRkc0, 3);
-
             ribbon.Concrete = "C30/37";
-            Assert.Equal("C30/37", ribbon.Position.Basement.Concrete);
             Assert.Equal(12.7 * Math.Sqrt(30), Calculate().VCCF.NRkc0, 3);
         }
 

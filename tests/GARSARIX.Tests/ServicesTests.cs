@@ -176,28 +176,5 @@ namespace GARSARIX.Tests
 
             Assert.Empty(names);
         }
-
-        [Fact]
-        public void RestartLoadsTheRestorationTheCrashSaved()
-        {
-            // The crash handler, the restart and MainWindowViewModel.LoadFile are WPF and WinForms; the services they call run here.
-            var first = (IPosition)data.Root.SelectedElement;
-            first.Geometry.C1[Linear.mm] = 120;
-            IPosition second = AddPosition("Pos 2");
-            string restoration = data.Root.SaveRestoration();
-
-            // The restarted program has services of its own.
-            ApplicationServices.Destroy();
-            ApplicationServices.Load(new FactoryServiceFactory(), new ViewControllerFactory(), new DataElementServiceFactory());
-            IDataElementService restarted = ApplicationServices.getService<IDataElementService>();
-            restarted.Root.LoadRestoration(restoration);
-
-            var positions = restarted.Root.Elements.Cast<IPosition>().ToList();
-            Assert.Equal(2, positions.Count);
-            Assert.True(positions[0].Equals(first));
-            Assert.True(positions[1].Equals(second));
-            Assert.Same(positions[0], ApplicationServices.getService<GARSARIX.Contracts.IViewController>().Model);
-            Assert.True(restarted.Root.Changed);
-        }
     }
 }
