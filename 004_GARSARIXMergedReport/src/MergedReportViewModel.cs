@@ -55,7 +55,7 @@ namespace GARSARIX.MergedReport
 
         public List<ReportPos> PostionsToUse { get; private set; } = new List<ReportPos>();
 
-        /// <summary>Lists the project's positions; those whose input is valid are checked.</summary>
+        /// <summary>Lists the project's positions; those whose input is valid and that hold results are checked.</summary>
         public void GetPosToUse()
         {
             IDataElementService dataElementService = ApplicationServices.getService<IDataElementService>();
@@ -84,9 +84,10 @@ namespace GARSARIX.MergedReport
             get { return Position.Name; }
         }
 
+        /// <summary>Valid input and the results of its calculation: only such a position can be reported.</summary>
         public bool ValidInput
         {
-            get { return Position.Results.IsInputValid; }
+            get { return Position.Results.IsInputValid && Position.Results.RSNedList.Count > 0; }
         }
 
         public ToggleState CheckState

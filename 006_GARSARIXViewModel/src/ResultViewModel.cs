@@ -55,7 +55,8 @@ namespace GARSARIX.ViewModel
         {
             generator.Pos2Report = Position;
             generator.TakeReportSettings();
-            Report = generator.DetailReport();
+            // A position without results (a failed run, or another position's outcome replayed) gets none.
+            Report = Position != null && Position.Results.RSNedList.Count > 0 ? generator.DetailReport() : string.Empty;
         }
 
         public void OnCleared(object sender, EventArgs e)
@@ -118,61 +119,97 @@ namespace GARSARIX.ViewModel
         public string Concrete
         {
             get { return Position?.Basement.Concrete; }
-            set { Position.Basement.Concrete = value; }
+            set
+            {
+                if (Position != null)
+                    Position.Basement.Concrete = value;
+            }
         }
 
         public bool IsCracked
         {
             get { return Position?.Basement.IsCracked ?? false; }
-            set { Position.Basement.IsCracked = value; }
+            set
+            {
+                if (Position != null)
+                    Position.Basement.IsCracked = value;
+            }
         }
 
         /// <summary>The thickness of the member in mm.</summary>
         public double Thickness
         {
             get { return Position?.Basement.Thickness[Linear.mm] ?? 0; }
-            set { Position.Basement.Thickness[Linear.mm] = value; }
+            set
+            {
+                if (Position != null)
+                    Position.Basement.Thickness[Linear.mm] = value;
+            }
         }
 
         /// <summary>The concrete cover in mm.</summary>
         public double ConcreteCover
         {
             get { return Position?.Basement.Cnom[Linear.mm] ?? 0; }
-            set { Position.Basement.Cnom[Linear.mm] = value; }
+            set
+            {
+                if (Position != null)
+                    Position.Basement.Cnom[Linear.mm] = value;
+            }
         }
 
         /// <summary>1: dense reinforcement, 0: wide reinforcement (the factors psi_re of the cores).</summary>
         public int Reinforcement
         {
             get { return Position?.Basement.Reinforcement ?? 0; }
-            set { Position.Basement.Reinforcement = value; }
+            set
+            {
+                if (Position != null)
+                    Position.Basement.Reinforcement = value;
+            }
         }
 
         public bool IsSplittingReinforced
         {
             get { return Position?.Basement.IsSplittingReinforced ?? false; }
-            set { Position.Basement.IsSplittingReinforced = value; }
+            set
+            {
+                if (Position != null)
+                    Position.Basement.IsSplittingReinforced = value;
+            }
         }
 
         /// <summary>0: none, 1: straight edge reinforcement, 2: straight edge reinforcement and stirrups.</summary>
         public int EdgeReinforcement
         {
             get { return Position?.Basement.EdgeReinforcement ?? 0; }
-            set { Position.Basement.EdgeReinforcement = value; }
+            set
+            {
+                if (Position != null)
+                    Position.Basement.EdgeReinforcement = value;
+            }
         }
 
         /// <summary>Supplementary reinforcement for tension.</summary>
         public bool IsSupplementaryReinforced
         {
             get { return Position?.Basement.IsSupplementaryReinforced ?? false; }
-            set { Position.Basement.IsSupplementaryReinforced = value; }
+            set
+            {
+                if (Position != null)
+                    Position.Basement.IsSupplementaryReinforced = value;
+            }
         }
 
         /// <summary>Supplementary reinforcement for shear.</summary>
         public bool IsSupplementaryReinforcedShear
         {
             get { return Position?.Basement.IsSupplementaryReinforcedShear ?? false; }
-            set { Position.Basement.IsSupplementaryReinforcedShear = value; }
+            set
+            {
+                if (Position != null)
+                    Position.Basement.IsSupplementaryReinforcedShear = value;
+            }
         }
 
         /// <summary>No supplementary reinforcement: setting it removes both.</summary>
@@ -192,82 +229,134 @@ namespace GARSARIX.ViewModel
         public double ReT_Ds
         {
             get { return Position?.SupReT.ReT_Ds ?? 0; }
-            set { Position.SupReT.ReT_Ds = value; }
+            set
+            {
+                if (Position != null)
+                    Position.SupReT.ReT_Ds = value;
+            }
         }
 
         public double ReT_Fyk
         {
             get { return Position?.SupReT.ReT_Fyk ?? 0; }
-            set { Position.SupReT.ReT_Fyk = value; }
+            set
+            {
+                if (Position != null)
+                    Position.SupReT.ReT_Fyk = value;
+            }
         }
 
         public int ReT_Shape
         {
             get { return Position?.SupReT.ReT_Shape ?? 0; }
-            set { Position.SupReT.ReT_Shape = value; }
+            set
+            {
+                if (Position != null)
+                    Position.SupReT.ReT_Shape = value;
+            }
         }
 
         public int ReT_Bond
         {
             get { return Position?.SupReT.ReT_Bond ?? 0; }
-            set { Position.SupReT.ReT_Bond = value; }
+            set
+            {
+                if (Position != null)
+                    Position.SupReT.ReT_Bond = value;
+            }
         }
 
         public int ReT_Count
         {
             get { return Position?.SupReT.ReT_Count ?? 0; }
-            set { Position.SupReT.ReT_Count = value; }
+            set
+            {
+                if (Position != null)
+                    Position.SupReT.ReT_Count = value;
+            }
         }
 
         public double ReS_Ds
         {
             get { return Position?.SupReS.ReS_Ds ?? 0; }
-            set { Position.SupReS.ReS_Ds = value; }
+            set
+            {
+                if (Position != null)
+                    Position.SupReS.ReS_Ds = value;
+            }
         }
 
         public double ReS_Fyk
         {
             get { return Position?.SupReS.ReS_Fyk ?? 0; }
-            set { Position.SupReS.ReS_Fyk = value; }
+            set
+            {
+                if (Position != null)
+                    Position.SupReS.ReS_Fyk = value;
+            }
         }
 
         public int ReS_Shape
         {
             get { return Position?.SupReS.ReS_Shape ?? 0; }
-            set { Position.SupReS.ReS_Shape = value; }
+            set
+            {
+                if (Position != null)
+                    Position.SupReS.ReS_Shape = value;
+            }
         }
 
         public int ReS_Bond
         {
             get { return Position?.SupReS.ReS_Bond ?? 0; }
-            set { Position.SupReS.ReS_Bond = value; }
+            set
+            {
+                if (Position != null)
+                    Position.SupReS.ReS_Bond = value;
+            }
         }
 
         public int ReS_Count
         {
             get { return Position?.SupReS.ReS_Count ?? 0; }
-            set { Position.SupReS.ReS_Count = value; }
+            set
+            {
+                if (Position != null)
+                    Position.SupReS.ReS_Count = value;
+            }
         }
 
         /// <summary>The fire duration of the active load case.</summary>
         public FireDuration FireDuration
         {
             get { return Position?.Loads.ActiveLoad.Fireload.Duration ?? FireDuration.R30; }
-            set { Position.Loads.ActiveLoad.Fireload.Duration = value; }
+            set
+            {
+                if (Position != null)
+                    Position.Loads.ActiveLoad.Fireload.Duration = value;
+            }
         }
 
         /// <summary>Fire from more than one side in the active load case.</summary>
         public bool Multiside
         {
             get { return Position?.Loads.ActiveLoad.Fireload.Multiside ?? false; }
-            set { Position.Loads.ActiveLoad.Fireload.Multiside = value; }
+            set
+            {
+                if (Position != null)
+                    Position.Loads.ActiveLoad.Fireload.Multiside = value;
+            }
         }
 
         /// <summary>The permitted maximum utilisation in percent.</summary>
         public double PermittedMaxUtilisation
         {
             get { return Position?.Results.PermittedMaxUtilisation ?? 0; }
-            set { Position.Results.PermittedMaxUtilisation = value; }
+            set
+            {
+                if (Position != null)
+                    Position.Results.PermittedMaxUtilisation = value;
+            }
         }
 
         /// <summary>
@@ -280,7 +369,7 @@ namespace GARSARIX.ViewModel
             set
             {
                 SellaVia.Setting.SetValue("Report", nameof(ReportGenerator.bFull), value);
-                if (CalculationService != null && Position != null && CalculationService.SelectedCalculationCore != null)
+                if (Report != string.Empty)
                     CalculationService.ShowResults();
             }
         }

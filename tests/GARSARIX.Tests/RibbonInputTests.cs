@@ -1,7 +1,10 @@
 using System;
+using System.IO;
 using System.Threading;
+using System.Windows.Automation;
 using GARSARIX.Calculation;
 using GARSARIX.Contracts;
+using GARSARIX.MergedReport;
 using GARSARIX.Project;
 using GARSARIX.Services;
 using GARSARIX.ViewModel;
@@ -15,7 +18,7 @@ namespace GARSARIX.Tests
     /// <summary>
     /// The inputs of the main window's ribbon, through the view model its controls bind to, over
     /// the services as the program's start registers them; the ribbon's Calculate command
-    /// calculates.
+    /// calculates. The reports of a position and the merged report's choice of positions.
     /// </summary>
     [Collection("ApplicationServices")]
     public class RibbonInputTests : IDisposable, ICalculationCalculatedListener
@@ -87,6 +90,59 @@ namespace GARSARIX.Tests
             {
                 ribbon.FullReport = true;
             }
+        }
+
+        [Fact]
+        public void NoReportIsWrittenForAPositionWithoutResults()
+        {
+            // A run that fails leaves none: a single anchor without plate takes no bending moment alone.
+            IDesignLoad load = ribbon.Position.Loads.ActiveLoad;
+            load.Nd[Pointload.kN] = 0;
+            load.Mx[PointMoment.kNm] = 10;
+            Calculate();
+            Assert.Equal(string.Empty, ribbon.Report);
+
+            load.Mx[PointMoment.kNm] = 0;
+            load.Nd[Pointload.kN] = 20;
+            ribbon.Position.Common.DesignCode = EDesignCode.CENTS;
+            Calculate();
+            // The project explorer's New adds a position after CEN/TS too and selects it; the report
+            // choice replays no outcome of the other position.
+            var data = ApplicationServices.getService<IDataElementService>();
+            data.Add(data.Root.CreateElement());
+            try
+            {
+                ribbon.FullReport = false;
+                Assert.False(calculated.WaitOne(0));
+                Assert.Equal(string.Empty, ribbon.Report);
+            }
+            finally
+            {
+                ribbon.FullReport = true;
+            }
+        }
+
+        [Fact]
+        public void MergedReportOfAnOpenedProjectTakesOnlyThePositionWithResults()
+        {
+            // A project of three positions is opened; opening calculates the selected one.
+            var data = ApplicationServices.getService<IDataElementService>();
+            data.Add(data.Root.CreateElement());
+            data.Add(data.Root.CreateElement());
+            string file = Path.GetTempFileName();
+            data.Root.Save(file);
+            data.Root.Load(file);
+            File.Delete(file);
+            Calculate();
+
+            var model = new MergedReportViewModel();
+            model.GetPosToUse();
+
+            Assert.Equal(3, model.PostionsToUse.Count);
+            ReportPos ticked = Assert.Single(model.PostionsToUse, reportPos => reportPos.CheckState == ToggleState.On);
+            Assert.Same(ribbon.Position, ticked.Position);
+            // The merged report's worker writes the report of each ticked position.
+            Assert.NotEqual(string.Empty, new ReportGenerator(null, true) { Pos2Report = ticked.Position }.DetailReport());
         }
     }
 }
