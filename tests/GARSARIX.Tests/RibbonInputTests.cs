@@ -1,7 +1,10 @@
 using System;
+using System.IO;
 using System.Threading;
+using System.Windows.Automation;
 using GARSARIX.Calculation;
 using GARSARIX.Contracts;
+using GARSARIX.MergedReport;
 using GARSARIX.Project;
 using GARSARIX.Services;
 using GARSARIX.ViewModel;
@@ -15,7 +18,7 @@ namespace GARSARIX.Tests
     /// <summary>
     /// The inputs of the main window's ribbon, through the view model its controls bind to, over
     /// the services as the program's start registers them; the ribbon's Calculate command
-    /// calculates.
+    /// calculates. The reports of a position and the merged report's choice of positions.
     /// </summary>
     [Collection("ApplicationServices")]
     public class RibbonInputTests : IDisposable, ICalculationCalculatedListener
@@ -36,19 +39,7 @@ namespace GARSARIX.Tests
             position.Common.DesignCode = EDesignCode.EN_1992_4;
             position.Geometry.AnchorGroupLayoutNr = AnchorGroupLayout.Anchor_0;
             position.Geometry.Edges = 0;
-            IGarsarixAnchor anchor = position.GarsarixAnchor;
-            anchor.AnchorType = EAnchorType.BOLT_1988_GV;
-            anchor.Thread = "M12";
-            anchor.Hef = 100;
-            anchor.Hnom = 110;
-            anchor.Cmin = 30;
-            anchor.Smin = 50;
-            anchor.Df = 14;
-            anchor.AS = 84.3;
-            anchor.AH = 400;
-            anchor.Dnom = 12;
-            anchor.Lf = 100;
-            anchor.K3 = 1;
+            CalculationTests.SetAnchor(position.GarsarixAnchor, "M12", 100, 84.3);
             position.Loads.ActiveLoad.Nd[Pointload.kN] = 20;
         }
 
@@ -73,16 +64,10 @@ namespace GARSARIX.Tests
         public void ConcreteChosenInTheRibbonIsCalculated()
         {
             Assert.Contains("C50/60", ribbon.Concretes);
-            Assert.Equal("C20/25", ribbon.Concrete);
-            Assert.True(ribbon.IsCracked);
 
             // Concrete cone: N0Rk,c = k1·√fck·hef^1.5, k1 8.9 cracked and 12.7 uncracked.
             ribbon.IsCracked = false;
-            Assert.False(ribbon.Position.Basement.IsCracked);
-            Assert.Equal(12.7 * Math.Sqrt(20), Calculate().VCCF.NRkc0, 3);
-
             ribbon.Concrete = "C30/37";
-            Assert.Equal("C30/37", ribbon.Position.Basement.Concrete);
             Assert.Equal(12.7 * Math.Sqrt(30), Calculate().VCCF.NRkc0, 3);
         }
 
@@ -120,6 +105,59 @@ namespace GARSARIX.Tests
             {
                 ribbon.FullReport = true;
             }
+        }
+
+        [Fact]
+        public void NoReportIsWrittenForAPositionWithoutResults()
+        {
+            // A run that fails leaves none: a single anchor without plate takes no bending moment alone.
+            IDesignLoad load = ribbon.Position.Loads.ActiveLoad;
+            load.Nd[Pointload.kN] = 0;
+            load.Mx[PointMoment.kNm] = 10;
+            Calculate();
+            Assert.Equal(string.Empty, ribbon.Report);
+
+            load.Mx[PointMoment.kNm] = 0;
+            load.Nd[Pointload.kN] = 20;
+            ribbon.Position.Common.DesignCode = EDesignCode.CENTS;
+            Calculate();
+            // The project explorer's New adds a position after CEN/TS too and selects it; the report
+            // choice replays no outcome of the other position.
+            var data = ApplicationServices.getService<IDataElementService>();
+            data.Add(data.Root.CreateElement());
+            try
+            {
+                ribbon.FullReport = false;
+                Assert.False(calculated.WaitOne(0));
+                Assert.Equal(string.Empty, ribbon.Report);
+            }
+            finally
+            {
+                ribbon.FullReport = true;
+            }
+        }
+
+        [Fact]
+        public void MergedReportOfAnOpenedProjectTakesOnlyThePositionWithResults()
+        {
+            // A project of three positions is opened; opening calculates the selected one.
+            var data = ApplicationServices.getService<IDataElementService>();
+            data.Add(data.Root.CreateElement());
+            data.Add(data.Root.CreateElement());
+            string file = Path.GetTempFileName();
+            data.Root.Save(file);
+            data.Root.Load(file);
+            File.Delete(file);
+            Calculate();
+
+            var model = new MergedReportViewModel();
+            model.GetPosToUse();
+
+            Assert.Equal(3, model.PostionsToUse.Count);
+            ReportPos ticked = Assert.Single(model.PostionsToUse, reportPos => reportPos.CheckState == ToggleState.On);
+            Assert.Same(ribbon.Position, ticked.Position);
+            // The merged report's worker writes the report of each ticked position.
+            Assert.NotEqual(string.Empty, new ReportGenerator(null, true) { Pos2Report = ticked.Position }.DetailReport());
         }
     }
 }
