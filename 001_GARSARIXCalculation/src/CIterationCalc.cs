@@ -448,7 +448,7 @@ namespace GARSARIX.Calculation
                                 {
                                     if (((alpha0Minus + alpha0Plus) / 2) == 2 * Math.PI)
 
-                                        alpha0Plus = 2 * Math.PI;
+                                        alpha0Minus = 2 * Math.PI;
                                     else if (m_pCS.m_alpha0 == 0)
                                         if (tanTheta > 0 && beta < Math.PI)
                                             alpha0Minus = 0;

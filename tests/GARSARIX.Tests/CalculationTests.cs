@@ -271,6 +271,27 @@ namespace GARSARIX.Tests
         }
 
         [Fact]
+        public void BendingJustBelowAFullTurnEndsInEquilibrium()
+        {
+            // Mx with a small negative My points just below 2π: the plate's angle is bracketed
+            // around 2π, where the search used to run on without end.
+            position.Geometry.AnchorGroupLayoutNr = AnchorGroupLayout.Anchor_6;
+            IDesignLoad load = position.Loads.ActiveLoad;
+            load.Nd[Pointload.kN] = -20;
+            load.Mx[PointMoment.kNm] = 10;
+            load.My[PointMoment.kNm] = -0.2;
+
+            var run = System.Threading.Tasks.Task.Run(() => Calculate());
+            Assert.True(run.Wait(60000));
+            IResults results = run.Result;
+
+            Assert.True(service.IsSuccessful);
+            Assert.Equal(-20, results.RSNedList.Sum() + results.RSNedCon, 2);
+            Assert.InRange(results.RSNedGroup * results.RSRTFPt.Y + results.RSNedCon * results.RSRCFPt.Y, 9990, 10010);
+            Assert.InRange(-(results.RSNedGroup * results.RSRTFPt.X + results.RSNedCon * results.RSRCFPt.X), -210, -190);
+        }
+
+        [Fact]
         public void SmallMomentsLeaveEveryAnchorInTensionAsOnARigidPlate()
         {
             position.Geometry.AnchorGroupLayoutNr = AnchorGroupLayout.Anchor_4;
