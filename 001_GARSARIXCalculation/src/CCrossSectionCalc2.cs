@@ -142,11 +142,12 @@ namespace GARSARIX.Calculation {
 			// swap, so changing it changes every result.
 			PlateHeight = rc.Width;
             PlateWidth = rc.Height;
-            // Only reduces angles above 2*pi. Negative angles are handled by the last branch, but
-            // an alpha at or below -pi/2 matches no branch and leaves caseNr and m_alpha
-            // unchanged.
+            // Reduces angles at or above 2*pi and raises angles at or below -pi/2 by 2*pi. Other
+            // negative angles are handled by the last branch.
             while (alpha >= 2.0 * Math.PI)
                 alpha -= 2.0 * Math.PI;
+            while (alpha <= -Math.PI / 2.0)
+                alpha += 2.0 * Math.PI;
             m_alpha0 = alpha;
             // Each quadrant maps m_alpha to the angle within 0 to pi/2 that the corner-based
             // formulas use, and caseNr 0 to 3 picks the compressed corner. Values near quadrant
@@ -301,7 +302,7 @@ namespace GARSARIX.Calculation {
             }
 
 			// the distance between concrete and bolts are absolute to the COG
-			double lever = Math.Abs(CenterOfGravityDistance - Math.Abs(ResultantCompressionPoint.Y * Math.Cos(m_alpha0) + ResultantCompressionPoint.X * Math.Sin(m_alpha0)));
+			double lever = Math.Abs(CenterOfGravityDistance - (ResultantCompressionPoint.Y * Math.Cos(m_alpha0) + ResultantCompressionPoint.X * Math.Sin(m_alpha0)));
 			double dMresC = m_Ncres * lever;
 
 			// x-direction
