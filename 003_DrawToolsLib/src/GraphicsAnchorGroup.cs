@@ -1821,8 +1821,10 @@ namespace DrawToolsLib
                 updPt.X += deltaVal;
                 sortedXAnchorPts[i] = updPt;
             }
-            // dimS1Arr and the Y-sorted list are not updated here. They are rebuilt on the next
+            // The Y-sorted list is rebuilt from the shifted points. dimS1Arr is rebuilt on the next
             // draw.
+            sortedYAnchorPts = new System.Collections.Generic.List<Point>(sortedXAnchorPts);
+            sortedYAnchorPts.Sort(yxcompare);
             rectangleRight += deltaVal;
         }
         /// <summary>
