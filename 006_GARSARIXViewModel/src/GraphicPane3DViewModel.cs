@@ -152,8 +152,9 @@ namespace GARSARIX.ViewModel
                 else return -1;
             }
             // A negative input is stored as -1 and clears bit 2, and a non-negative input sets it.
-            // The bit is changed on the field, so the Edges setter and its defaults are not run
-            // and Edges is not raised. For example, Edges 10 with C1 = -5 gives Edges 8 and C1 -1.
+            // The bit is changed on the field, so the Edges setter and its defaults are not run;
+            // the new mask is written to the model and Edges is raised. For example, Edges 10 with
+            // C1 = -5 gives Edges 8 and C1 -1.
             set
             {
                 if (c1 != value)
@@ -164,8 +165,10 @@ namespace GARSARIX.ViewModel
                     if (c1 >= 0 & (Edges & 2) != 2)
                         edges += 2;
 
+                    Position.Geometry.Edges = edges;
                     Position.Geometry.C1[Linear.mm] = c1;
                     firePropertyChangedEvent("C1");
+                    firePropertyChangedEvent("Edges");
                 }
                 
             }
@@ -190,8 +193,10 @@ namespace GARSARIX.ViewModel
                     if (c2 >= 0 & (Edges & 8) != 8)
                         edges += 8;
                     
+                    Position.Geometry.Edges = edges;
                     Position.Geometry.C2[Linear.mm] = c2;
                     firePropertyChangedEvent("C2");
+                    firePropertyChangedEvent("Edges");
                 }
             }
         }
@@ -216,8 +221,10 @@ namespace GARSARIX.ViewModel
                     if (c3 >= 0 & (Edges & 1) != 1)
                         edges++;
 
+                    Position.Geometry.Edges = edges;
                     Position.Geometry.C3[Linear.mm] = c3;
                     firePropertyChangedEvent("C3");
+                    firePropertyChangedEvent("Edges");
                 }
                 
             }
@@ -242,8 +249,10 @@ namespace GARSARIX.ViewModel
                     if (c4 >= 0 & (Edges & 4) != 4)
                         edges += 4;
                     
+                    Position.Geometry.Edges = edges;
                     Position.Geometry.C4[Linear.mm] = c4;
                     firePropertyChangedEvent("C4");
+                    firePropertyChangedEvent("Edges");
                 }
             }
         }

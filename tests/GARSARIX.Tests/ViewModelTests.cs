@@ -41,10 +41,14 @@ namespace GARSARIX.Tests
             IPosition position = model.Position;
             Assert.Contains("IModel", told);
 
-            // A cleared edge distance clears the edge; switching the edge on again gives it R1 + 50.
+            // A distance typed on an open side switches that edge on in the model, and a cleared
+            // one switches it off; switching the edge on again gives it R1 + 50.
+            model.C1 = 200;
+            Assert.Equal(2, position.Geometry.Edges & 2);
             model.C1 = -5;
             Assert.Equal(-1, position.Geometry.C1[Linear.mm]);
             Assert.Equal(0, model.Edges & 2);
+            Assert.Equal(0, position.Geometry.Edges & 2);
             model.Edges |= 2;
             Assert.Equal(2, position.Geometry.Edges & 2);
             Assert.Equal(position.Geometry.R1[Linear.mm] + 50, position.Geometry.C1[Linear.mm]);
