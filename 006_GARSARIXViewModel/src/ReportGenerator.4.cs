@@ -201,12 +201,12 @@ namespace GARSARIX.ViewModel
                 {
                     xpsReport.Close();
                     xpsReport = null;
-                    return;
+                    throw;
                 }
                 // Reached after the Pdf and XPS paths. The temp XPS is deleted, while the PDF of
                 // the Pdf path stays.
-                File.Delete(reportFileName);
                 xpsReport.Close();
+                File.Delete(reportFileName);
                 xpsReport = null;
             }
             catch (Exception ex)
