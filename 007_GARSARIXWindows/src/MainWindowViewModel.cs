@@ -241,13 +241,15 @@ namespace GARSARIX.Windows
         internal bool LoadFile(string restorationFileName)
         {
             window.Cursor = System.Windows.Input.Cursors.Wait;
+            IViewController vc = null;
+            SellaVia.Common.IModel model = null;
             try
             {
-                IViewController vc = ApplicationServices.getService<IViewController>();
+                vc = ApplicationServices.getService<IViewController>();
                 // The view is disabled and its model detached while Root loads. The old model is
                 // kept to put back.
                 vc.Enabled = false;
-                SellaVia.Common.IModel model = vc.Model;
+                model = vc.Model;
                 vc.Model = null;
 
                 if (restorationFileName.Length > 0)
@@ -286,6 +288,12 @@ namespace GARSARIX.Windows
             {
                 // Any load error is shown to the user and reported as false instead of
                 // propagating.
+                if (vc != null)
+                {
+                    if (vc.Model == null)
+                        vc.Model = model;
+                    vc.Enabled = true;
+                }
                 System.Windows.MessageBox.Show(ex.Message);
                 window.Cursor = System.Windows.Input.Cursors.Arrow;
                 return false;
