@@ -165,6 +165,12 @@ namespace GARSARIX.Windows.Controls
                     {
                         this.dimToEdit = (NamedLinearDim)item;
                         this.dimToEdit.Selected = true;
+                        if (nearestEdge != null)
+                        {
+                            this.nearestEdge.LineWeight = 1;
+                            this.nearestEdge.Selected = false;
+                            nearestEdge = null;
+                        }
                         this.Cursor = System.Windows.Input.Cursors.Hand;
                         this.Invalidate();
                     }
@@ -176,6 +182,13 @@ namespace GARSARIX.Windows.Controls
                                                                 (item.EntityData as string == "Mz")))
                     {
                         this.loadToEdit = (Mesh)item;
+                        if (nearestEdge != null)
+                        {
+                            this.nearestEdge.LineWeight = 1;
+                            this.nearestEdge.Selected = false;
+                            nearestEdge = null;
+                            this.Invalidate();
+                        }
                         this.Cursor = System.Windows.Input.Cursors.Hand;
                     }
                     else if(item is LinearPath &&
