@@ -743,8 +743,8 @@ namespace GARSARIX.Windows.Controls
                                 LeftPt.Y += incr_offset;
                                 RightPt.Y -= incr_offset;
 
-                                Line topLine = new Line(new Point3D(LeftPt.X + holeRadius, LeftPt.Y, b_th), new Point3D(RightPt.X + holeRadius, RightPt.Y, b_th));
-                                Line botLine = new Line(new Point3D(RightPt.X - holeRadius, RightPt.Y, b_th), new Point3D(LeftPt.X - holeRadius, LeftPt.Y, b_th));
+                                Line topLine = new Line(new Point3D(LeftPt.X - holeRadius, LeftPt.Y, b_th), new Point3D(RightPt.X - holeRadius, RightPt.Y, b_th));
+                                Line botLine = new Line(new Point3D(RightPt.X + holeRadius, RightPt.Y, b_th), new Point3D(LeftPt.X + holeRadius, LeftPt.Y, b_th));
                                 Arc leftArc = new Arc(Plane.XY, LeftPt, holeRadius, Utility.DegToRad(0), Utility.DegToRad(180));
                                 Arc rightArc = new Arc(Plane.XY, RightPt, holeRadius, Utility.DegToRad(180), Utility.DegToRad(360));
                                 anchorCutShapes[i] = new CompositeCurve(leftArc, topLine, rightArc, botLine);
