@@ -292,7 +292,7 @@ namespace GARSARIX.Calculation {
 		/// </summary>
 		public double MomentsByConcrete(ref CALCULATION_ERRORS_ENUM nErrorCode) {
             double phi = Math.Atan(PlateWidth / PlateHeight);
- 		    double barAngle = Math.Sqrt(PlateWidth*PlateWidth + PlateHeight*PlateHeight) * Math.Cos(m_alpha - phi);
+ 		    double projectedDepth = Math.Sqrt(PlateWidth*PlateWidth + PlateHeight*PlateHeight) * Math.Cos(m_alpha - phi);
 			double xMax = PlateHeight * Math.Cos(m_alpha);
 			double xMin = PlateWidth * Math.Sin(m_alpha);
 			if ((ConcreteStrain >= 0) || NeutralAxisDepth <= 0) {
@@ -347,17 +347,17 @@ namespace GARSARIX.Calculation {
 
             // Side length measured along the load direction. In cases 4 and 6 this is PlateWidth,
             // and otherwise PlateHeight.
-            double barAngle = PlateHeight;
+            double projectedDepth = PlateHeight;
             if (caseNr == 4 || caseNr == 6)
-                barAngle = PlateWidth;
+                projectedDepth = PlateWidth;
             if (ConcreteStrain >= 0) {
                 m_Ncres = 0.0;
                 ResultantCompressionPoint.X = 0;
                 ResultantCompressionPoint.Y = 0;
                 dNresC = 0.0;
-            } else if (NeutralAxisDepth > barAngle) {
+            } else if (NeutralAxisDepth > projectedDepth) {
                 // left zone
-                ConcreteTensionStrain = ConcreteStrain - barAngle / NeutralAxisDepth * ConcreteStrain;
+                ConcreteTensionStrain = ConcreteStrain - projectedDepth / NeutralAxisDepth * ConcreteStrain;
                 // triangle
                 dNresC = (ConcreteTensionStrain + 0.5 * (ConcreteStrain - ConcreteTensionStrain)) * ConcreteModulus * PlateWidth * PlateHeight;
                 if (caseNr == 5 || caseNr == 7) {
@@ -400,7 +400,7 @@ namespace GARSARIX.Calculation {
             double phi = Math.Atan(PlateWidth / PlateHeight);
 		    // Projected depth of the plate along the load direction: the diagonal times
 		    // cos(m_alpha - phi), which equals H*cos(m_alpha) + W*sin(m_alpha).
-		    double barAngle = Math.Sqrt(PlateWidth*PlateWidth + PlateHeight*PlateHeight) * Math.Cos(m_alpha - phi);
+		    double projectedDepth = Math.Sqrt(PlateWidth*PlateWidth + PlateHeight*PlateHeight) * Math.Cos(m_alpha - phi);
 			double xMax = PlateHeight * Math.Cos(m_alpha);
 			double xMin = PlateWidth * Math.Sin(m_alpha);
 			int xSign = 1;
@@ -428,7 +428,7 @@ namespace GARSARIX.Calculation {
                     ResultantCompressionPoint.X = 0;
                     ResultantCompressionPoint.Y = 0;
                     dNresC = 0.0;
-                } else if (NeutralAxisDepth > barAngle) {
+                } else if (NeutralAxisDepth > projectedDepth) {
                     // left zone
                     double x1 = NeutralAxisDepth / Math.Cos(m_alpha);
                     double y1 = NeutralAxisDepth / Math.Sin(m_alpha);
@@ -437,7 +437,7 @@ namespace GARSARIX.Calculation {
                     double y1e = (y11 / y1) * x1 - PlateHeight;
                     double x11e = (x11 / x1) * y1 - PlateWidth;
                     double x111 = (x11 / x1) * ConcreteStrain;
-                    double y111 = ((NeutralAxisDepth - barAngle) / NeutralAxisDepth) * ConcreteStrain;
+                    double y111 = ((NeutralAxisDepth - projectedDepth) / NeutralAxisDepth) * ConcreteStrain;
                     double y112 = (y11 / y1) * ConcreteStrain;
                     // big triangle
                     double T12 = 0.5 * x1 * y1;
@@ -463,10 +463,10 @@ namespace GARSARIX.Calculation {
                         ResultantCompressionPoint.X = (ConcreteStrain * T12 * (platePts[3].X + xSign * (x1 / 4.0)) - x111 * T1112 * (platePts[2].X + xSign *(x11 / 4.0)) - y112 * T1e1 * (platePts[0].X + xSign * ((PlateHeight + y1e)/4)) + y111 * T1e11e * (platePts[1].X + xSign * y1e / 4.0)) / (ConcreteStrain * T12 - x111 * T1112 - y112 * T1e1 + y111 * T1e11e);
                         ResultantCompressionPoint.Y = (ConcreteStrain * T12 * (platePts[3].Y + ySign * (y1 / 4.0)) - x111 * T1112 * (platePts[2].Y + ySign * ((PlateWidth + x11e)/4.0)) - y112 * T1e1 * (platePts[0].Y + ySign * (y11 / 4.0)) + y111 * T1e11e * (platePts[1].Y + ySign * x11e / 4.0)) / (ConcreteStrain * T12 - x111 * T1112 - y112 * T1e1 + y111 * T1e11e);
                     }
-                } else if ((NeutralAxisDepth >= xMax) && (NeutralAxisDepth <= barAngle) && (NeutralAxisDepth > xMin)) {
+                } else if ((NeutralAxisDepth >= xMax) && (NeutralAxisDepth <= projectedDepth) && (NeutralAxisDepth > xMin)) {
                     // left zone
-                    double x2 = (barAngle - NeutralAxisDepth) / Math.Cos(m_alpha);
-                    double y2 = (barAngle - NeutralAxisDepth) / Math.Sin(m_alpha);
+                    double x2 = (projectedDepth - NeutralAxisDepth) / Math.Cos(m_alpha);
+                    double y2 = (projectedDepth - NeutralAxisDepth) / Math.Sin(m_alpha);
                     double y22 = (NeutralAxisDepth / Math.Cos(m_alpha)) - PlateHeight;
                     double x22 = (NeutralAxisDepth / Math.Sin(m_alpha)) - PlateWidth;
                     double y21 = (y22 / (y22 + PlateHeight)) * ConcreteStrain;
