@@ -1768,7 +1768,7 @@ namespace GARSARIX.Calculation
                 var xCord = cgAnchorGr.X - midAnchorGr.X;
                 var yCord = -(cgAnchorGr.Y - midAnchorGr.Y);
 
-                var MorisRes = activLoad.Mx[PointMoment.Nmm];
+                var MxaxisRes = activLoad.Mx[PointMoment.Nmm];
                 var MyaxisRes = activLoad.My[PointMoment.Nmm];
 
                 var overturningResX = activLoad.Mx[PointMoment.Nmm] -
@@ -1777,15 +1777,15 @@ namespace GARSARIX.Calculation
                 var overturningResY = activLoad.My[PointMoment.Nmm] +
                     (activLoad.Nd[Pointload.N] * xCord);
 
-                m_pCS.MomentX = MorisRes;
+                m_pCS.MomentX = MxaxisRes;
                 m_pCS.MomentY = MyaxisRes;
 
-                m_pCS.DesignMoment = Math.Sqrt(Math.Pow(MorisRes, 2) + Math.Pow(MyaxisRes, 2));
+                m_pCS.DesignMoment = Math.Sqrt(Math.Pow(MxaxisRes, 2) + Math.Pow(MyaxisRes, 2));
                 m_pCS.midAnchorGr = midAnchorGr;
                 m_pCS.cgAnchorGr = cgAnchorGr;
 
                 /* Init: This means no external loads*/
-                if ((Math.Abs(MorisRes) < eps) && (Math.Abs(MyaxisRes) < eps) &&
+                if ((Math.Abs(MxaxisRes) < eps) && (Math.Abs(MyaxisRes) < eps) &&
                     (Math.Abs(overturningResX) < eps) && (Math.Abs(overturningResY) < eps))
                 {
                     nBiegemoment = -1;
