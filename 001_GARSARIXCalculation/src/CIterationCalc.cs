@@ -64,8 +64,8 @@ namespace GARSARIX.Calculation
             bool toleranceSuccess3 = false, toleranceSuccess1 = false,
             toleranceSuccess2 = false;
 
-            double dZ = m_pCS.MomentX;
-            double dC = m_pCS.MomentY;
+            double momentX = m_pCS.MomentX;
+            double momentY = m_pCS.MomentY;
 
             double alpha0Plus = m_pCS.m_alpha0;
             double alpha0Minus = m_pCS.m_alpha0;
@@ -78,8 +78,8 @@ namespace GARSARIX.Calculation
             // centre of gravity adds N times its offset. The sign of the y offset is flipped
             // because the plate y axis points the other way. Example: N = 1000, offset y = 20
             // gives Mx - 1000*(-20) = Mx + 20000.
-            double overturningResX = dZ - m_pCS.DesignNormalForce * negativeYcord;
-            double overturningResY = dC + m_pCS.DesignNormalForce * xCordGR;
+            double overturningResX = momentX - m_pCS.DesignNormalForce * negativeYcord;
+            double overturningResY = momentY + m_pCS.DesignNormalForce * xCordGR;
 
             double tan_alpha = overturningResX != 0 ? (Math.Abs(overturningResY / overturningResX)) :
             overturningResY > 0 ? Math.PI / 2 : 3 * Math.PI / 2;
@@ -97,20 +97,20 @@ namespace GARSARIX.Calculation
                 tan_beta += Math.PI;
 
             /* TanTheta: Angriffspunct*/
-            double tanTheta = dZ != 0 ? Math.Atan(dC / dZ) :
-                dC > 0 ? Math.PI / 2 : 3 * Math.PI / 2;
+            double tanTheta = momentX != 0 ? Math.Atan(momentY / momentX) :
+                momentY > 0 ? Math.PI / 2 : 3 * Math.PI / 2;
 
-            if (dC > 0 && dZ < 0)
+            if (momentY > 0 && momentX < 0)
                 tanTheta += Math.PI;
 
-            else if (dC < 0 && dZ > 0)
+            else if (momentY < 0 && momentX > 0)
                 tanTheta += 2 * Math.PI;
 
-            else if (dC <= 0 && dZ < 0)
+            else if (momentY <= 0 && momentX < 0)
                 tanTheta += Math.PI;
-            else if (dC == 0 && dZ < 0)
+            else if (momentY == 0 && momentX < 0)
                 tanTheta = Math.PI;
-            else if (dC == 0 && dZ > 0)
+            else if (momentY == 0 && momentX > 0)
             {
                 // With only Mx acting, the overturning Y component decides whether the direction
                 // is taken as 0 or as the equivalent 2*pi. This matters because the bracketing
@@ -120,9 +120,9 @@ namespace GARSARIX.Calculation
                 else
                     tanTheta = 2 * Math.PI;
             }
-            else if (dC > 0 && dZ == 0)
+            else if (momentY > 0 && momentX == 0)
                 tanTheta = Math.PI / 2;
-            else if (dC < 0 && dZ == 0)
+            else if (momentY < 0 && momentX == 0)
                 tanTheta = 3 * Math.PI / 2;
 
             double beta = 0;
@@ -266,14 +266,14 @@ namespace GARSARIX.Calculation
                         {
                             if (aGR > 0)
                             {
-                                if (dC > 0)
+                                if (momentY > 0)
                                 {
                                     alpha0Minus = (m_pCS.m_alpha0 == Math.PI / 2) ? 1 * Math.PI :
                                         (alpha0Minus);
                                     alpha0Plus = (m_pCS.m_alpha0 == Math.PI / 2) ? Math.PI / 2 :
                                     (m_pCS.m_alpha0);
                                 }
-                                else if (dC < 0)
+                                else if (momentY < 0)
                                 {
                                     alpha0Minus = (m_pCS.m_alpha0 == 3 * Math.PI / 2) ?
                                         (3 * Math.PI / 2) : (m_pCS.m_alpha0);
@@ -283,13 +283,13 @@ namespace GARSARIX.Calculation
                             }
                             else
                             {
-                                if (dC > 0)
+                                if (momentY > 0)
                                 {
                                     alpha0Minus = (m_pCS.m_alpha0 == Math.PI / 2) ? Math.PI / 2 :
                                         (m_pCS.m_alpha0);
                                     alpha0Plus = (m_pCS.m_alpha0 == Math.PI / 2) ? 0 : (alpha0Plus);
                                 }
-                                else if (dC < 0)
+                                else if (momentY < 0)
                                 {
                                     alpha0Minus = (m_pCS.m_alpha0 == 3 * Math.PI / 2) ?
                                         (2 * Math.PI) : (alpha0Minus);
@@ -304,7 +304,7 @@ namespace GARSARIX.Calculation
                         {
                             if (bGR < 0)
                             {
-                                if (dZ < 0)
+                                if (momentX < 0)
                                 {
                                     alpha0Minus = (m_pCS.m_alpha0 == Math.PI) ? (Math.PI) :
                                         (m_pCS.m_alpha0);
@@ -318,7 +318,7 @@ namespace GARSARIX.Calculation
                                     alpha0Plus = (m_pCS.m_alpha0 == 0) ? (0) : (m_pCS.m_alpha0);
                                 }
                             }
-                            else if (dZ < 0)
+                            else if (momentX < 0)
                             {
                                 alpha0Minus = (m_pCS.m_alpha0 == Math.PI) ? (1.5 * Math.PI) :
                                     (alpha0Minus);
@@ -703,14 +703,14 @@ namespace GARSARIX.Calculation
                             {
                                 if (aGR > 0)
                                 {
-                                    if (dC > 0)
+                                    if (momentY > 0)
                                     {
                                         alpha0Minus = (m_pCS.m_alpha0 == Math.PI / 2) ? 1 * Math.PI :
                                             (alpha0Minus);
                                         alpha0Plus = (m_pCS.m_alpha0 == Math.PI / 2) ? Math.PI / 2 :
                                             (m_pCS.m_alpha0);
                                     }
-                                    else if (dC < 0)
+                                    else if (momentY < 0)
                                     {
                                         alpha0Minus = (m_pCS.m_alpha0 == 3 * Math.PI / 2) ?
                                             (3 * Math.PI / 2) : (m_pCS.m_alpha0);
@@ -720,14 +720,14 @@ namespace GARSARIX.Calculation
                                 }
                                 else
                                 {
-                                    if (dC > 0)
+                                    if (momentY > 0)
                                     {
                                         alpha0Minus = (m_pCS.m_alpha0 == Math.PI / 2) ?
                                             (Math.PI / 2) : (m_pCS.m_alpha0);
                                         alpha0Plus = (m_pCS.m_alpha0 == Math.PI / 2) ? 0 :
                                             (alpha0Plus);
                                     }
-                                    else if (dC < 0)
+                                    else if (momentY < 0)
                                     {
                                         alpha0Minus = (m_pCS.m_alpha0 == 3 * Math.PI / 2) ?
                                             (2 * Math.PI) : (alpha0Minus);
@@ -742,7 +742,7 @@ namespace GARSARIX.Calculation
                             {
                                 if (bGR < 0)
                                 {
-                                    if (dZ < 0)
+                                    if (momentX < 0)
                                     {
                                         alpha0Minus = (m_pCS.m_alpha0 == Math.PI) ? (Math.PI) :
                                             (m_pCS.m_alpha0);
@@ -757,7 +757,7 @@ namespace GARSARIX.Calculation
                                             (m_pCS.m_alpha0);
                                     }
                                 }
-                                else if (dZ < 0)
+                                else if (momentX < 0)
                                 {
                                     alpha0Minus = (m_pCS.m_alpha0 == Math.PI) ? (3 * Math.PI /
                                         2) : (alpha0Minus);
@@ -1093,8 +1093,8 @@ namespace GARSARIX.Calculation
                     // External moment about the rotated axis: the offset moment of N relative to
                     // midD plus the components of Mx and My projected onto the angle m_alpha0.
                     double dMResGR = Math.Abs(m_pCS.DesignNormalForce * (m_pCS.midD - m_pCS.CenterOfGravityDistance));
-                    double cGR = dZ * Math.Cos(m_pCS.m_alpha0);
-                    double dGR = dC * Math.Sin(m_pCS.m_alpha0);
+                    double cGR = momentX * Math.Cos(m_pCS.m_alpha0);
+                    double dGR = momentY * Math.Sin(m_pCS.m_alpha0);
                     /* The right side of the equilibrium (external moments)*/
                     double externalMoment = dMResGR + cGR + dGR;
                     /* Moments of the concrete compression zone */
@@ -1169,7 +1169,7 @@ namespace GARSARIX.Calculation
                             {
                                 if (aGR > 0)
                                 {
-                                    if (dC > 0)
+                                    if (momentY > 0)
                                     {
                                         alpha0Minus = (m_pCS.m_alpha0 == Math.PI / 2) ?
                                         (1 * Math.PI) : (alpha0Minus);
@@ -1177,7 +1177,7 @@ namespace GARSARIX.Calculation
                                         alpha0Plus = (m_pCS.m_alpha0 == Math.PI / 2) ?
                                     (Math.PI / 2) : (m_pCS.m_alpha0);
                                     }
-                                    else if (dC < 0)
+                                    else if (momentY < 0)
                                     {
                                         alpha0Minus = (m_pCS.m_alpha0 == 3 * Math.PI / 2) ?
                                         (3 * Math.PI / 2) : (m_pCS.m_alpha0);
@@ -1188,7 +1188,7 @@ namespace GARSARIX.Calculation
                                 }
                                 else
                                 {
-                                    if (dC > 0)
+                                    if (momentY > 0)
                                     {
                                         alpha0Minus = (m_pCS.m_alpha0 == Math.PI / 2) ?
                                         (Math.PI / 2) : (m_pCS.m_alpha0);
@@ -1196,7 +1196,7 @@ namespace GARSARIX.Calculation
                                         alpha0Plus = (m_pCS.m_alpha0 == Math.PI / 2) ?
                                     (0) : (alpha0Plus);
                                     }
-                                    else if (dC < 0)
+                                    else if (momentY < 0)
                                     {
                                         alpha0Minus = (m_pCS.m_alpha0 == 3 * Math.PI / 2) ?
                                                 (2 * Math.PI) : (alpha0Minus);
@@ -1212,7 +1212,7 @@ namespace GARSARIX.Calculation
                             {
                                 if (bGR < 0)
                                 {
-                                    if (dZ < 0)
+                                    if (momentX < 0)
                                     {
                                         alpha0Minus = (m_pCS.m_alpha0 == Math.PI) ?
                                         (Math.PI) : (m_pCS.m_alpha0);
@@ -1229,7 +1229,7 @@ namespace GARSARIX.Calculation
                                     (0) : (m_pCS.m_alpha0);
                                     }
                                 }
-                                else if (dZ < 0)
+                                else if (momentX < 0)
                                 {
                                     alpha0Minus = (m_pCS.m_alpha0 == Math.PI) ?
                                         (3 * Math.PI / 2) : (alpha0Minus);
