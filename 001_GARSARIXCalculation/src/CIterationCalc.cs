@@ -1492,28 +1492,28 @@ namespace GARSARIX.Calculation
         /// <param name="dBolt">Abstand des Ankers</param>
         private void CalculateEquilibriumN(bool bWithSteel, double epsS, double dBolt)
         {
-            double ce1 = 0;
-            double cnu = 0;
-            double cnn = 0;
-            double cni = 0;
-            double nzw = 0;
-            double runit = 0;
+            double depthTolerance = 0;
+            double depthLower = 0;
+            double depthUpper = 0;
+            double previousDepth = 0;
+            double forceResidual = 0;
+            double forceTolerance = 0;
             bool toleranceSuccess1 = false;
-            double cn1gr = 0;
-            double cn2gr = 0;
+            double concreteForce = 0;
+            double boltForce = 0;
             // A force residual of 0.1 (in N, the unit the loads are converted to) counts as
             // equilibrium.
-            runit = 0.1;
-            cnu = 0;
+            forceTolerance = 0.1;
+            depthLower = 0;
             // The upper bound is deliberately far beyond the plate, so that a nearly fully
             // compressed section can still be bracketed. Example: a plate height of 300 gives a
             // search range of 0 to 3e8.
-            cnn = 1000000 * m_pCS.PlateHeight;
-            cni = 0;
+            depthUpper = 1000000 * m_pCS.PlateHeight;
+            previousDepth = 0;
             // The search stops when the depth moves by no more than 1e-6 between two steps, even
             // if the force is still off. That case is reported through m_bEquilibriumN = false
             // further down.
-            ce1 = 0.000001;
+            depthTolerance = 0.000001;
             m_pCS.m_bEquilibriumN = false;
             int nLoop = 0;
             do
@@ -1527,12 +1527,12 @@ namespace GARSARIX.Calculation
                     break;
                 }
                 /* Init variables*/
-                nzw = 0;
-                cn2gr = 0;
-                cn1gr = 0;
-                // Midpoint of the current bracket [cnu, cnn]. Each pass halves the bracket, so
-                // about 50 passes shrink 3e8 below 1e-6.
-                m_pCS.NeutralAxisDepth = (cnu + cnn) / 2;
+                forceResidual = 0;
+                boltForce = 0;
+                concreteForce = 0;
+                // Midpoint of the current bracket [depthLower, depthUpper]. Each pass halves the
+                // bracket, so about 50 passes shrink 3e8 below 1e-6.
+                m_pCS.NeutralAxisDepth = (depthLower + depthUpper) / 2;
                 /* Bolts were calculated WITH steel */
                 if (bWithSteel)
                 {
@@ -1540,7 +1540,7 @@ namespace GARSARIX.Calculation
                     // bound is pulled back to the bolt distance.
                     if (dBolt - m_pCS.NeutralAxisDepth < 0)
                     {
-                        cnn = dBolt;
+                        depthUpper = dBolt;
                         continue;
                     }
 
@@ -1555,7 +1555,7 @@ namespace GARSARIX.Calculation
                         // for this steel strain, so the lower bound moves up.
                         if (m_pCS.ConcreteStrain < m_pCS.ConcreteUltimateStrain)
                         {
-                            cnu = m_pCS.NeutralAxisDepth;
+                            depthLower = m_pCS.NeutralAxisDepth;
                             continue;
                         }
                     }
@@ -1584,40 +1584,41 @@ namespace GARSARIX.Calculation
                     m_pCS.SteelStrain = m_pCS.ConcreteStrain + (m_pCS.ConcreteStrain * m_pCS.BoltTensionDistance / m_pCS.NeutralAxisDepth);
                 }
                 /* The axial force equilbrium is calculated with updated deformation */
-                cn1gr = m_pCS.NormalForcesinConcrete(ref m_nErrorCode);
-                cn2gr = m_pCS.NormalForcesinBolts();
+                concreteForce = m_pCS.NormalForcesinConcrete(ref m_nErrorCode);
+                boltForce = m_pCS.NormalForcesinBolts();
 
-                // Positive nzw means the internal forces exceed the design force. The lower bound
-                // then moves to this depth; a negative nzw moves the upper bound instead.
-                nzw = cn1gr + cn2gr - m_pCS.DesignNormalForce;
-                if (Math.Abs(nzw) <= runit || System.Math.Abs(cni - m_pCS.NeutralAxisDepth) <= ce1)
+                // Positive forceResidual means the internal forces exceed the design force. The lower
+                // bound then moves to this depth; a negative forceResidual moves the upper bound
+                // instead.
+                forceResidual = concreteForce + boltForce - m_pCS.DesignNormalForce;
+                if (Math.Abs(forceResidual) <= forceTolerance || System.Math.Abs(previousDepth - m_pCS.NeutralAxisDepth) <= depthTolerance)
                 {
                     /* Loop ends when equilibrium is found or no improvement is achieved */
                     toleranceSuccess1 = true;
                     m_pCS.m_bEquilibriumN = true;
                     // The step limit ended the loop while the force is still off, so no
                     // equilibrium is reported.
-                    if (Math.Abs(cni - m_pCS.NeutralAxisDepth) < ce1 && Math.Abs(nzw) > runit)
+                    if (Math.Abs(previousDepth - m_pCS.NeutralAxisDepth) < depthTolerance && Math.Abs(forceResidual) > forceTolerance)
                     {
                         m_pCS.m_bEquilibriumN = false;
                     }
-                    else if (Math.Abs(cni - m_pCS.NeutralAxisDepth) < ce1 && Math.Abs(nzw) < runit)
+                    else if (Math.Abs(previousDepth - m_pCS.NeutralAxisDepth) < depthTolerance && Math.Abs(forceResidual) < forceTolerance)
                     {
                         m_pCS.m_bEquilibriumN = true;
                     }
                 }
-                else if (nzw > runit && ce1 < Math.Abs(cni - m_pCS.NeutralAxisDepth))
+                else if (forceResidual > forceTolerance && depthTolerance < Math.Abs(previousDepth - m_pCS.NeutralAxisDepth))
                 {
-                    /* assign located X to cni and cnu*/
-                    cni = m_pCS.NeutralAxisDepth;
-                    cnu = m_pCS.NeutralAxisDepth;
+                    /* assign located X to previousDepth and depthLower*/
+                    previousDepth = m_pCS.NeutralAxisDepth;
+                    depthLower = m_pCS.NeutralAxisDepth;
                     toleranceSuccess1 = false;
                 }
-                else if (nzw < -runit && ce1 < Math.Abs(cni - m_pCS.NeutralAxisDepth))
+                else if (forceResidual < -forceTolerance && depthTolerance < Math.Abs(previousDepth - m_pCS.NeutralAxisDepth))
                 {
-                    /* assign located X to cni and cnn*/
-                    cni = m_pCS.NeutralAxisDepth;
-                    cnn = m_pCS.NeutralAxisDepth;
+                    /* assign located X to previousDepth and depthUpper*/
+                    previousDepth = m_pCS.NeutralAxisDepth;
+                    depthUpper = m_pCS.NeutralAxisDepth;
                     toleranceSuccess1 = false;
                 }
             } while (toleranceSuccess1 == false);
