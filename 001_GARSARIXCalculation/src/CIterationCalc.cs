@@ -1692,7 +1692,7 @@ namespace GARSARIX.Calculation
             /* Summary */
             pResult.RSNedGroup = 0;
             pResult.RSNedBoltMax = 0;
-            double sum = 0, maxX = 0, maxY = 0;
+            double sum = 0, meanX = 0, meanY = 0;
             int acount = 0;
 
             for (i = 0; i < pResult.RSNedList.Count; i++)
@@ -1707,14 +1707,14 @@ namespace GARSARIX.Calculation
                 // eccentricities refer to.
                 if (pResult.RSNedList[i] > 0)
                 {
-                    maxX += m_pCS.anchorPts[i].X;
-                    maxY += m_pCS.anchorPts[i].Y;
+                    meanX += m_pCS.anchorPts[i].X;
+                    meanY += m_pCS.anchorPts[i].Y;
                     acount++;
                 }
             }
 
-            maxX = maxX / acount;
-            maxY = maxY / acount;
+            meanX = meanX / acount;
+            meanY = meanY / acount;
             // The resultant bolt force is set back from the reported kN sum. The bolt moments are
             // then rebuilt so that the tension resultant point below matches the listed forces.
             m_pCS.m_Nsres = pResult.RSNedGroup * 1000;      // nur zur Sicherheit nun nochmal neu berechnen
@@ -1727,8 +1727,8 @@ namespace GARSARIX.Calculation
                 pResult.RSRTFPt = new Point(
                     -m_pCS.m_Msresy / m_pCS.m_Nsres,
                     m_pCS.SteelMomentX / m_pCS.m_Nsres);
-                pResult.RSeNx = pResult.RSRTFPt.X - maxX;   //Angriffsexzentrizitäten der Schrauben
-                pResult.RSeNy = pResult.RSRTFPt.Y - maxY;   //Angriffsexzentrizitäten der Schrauben
+                pResult.RSeNx = pResult.RSRTFPt.X - meanX;   //Angriffsexzentrizitäten der Schrauben
+                pResult.RSeNy = pResult.RSRTFPt.Y - meanY;   //Angriffsexzentrizitäten der Schrauben
             }
             else
             {
