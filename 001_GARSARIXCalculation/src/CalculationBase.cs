@@ -29,8 +29,8 @@ namespace GARSARIX.Calculation {
         protected IApplicationService applicationService;
         protected List<ICalculationServiceListener> calculationServiceListenerList = new List<ICalculationServiceListener>();
         protected bool isBusy = false;
-        protected double Smax;
-        protected double Smin;
+        protected double SminX;
+        protected double SminY;
         protected List<Point> anchorCoords = new List<Point>(); // alle Ankerkoordinate px- u. y- in [mm] bez. Ankergruppenschwerpunkt
         protected bool topEdgeC4 = true;
         protected bool bottomEdgeC2 = true;
@@ -257,8 +257,8 @@ namespace GARSARIX.Calculation {
             for(int i = 0; i < Position.Geometry.AnchorPts.Count; i++) {
                 anchorCoords.Add(Position.Geometry.AnchorPts[i] - cgAnchorGr);
             }
-            Smax = Position.Geometry.Xmin;
-            Smin = Position.Geometry.Ymin;
+            SminX = Position.Geometry.Xmin;
+            SminY = Position.Geometry.Ymin;
         }
         public void GetTensileLoadAndShearLoadOfAnchor(IResults results) {
             try {

@@ -433,7 +433,7 @@ namespace GARSARIX.Calculation
                     if (leftEdgeC3 && anchor.Cmin > Position.Geometry.C3[Linear.mm]) continue;
                     if (topEdgeC4 && anchor.Cmin > Position.Geometry.C4[Linear.mm]) continue;
                     //Smin check
-                    if (anchor.Smin > this.Smin) continue;
+                    if (anchor.Smin > this.SminY) continue;
                     //Thickness check
                     if (anchor.Hnom + Position.Basement.Cnom[Linear.mm] > Position.Basement.Thickness[Linear.mm]) continue;
                     //Radius hole check

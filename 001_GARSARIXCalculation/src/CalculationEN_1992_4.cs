@@ -387,7 +387,7 @@ namespace GARSARIX.Calculation
                         || (leftEdgeC3 && anker.Cmin > Position.Geometry.C3[Linear.mm])
                         || (topEdgeC4 && anker.Cmin > Position.Geometry.C4[Linear.mm]))
                         continue;
-                    if (anker.Smin > Smin)
+                    if (anker.Smin > SminY)
                         continue;
                     if (anker.Hnom + Position.Basement.Cnom[Linear.mm] >
                         Position.Basement.Thickness[Linear.mm])
