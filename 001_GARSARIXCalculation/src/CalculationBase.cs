@@ -379,18 +379,18 @@ namespace GARSARIX.Calculation {
             if(!calculationServiceListenerList.Contains(client)) {
                 calculationServiceListenerList.Add(client);
 
-                ICalculationCalculatedListener listener1 = client as ICalculationCalculatedListener;
-                if(listener1 != null)
-                    calculatedEvent += listener1.OnCalculated;
-                ICalculationStartedListener listener2 = client as ICalculationStartedListener;
-                if(listener2 != null)
-                    startedEvent += listener2.OnStarted;
-                ICalculationClearedListener listener3 = client as ICalculationClearedListener;
-                if(listener3 != null)
-                    clearedEvent += listener3.OnCleared;
-                ICalculationProgressChangedListener listener4 = client as ICalculationProgressChangedListener;
-                if(listener4 != null)
-                    progressChangedEvent += listener4.OnProgressChanged;
+                ICalculationCalculatedListener calculatedListener = client as ICalculationCalculatedListener;
+                if(calculatedListener != null)
+                    calculatedEvent += calculatedListener.OnCalculated;
+                ICalculationStartedListener startedListener = client as ICalculationStartedListener;
+                if(startedListener != null)
+                    startedEvent += startedListener.OnStarted;
+                ICalculationClearedListener clearedListener = client as ICalculationClearedListener;
+                if(clearedListener != null)
+                    clearedEvent += clearedListener.OnCleared;
+                ICalculationProgressChangedListener progressChangedListener = client as ICalculationProgressChangedListener;
+                if(progressChangedListener != null)
+                    progressChangedEvent += progressChangedListener.OnProgressChanged;
                 return true;
             }
             return false;
@@ -403,18 +403,18 @@ namespace GARSARIX.Calculation {
             if(calculationServiceListenerList.Contains(client)) {
                 calculationServiceListenerList.Remove(client);
 
-                ICalculationCalculatedListener listener1 = client as ICalculationCalculatedListener;
-                if(listener1 != null)
-                    calculatedEvent -= listener1.OnCalculated;
-                ICalculationStartedListener listener2 = client as ICalculationStartedListener;
-                if(listener2 != null)
-                    startedEvent -= listener2.OnStarted;
-                ICalculationClearedListener listener3 = client as ICalculationClearedListener;
-                if(listener3 != null)
-                    clearedEvent -= listener3.OnCleared;
-                ICalculationProgressChangedListener listener4 = client as ICalculationProgressChangedListener;
-                if(listener4 != null)
-                    progressChangedEvent -= listener4.OnProgressChanged;
+                ICalculationCalculatedListener calculatedListener = client as ICalculationCalculatedListener;
+                if(calculatedListener != null)
+                    calculatedEvent -= calculatedListener.OnCalculated;
+                ICalculationStartedListener startedListener = client as ICalculationStartedListener;
+                if(startedListener != null)
+                    startedEvent -= startedListener.OnStarted;
+                ICalculationClearedListener clearedListener = client as ICalculationClearedListener;
+                if(clearedListener != null)
+                    clearedEvent -= clearedListener.OnCleared;
+                ICalculationProgressChangedListener progressChangedListener = client as ICalculationProgressChangedListener;
+                if(progressChangedListener != null)
+                    progressChangedEvent -= progressChangedListener.OnProgressChanged;
                 return true;
             }
             return false;
