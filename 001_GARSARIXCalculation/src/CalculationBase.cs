@@ -285,28 +285,28 @@ namespace GARSARIX.Calculation {
                     }
                 }
 
-                double VxTmp = activLoad.Vx[Pointload.kN] / nbx;
-                double VyTmp = activLoad.Vy[Pointload.kN] / nby;
+                double VxPerAnchor = activLoad.Vx[Pointload.kN] / nbx;
+                double VyPerAnchor = activLoad.Vy[Pointload.kN] / nby;
                 // Unless holes are filled, an anchor with a non-zero hole offset in a direction
                 // gets 0 shear in that direction.
                 for(int i = 0; i < Position.Geometry.AnchorPts.Count; i++) {
                     if(Position.IsToFillHoles) {
-                        results.RSVedxList.Add(VxTmp);
-                        results.RSVedyList.Add(VyTmp);
+                        results.RSVedxList.Add(VxPerAnchor);
+                        results.RSVedyList.Add(VyPerAnchor);
                     }
                     else {
-                        results.RSVedxList.Add(Math.Abs(Position.Geometry.HolePts[i].X) < 0.00001 ? VxTmp : 0);
-                        results.RSVedyList.Add(Math.Abs(Position.Geometry.HolePts[i].Y) < 0.00001 ? VyTmp : 0);
+                        results.RSVedxList.Add(Math.Abs(Position.Geometry.HolePts[i].X) < 0.00001 ? VxPerAnchor : 0);
+                        results.RSVedyList.Add(Math.Abs(Position.Geometry.HolePts[i].Y) < 0.00001 ? VyPerAnchor : 0);
                     }
                 }
 
                 // Mz is taken in kNmm so that the shear terms, kN times mm offsets, add in the
                 // same unit. The offsets move the load from the bounding-box middle to the
                 // centroid.
-                double TorqueTmp = activLoad.Mz[PointMoment.kNmm];
+                double Torque = activLoad.Mz[PointMoment.kNmm];
                 if(midAnchorGr != cgAnchorGr) {
-                    TorqueTmp += activLoad.Vx[Pointload.kN] * (midAnchorGr.Y - cgAnchorGr.Y); // lever arm from Pt to CG 
-                    TorqueTmp += activLoad.Vy[Pointload.kN] * (midAnchorGr.X - cgAnchorGr.X);
+                    Torque += activLoad.Vx[Pointload.kN] * (midAnchorGr.Y - cgAnchorGr.Y); // lever arm from Pt to CG 
+                    Torque += activLoad.Vy[Pointload.kN] * (midAnchorGr.X - cgAnchorGr.X);
                 }
                 double squareSumResistanceArms = 0;
                 // Torsion is split by the polar moment of the anchors about the centroid. An
@@ -315,7 +315,7 @@ namespace GARSARIX.Calculation {
                 // Example: four filled anchors at (±50, ±50) give 20000 mm², so 1000 kNmm adds
                 // 1000·50/20000 = 2.5 kN to each component. A single anchor is skipped because its
                 // arms are zero.
-                if(Math.Abs(TorqueTmp) > 0.0000001 && n > 1) {
+                if(Math.Abs(Torque) > 0.0000001 && n > 1) {
                     for(int i = 0; i < Position.Geometry.AnchorPts.Count; i++) {
                         if(Math.Abs(Position.Geometry.HolePts[i].X) < 0.00001 && Math.Abs(Position.Geometry.HolePts[i].Y) < 0.00001) {
                             // nur gefüllte Löcher bzgl AnchorGrCg
@@ -330,16 +330,16 @@ namespace GARSARIX.Calculation {
                     }
                     if(Position.IsToFillHoles) {
                         for(int i = 0; i < Position.Geometry.AnchorPts.Count; i++) {
-                            results.RSVedxList[i] += TorqueTmp * anchorCoords[i].Y / squareSumResistanceArms;
-                            results.RSVedyList[i] += TorqueTmp * anchorCoords[i].X / squareSumResistanceArms;
+                            results.RSVedxList[i] += Torque * anchorCoords[i].Y / squareSumResistanceArms;
+                            results.RSVedyList[i] += Torque * anchorCoords[i].X / squareSumResistanceArms;
                         }
                     }
                     else {
                         for(int i = 0; i < Position.Geometry.AnchorPts.Count; i++) {
                             if(Math.Abs(Position.Geometry.HolePts[i].X) < 0.00001)
-                                results.RSVedxList[i] += TorqueTmp * anchorCoords[i].Y / squareSumResistanceArms;
+                                results.RSVedxList[i] += Torque * anchorCoords[i].Y / squareSumResistanceArms;
                             if(Math.Abs(Position.Geometry.HolePts[i].Y) < 0.00001)
-                                results.RSVedyList[i] += TorqueTmp * anchorCoords[i].X / squareSumResistanceArms;
+                                results.RSVedyList[i] += Torque * anchorCoords[i].X / squareSumResistanceArms;
                         }
                     }
                 }
