@@ -257,12 +257,12 @@ namespace GARSARIX.Calculation
                 // Spalten
                 double VRks_pGroup = SplittingFailure(Position.GarsarixAnchor, dNRkp, Position.Results);
                 // Stahlversagen Bewehrung
-                double VRsserdGroup = 0.0;
-                double FraurauGroup = 0.0;
+                double Nsu = 0.0;
+                double Nau = 0.0;
                 if (Position.Basement.IsSupplementaryReinforced)
                 {
-                    VRsserdGroup = ReinforcementSteelFailure(Position.Results);
-                    FraurauGroup = ReinforcementAnchorageFailure(Position.GarsarixAnchor, Position.Results);
+                    Nsu = ReinforcementSteelFailure(Position.Results);
+                    Nau = ReinforcementAnchorageFailure(Position.GarsarixAnchor, Position.Results);
                 }
                 // Herausbrechen von Anker mit Kopfbolzen
                 double VRkcpGroup = BlowOutFailure(Position.GarsarixAnchor, Position.Results);
@@ -273,11 +273,11 @@ namespace GARSARIX.Calculation
                 // Randbetonausbruch durch Querlast
                 ConcreteEdgeFailure(Position.GarsarixAnchor, Position.Results);
                 // Stahlversagen der sekundaren Bewehrung
-                double VRsser = 0.0;
-                double sraurau = 0.0;
+                double Vsu = 0.0;
+                double Vau = 0.0;
                 if (Position.Basement.IsSupplementaryReinforcedShear)
                 {
-                    VRsser = SteelFailureOfSupplementaryReinforcement(Position.Results);
+                    Vsu = SteelFailureOfSupplementaryReinforcement(Position.Results);
                     // Versagen der Verankerung der sekundaren Bewehrung
                     AnchorageFailureOfSupplementaryReinforcement(Position.Results);
                 }
@@ -308,20 +308,20 @@ namespace GARSARIX.Calculation
                     beta_Ns = Math.Max(0, VRkpGroup);
                     beta_Ns = Math.Max(beta_Ns, VRks_pGroup);
                     beta_Ns = Math.Max(beta_Ns, VRkcpGroup);
-                    beta_Ns = Math.Max(beta_Ns, VRsserdGroup);
-                    beta_Ns = Math.Max(beta_Ns, FraurauGroup);
+                    beta_Ns = Math.Max(beta_Ns, Nsu);
+                    beta_Ns = Math.Max(beta_Ns, Nau);
 
                     beta_Vs = VRkcp;
-                    beta_Vs = Math.Max(beta_Vs, VRsser);
-                    beta_Vs = Math.Max(beta_Vs, sraurau);
+                    beta_Vs = Math.Max(beta_Vs, Vsu);
+                    beta_Vs = Math.Max(beta_Vs, Vau);
                 }
                 else if (Position.Basement.IsSupplementaryReinforced && !Position.Basement.IsSupplementaryReinforcedShear)
                 {
                     beta_Ns = Math.Max(0, VRkpGroup);
                     beta_Ns = Math.Max(beta_Ns, VRks_pGroup);
                     beta_Ns = Math.Max(beta_Ns, VRkcpGroup);
-                    beta_Ns = Math.Max(beta_Ns, VRsserdGroup);
-                    beta_Ns = Math.Max(beta_Ns, FraurauGroup);
+                    beta_Ns = Math.Max(beta_Ns, Nsu);
+                    beta_Ns = Math.Max(beta_Ns, Nau);
 
                     beta_Vs = Math.Max(beta_Vs, Position.Results.VCEF.Beta_Vh);
                     beta_Vs = Math.Max(beta_Vs, VRkcp);
@@ -334,8 +334,8 @@ namespace GARSARIX.Calculation
                     beta_Ns = Math.Max(beta_Ns, VRkcpGroup);
 
                     beta_Vs = VRkcp;
-                    beta_Vs = Math.Max(beta_Vs, VRsser);
-                    beta_Vs = Math.Max(beta_Vs, sraurau);
+                    beta_Vs = Math.Max(beta_Vs, Vsu);
+                    beta_Vs = Math.Max(beta_Vs, Vau);
                 }
 
                 CombinedTensionShearSteelFailure(VRkNsGroup, VRksGroup, Position.Results);
@@ -518,22 +518,22 @@ namespace GARSARIX.Calculation
                     if (newResults.VSPF.Relevant)
                         maxAnchorUtilisation = Math.Max(VRks_pGroup, maxAnchorUtilisation);
 
-                    double VRsserdGroup = 0.0;
-                    double FraurauGroup = 0.0;
+                    double Nsu = 0.0;
+                    double Nau = 0.0;
                     // Stahlversagen Bewehrung
                     if (Position.Basement.IsSupplementaryReinforced)
                     {
-                        VRsserdGroup = ReinforcementSteelFailure(newResults);
-                        if (VRsserdGroup > permittedMaxUtilisationPercent) continue;
+                        Nsu = ReinforcementSteelFailure(newResults);
+                        if (Nsu > permittedMaxUtilisationPercent) continue;
 
                         // Verankerung der Bewehrung
-                        FraurauGroup = ReinforcementAnchorageFailure(Position.GarsarixAnchor, newResults);
-                        if (FraurauGroup > permittedMaxUtilisationPercent) continue;
+                        Nau = ReinforcementAnchorageFailure(Position.GarsarixAnchor, newResults);
+                        if (Nau > permittedMaxUtilisationPercent) continue;
 
                         if (newResults.VRTAF.Relevant)
-                            maxAnchorUtilisation = Math.Max(FraurauGroup, maxAnchorUtilisation);
+                            maxAnchorUtilisation = Math.Max(Nau, maxAnchorUtilisation);
                         if (newResults.VRTSF.Relevant)
-                            maxAnchorUtilisation = Math.Max(VRsserdGroup, maxAnchorUtilisation);
+                            maxAnchorUtilisation = Math.Max(Nsu, maxAnchorUtilisation);
                     }
                     // Herausbrechen von Anker mit Kopfbolzen
                     double VRkcpGroup = BlowOutFailure(anker, newResults);
@@ -563,31 +563,31 @@ namespace GARSARIX.Calculation
                     if (newResults.VCEF.Relevant)
                         maxAnchorUtilisation = Math.Max(VRkC, maxAnchorUtilisation);
 
-                    double VRsser = 0.0;
-                    double sraurau = 0.0;
+                    double Vsu = 0.0;
+                    double Vau = 0.0;
                     if (Position.Basement.IsSupplementaryReinforcedShear)
                     {
                         //Stahlversagen die sekundare Bewehrung
-                        VRsser = SteelFailureOfSupplementaryReinforcement(newResults);
-                        if (VRsser > permittedMaxUtilisationPercent) continue;
+                        Vsu = SteelFailureOfSupplementaryReinforcement(newResults);
+                        if (Vsu > permittedMaxUtilisationPercent) continue;
 
                         if (newResults.VRSSF.Relevant)
-                            maxAnchorUtilisation = Math.Max(VRsser, maxAnchorUtilisation);
+                            maxAnchorUtilisation = Math.Max(Vsu, maxAnchorUtilisation);
 
                         //Versagen der Verankerung der sekundaren Bewehrung
-                        sraurau = AnchorageFailureOfSupplementaryReinforcement(newResults);
-                        if (sraurau > permittedMaxUtilisationPercent) continue;
+                        Vau = AnchorageFailureOfSupplementaryReinforcement(newResults);
+                        if (Vau > permittedMaxUtilisationPercent) continue;
 
                         if (newResults.VRSAF.Relevant)
-                            maxAnchorUtilisation = Math.Max(sraurau, maxAnchorUtilisation);
+                            maxAnchorUtilisation = Math.Max(Vau, maxAnchorUtilisation);
                     }
 
                     double beta_Ns = Math.Max(0, VRkPGroup);
                     beta_Ns = Math.Max(beta_Ns, VRkCGroup);
                     beta_Ns = Math.Max(beta_Ns, VRks_pGroup);
                     beta_Ns = Math.Max(beta_Ns, VRkcpGroup);
-                    beta_Ns = Math.Max(beta_Ns, VRsserdGroup);
-                    beta_Ns = Math.Max(beta_Ns, FraurauGroup);
+                    beta_Ns = Math.Max(beta_Ns, Nsu);
+                    beta_Ns = Math.Max(beta_Ns, Nau);
 
                     double beta_Vs = 0.0;
                     // VRkC is reused from here on as the largest edge utilisation. Edges carried
@@ -605,8 +605,8 @@ namespace GARSARIX.Calculation
 
                     beta_Vs = VRkC;
                     beta_Vs = Math.Max(beta_Vs, VRkcp);
-                    beta_Vs = Math.Max(beta_Vs, VRsser);
-                    beta_Vs = Math.Max(beta_Vs, sraurau);
+                    beta_Vs = Math.Max(beta_Vs, Vsu);
+                    beta_Vs = Math.Max(beta_Vs, Vau);
 
                     // Zusatzbewehrung fuer Zug und/oder Querlast
                     if (Position.Basement.IsSupplementaryReinforced && Position.Basement.IsSupplementaryReinforcedShear)
@@ -614,20 +614,20 @@ namespace GARSARIX.Calculation
                         beta_Ns = Math.Max(0, VRkPGroup);
                         beta_Ns = Math.Max(beta_Ns, VRks_pGroup);
                         beta_Ns = Math.Max(beta_Ns, VRkcpGroup);
-                        beta_Ns = Math.Max(beta_Ns, VRsserdGroup);
-                        beta_Ns = Math.Max(beta_Ns, FraurauGroup);
+                        beta_Ns = Math.Max(beta_Ns, Nsu);
+                        beta_Ns = Math.Max(beta_Ns, Nau);
 
                         beta_Vs = VRkcp;
-                        beta_Vs = Math.Max(beta_Vs, VRsser);
-                        beta_Vs = Math.Max(beta_Vs, sraurau);
+                        beta_Vs = Math.Max(beta_Vs, Vsu);
+                        beta_Vs = Math.Max(beta_Vs, Vau);
                     }
                     else if (Position.Basement.IsSupplementaryReinforced && !Position.Basement.IsSupplementaryReinforcedShear)
                     {
                         beta_Ns = Math.Max(0, VRkPGroup);
                         beta_Ns = Math.Max(beta_Ns, VRks_pGroup);
                         beta_Ns = Math.Max(beta_Ns, VRkcpGroup);
-                        beta_Ns = Math.Max(beta_Ns, VRsserdGroup);
-                        beta_Ns = Math.Max(beta_Ns, FraurauGroup);
+                        beta_Ns = Math.Max(beta_Ns, Nsu);
+                        beta_Ns = Math.Max(beta_Ns, Nau);
 
                         beta_Vs = VRkC;
                         beta_Vs = Math.Max(beta_Vs, VRkcp);
@@ -640,8 +640,8 @@ namespace GARSARIX.Calculation
                         beta_Ns = Math.Max(beta_Ns, VRkcpGroup);
 
                         beta_Vs = VRkcp;
-                        beta_Vs = Math.Max(beta_Vs, VRsser);
-                        beta_Vs = Math.Max(beta_Vs, sraurau);
+                        beta_Vs = Math.Max(beta_Vs, Vsu);
+                        beta_Vs = Math.Max(beta_Vs, Vau);
                     }
 
                     var VCTSSFGroup = CombinedTensionShearSteelFailure(VRkNsGroup, VRksGroup, newResults);
