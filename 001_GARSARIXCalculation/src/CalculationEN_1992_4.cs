@@ -730,7 +730,7 @@ namespace GARSARIX.Calculation
             }
 
             // Lage der Nulllinie iterativ bestimmen
-            double weiss = 0;
+            double neutralAxisDepth = 0;
             double width = recAnchorGroup.Width + Position.Geometry.R1[Linear.mm];
             double EModAnchor /*in [N/mm²] **/= 210000;
             double EModConcrete /*in [N/mm²] **/= 30500;
@@ -739,20 +739,20 @@ namespace GARSARIX.Calculation
             double FRSLinK = (Height * EModConcrete) / (2 * EModAnchor * FRSInert);
             do
             {
-                weiss = weiss + 0.1;
+                neutralAxisDepth = neutralAxisDepth + 0.1;
                 double sum = 0;
                 for (int j = 0; j < tr.Count; j++)
                 {
                     l = tr[j];
-                    if (weiss < l)
-                        sum += l - weiss;
+                    if (neutralAxisDepth < l)
+                        sum += l - neutralAxisDepth;
                 }
 
-                if ((sum / (weiss * weiss)) - FRSLinK < 0.00001)
+                if ((sum / (neutralAxisDepth * neutralAxisDepth)) - FRSLinK < 0.00001)
                 {
                     break;
                 }
-            } while (weiss < width);
+            } while (neutralAxisDepth < width);
 
 
             FRSLinK = ((IList<IDesignLoad>)Position.Loads.Pointloads)[0].My[PointMoment.Nmm] / (EModAnchor * FRSInert);
@@ -760,8 +760,8 @@ namespace GARSARIX.Calculation
             for (int i = 0; i < tr.Count; i++)
             {
                 l = tr[i];
-                if (weiss < l)
-                    FRSSum2 += (l - (weiss / 3)) * (l / weiss - 1);
+                if (neutralAxisDepth < l)
+                    FRSSum2 += (l - (neutralAxisDepth / 3)) * (l / neutralAxisDepth - 1);
             }
 
             double fraction = FRSLinK / FRSSum2;
@@ -770,8 +770,8 @@ namespace GARSARIX.Calculation
                 l = tr[i];
                 // Anchors beyond the neutral axis get a force proportional to their distance past
                 // it. Anchors inside the compression zone get 0.
-                if (weiss < l)
-                    TsList.Add((l - weiss) / weiss * fraction * EModAnchor * FRSInert);
+                if (neutralAxisDepth < l)
+                    TsList.Add((l - neutralAxisDepth) / neutralAxisDepth * fraction * EModAnchor * FRSInert);
                 else
                     TsList.Add(0.0);
             }
