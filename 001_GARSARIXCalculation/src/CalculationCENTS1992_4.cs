@@ -701,9 +701,9 @@ namespace GARSARIX.Calculation
                 double a1_H = r.Width + Position.Geometry.R1[Linear.mm];
                 double Epsilon_yd = 30500;
                 double Es = 210000;
-                double fck = 84;
+                double boltArea = 84;
                 double d = r.Height + 2 * Position.Geometry.R2[Linear.mm];
-                double EsodEpsilon = (d * Epsilon_yd / (2 * Es * fck));
+                double EsodEpsilon = (d * Epsilon_yd / (2 * Es * boltArea));
                 // The neutral axis depth a1 is searched in steps of 0.1 mm. The search stops once
                 // the summed lever excess over a1, divided by a1 squared, falls to within 1e-5 of
                 // the target ratio. If no step meets that, it stops at the group width plus R1.
@@ -727,7 +727,7 @@ namespace GARSARIX.Calculation
 
                 // The target ratio is recomputed from the moment of the first point load, not the
                 // active load. The two differ when the active load is not Pointloads[0].
-                EsodEpsilon = (this.Position.Loads.Pointloads[0].My[PointMoment.Nmm] / (Es * fck));
+                EsodEpsilon = (this.Position.Loads.Pointloads[0].My[PointMoment.Nmm] / (Es * boltArea));
 
                 double f = 0d;
                 for (int I = 0; I < ts.Count; I++)
@@ -750,7 +750,7 @@ namespace GARSARIX.Calculation
                         // An anchor beyond the neutral axis gets a force in proportion to its
                         // distance past a1. Anchors inside the compression zone get 0, so TsList
                         // keeps one entry per anchor in order.
-                        TsList.Add((x - a1) / a1 * epsilon_0 * Es * fck);
+                        TsList.Add((x - a1) / a1 * epsilon_0 * Es * boltArea);
                     }
                     else
                     {

@@ -734,9 +734,9 @@ namespace GARSARIX.Calculation
             double width = recAnchorGroup.Width + Position.Geometry.R1[Linear.mm];
             double EModAnchor /*in [N/mm²] **/= 210000;
             double EModConcrete /*in [N/mm²] **/= 30500;
-            double FRSInert = 84;
+            double boltArea = 84;
             double Height = recAnchorGroup.Height + 2 * Position.Geometry.R2[Linear.mm];
-            double FRSLinK = (Height * EModConcrete) / (2 * EModAnchor * FRSInert);
+            double FRSLinK = (Height * EModConcrete) / (2 * EModAnchor * boltArea);
             do
             {
                 neutralAxisDepth = neutralAxisDepth + 0.1;
@@ -755,7 +755,7 @@ namespace GARSARIX.Calculation
             } while (neutralAxisDepth < width);
 
 
-            FRSLinK = ((IList<IDesignLoad>)Position.Loads.Pointloads)[0].My[PointMoment.Nmm] / (EModAnchor * FRSInert);
+            FRSLinK = ((IList<IDesignLoad>)Position.Loads.Pointloads)[0].My[PointMoment.Nmm] / (EModAnchor * boltArea);
             double FRSSum2 = 0;
             for (int i = 0; i < tr.Count; i++)
             {
@@ -771,7 +771,7 @@ namespace GARSARIX.Calculation
                 // Anchors beyond the neutral axis get a force proportional to their distance past
                 // it. Anchors inside the compression zone get 0.
                 if (neutralAxisDepth < l)
-                    TsList.Add((l - neutralAxisDepth) / neutralAxisDepth * fraction * EModAnchor * FRSInert);
+                    TsList.Add((l - neutralAxisDepth) / neutralAxisDepth * fraction * EModAnchor * boltArea);
                 else
                     TsList.Add(0.0);
             }
