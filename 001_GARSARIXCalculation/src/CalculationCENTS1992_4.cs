@@ -699,11 +699,11 @@ namespace GARSARIX.Calculation
 
                 double a1 = 0d;
                 double a1_H = r.Width + Position.Geometry.R1[Linear.mm];
-                double Epsilon_yd = 30500;
+                double EModConcrete = 30500;
                 double Es = 210000;
                 double boltArea = 84;
                 double d = r.Height + 2 * Position.Geometry.R2[Linear.mm];
-                double EsodEpsilon = (d * Epsilon_yd / (2 * Es * boltArea));
+                double EsodEpsilon = (d * EModConcrete / (2 * Es * boltArea));
                 // The neutral axis depth a1 is searched in steps of 0.1 mm. The search stops once
                 // the summed lever excess over a1, divided by a1 squared, falls to within 1e-5 of
                 // the target ratio. If no step meets that, it stops at the group width plus R1.
