@@ -1397,7 +1397,7 @@ namespace GARSARIX.Calculation
             
             double AH = anchor.AH;
         
-            double berta1h = 0.0, berta2h = 0.0, berta3h = 0.0, berta4h = 0.0, Spmaxc1 = 0.0, Spmaxc2 = 0.0, Spmaxc3 = 0.0, Spmaxc4 = 0.0;
+            double spacingC1 = 0.0, spacingC2 = 0.0, spacingC3 = 0.0, spacingC4 = 0.0, Spmaxc1 = 0.0, Spmaxc2 = 0.0, Spmaxc3 = 0.0, Spmaxc4 = 0.0;
 
             List<double> uniqueXs = new List<double>();
             List<double> uniqueYs = new List<double>();
@@ -1453,7 +1453,7 @@ namespace GARSARIX.Calculation
                                     Spmaxc3 += Math.Min(2 * C3, (uniqueYs[j + 1] - uniqueYs[j]) / 2);
                                 }
 
-                                berta3h = (j > 0 && j < uniqueYs.Count) ? Math.Max(uniqueYs[j] - uniqueYs[j - 1], berta3h) : berta3h;
+                                spacingC3 = (j > 0 && j < uniqueYs.Count) ? Math.Max(uniqueYs[j] - uniqueYs[j - 1], spacingC3) : spacingC3;
                                 N_Cb3 = Math.Pow(4.0 * C3, 2.0);
                             }
                             // rechter Rand
@@ -1479,7 +1479,7 @@ namespace GARSARIX.Calculation
                                     Spmaxc1 += Math.Min(2 * C1, (uniqueYs[j] - uniqueYs[j - 1]) / 2);
                                     Spmaxc1 += Math.Min(2 * C1, (uniqueYs[j + 1] - uniqueYs[j]) / 2);
                                 }
-                                berta1h = (j > 0 && j < uniqueYs.Count) ? Math.Max(uniqueYs[j] - uniqueYs[j - 1], berta1h) : berta1h;
+                                spacingC1 = (j > 0 && j < uniqueYs.Count) ? Math.Max(uniqueYs[j] - uniqueYs[j - 1], spacingC1) : spacingC1;
                                 N_Cb1 = Math.Pow(4.0 * C1, 2.0);
                             }
                             // oberer Rand
@@ -1506,7 +1506,7 @@ namespace GARSARIX.Calculation
                                     Spmaxc4 += Math.Min(2 * C4, (uniqueXs[i] - uniqueXs[i - 1]) / 2);
                                     Spmaxc4 += Math.Min(2 * C4, (uniqueXs[i + 1] - uniqueXs[i]) / 2);
                                 }
-                                berta4h = (i > 0 && i < uniqueXs.Count) ? Math.Max(uniqueXs[i] - uniqueXs[i - 1], berta4h) : berta4h;
+                                spacingC4 = (i > 0 && i < uniqueXs.Count) ? Math.Max(uniqueXs[i] - uniqueXs[i - 1], spacingC4) : spacingC4;
                                 N_Cb4 = Math.Pow(4.0 * C4, 2.0);
                             }
                             // unterer Rand
@@ -1532,7 +1532,7 @@ namespace GARSARIX.Calculation
                                     Spmaxc2 += Math.Min(2 * C2, (uniqueXs[i] - uniqueXs[i - 1]) / 2);
                                     Spmaxc2 += Math.Min(2 * C2, (uniqueXs[i + 1] - uniqueXs[i]) / 2);
                                 }
-                                berta2h = (i > 0 && i < uniqueXs.Count) ? Math.Max(uniqueXs[i] - uniqueXs[i - 1], berta2h) : berta2h;
+                                spacingC2 = (i > 0 && i < uniqueXs.Count) ? Math.Max(uniqueXs[i] - uniqueXs[i - 1], spacingC2) : spacingC2;
                                 N_Cb2 = Math.Pow(4.0 * C2, 2.0);
                             }
                             anchorPoints.RemoveAt(k);
@@ -1560,10 +1560,10 @@ namespace GARSARIX.Calculation
                 double A_cN = Spmaxc1 * ccone1;
                 double cSide = (bottomEdgeC2 || topEdgeC4) ? Math.Min(C2, C4) : 2.0 * C1;
                 Psi_snb = Math.Min(0.7 + 0.3 * cSide / (2.0 * C1), 1.0);
-                berta1h = Math.Min(berta1h, 4.0 * C1);
+                spacingC1 = Math.Min(spacingC1, 4.0 * C1);
                 // This is the group factor. Example: 2 anchors 80 apart with c 40 give 1.414 −
                 // 0.414·0.5 ≈ 1.21. Values below 1 are raised to 1.
-                Psi_gnb = Math.Sqrt(C1count) + (1.0 - Math.Sqrt(C1count)) * berta1h / (4.0 * C1);
+                Psi_gnb = Math.Sqrt(C1count) + (1.0 - Math.Sqrt(C1count)) * spacingC1 / (4.0 * C1);
                 if (Psi_gnb < 1.0)
                     Psi_gnb = 1.0;
 
@@ -1599,8 +1599,8 @@ namespace GARSARIX.Calculation
                 double A_cN = Spmaxc2 * ccone2;
                 double cSide = (leftEdgeC3 || rightEdgeC1) ? Math.Min(C1, C3) : 2.0 * C2;
                 Psi_snb = Math.Min(0.7 + 0.3 * cSide / (2.0 * C2), 1.0);
-                berta2h = Math.Min(berta2h, 4.0 * C2);
-                Psi_gnb = Math.Sqrt(C2count) + (1.0 - Math.Sqrt(C2count)) * berta2h / (4.0 * C2);
+                spacingC2 = Math.Min(spacingC2, 4.0 * C2);
+                Psi_gnb = Math.Sqrt(C2count) + (1.0 - Math.Sqrt(C2count)) * spacingC2 / (4.0 * C2);
                 if (Psi_gnb < 1.0)
                     Psi_gnb = 1.0;
 
@@ -1635,8 +1635,8 @@ namespace GARSARIX.Calculation
                 double A_cN = Spmaxc3 * ccone3;
                 double cSide = (bottomEdgeC2 || topEdgeC4) ? Math.Min(C2, C4) : 2.0 * C3;
                 Psi_snb = Math.Min(0.7 + 0.3 * cSide / (2.0 * C3), 1.0);
-                berta3h = Math.Min(berta3h, 4.0 * C3);
-                Psi_gnb = Math.Sqrt(C3count) + (1.0 - Math.Sqrt(C3count)) * berta3h / (4.0 * C3);
+                spacingC3 = Math.Min(spacingC3, 4.0 * C3);
+                Psi_gnb = Math.Sqrt(C3count) + (1.0 - Math.Sqrt(C3count)) * spacingC3 / (4.0 * C3);
                 if (Psi_gnb < 1.0)
                     Psi_gnb = 1.0;
 
@@ -1671,8 +1671,8 @@ namespace GARSARIX.Calculation
                 double A_cN = Spmaxc4 * ccone4;
                 double cSide = (leftEdgeC3 || rightEdgeC1) ? Math.Min(C1, C3) : 2.0 * C4;
                 Psi_snb = Math.Min(0.7 + 0.3 * cSide / (2.0 * C4), 1.0);
-                berta4h = Math.Min(berta4h, 4.0 * C4);
-                Psi_gnb = Math.Sqrt(C4count) + (1.0 - Math.Sqrt(C4count)) * berta4h / (4.0 * C4);
+                spacingC4 = Math.Min(spacingC4, 4.0 * C4);
+                Psi_gnb = Math.Sqrt(C4count) + (1.0 - Math.Sqrt(C4count)) * spacingC4 / (4.0 * C4);
                 if (Psi_gnb < 1.0)
                     Psi_gnb = 1.0;
 
