@@ -1216,17 +1216,17 @@ namespace GARSARIX.Calculation
             // The outer bounds of the member are placed at the given edge distances, or at c_cr,sp
             // from the outer rows where there is no edge. This line needs at least one anchor
             // point.
-            double tempCol = uniqueXs[0] - (leftEdgeC3
+            double leftBound = uniqueXs[0] - (leftEdgeC3
                 ? Position.Geometry.C3[Linear.mm]
                 : C_crsp_group);
-            double tempCol2 = uniqueXs[numCols - 1] + (rightEdgeC1
+            double rightBound = uniqueXs[numCols - 1] + (rightEdgeC1
                 ? Position.Geometry.C1[Linear.mm]
                 : C_crsp_group);
 
-            double tempRow = uniqueYs[0] - (topEdgeC4
+            double topBound = uniqueYs[0] - (topEdgeC4
                 ? Position.Geometry.C4[Linear.mm]
                 : C_crsp_group);
-            double tempRow2 = uniqueYs[numRows - 1] + (bottomEdgeC2
+            double bottomBound = uniqueYs[numRows - 1] + (bottomEdgeC2
                 ? Position.Geometry.C2[Linear.mm]
                 : C_crsp_group);
 
@@ -1242,10 +1242,10 @@ namespace GARSARIX.Calculation
             {
                 if (results.RSNedList[i] <= 0)
                     continue;
-                Evc1 = Math.Min(Evc1, Math.Abs(anchorPoints[i].X - tempCol2));
-                Evc2 = Math.Min(Evc2, Math.Abs(anchorPoints[i].Y - tempRow2));
-                Evc3 = Math.Min(Evc3, Math.Abs(anchorPoints[i].X - tempCol));
-                Evc4 = Math.Min(Evc4, Math.Abs(anchorPoints[i].Y - tempRow));
+                Evc1 = Math.Min(Evc1, Math.Abs(anchorPoints[i].X - rightBound));
+                Evc2 = Math.Min(Evc2, Math.Abs(anchorPoints[i].Y - bottomBound));
+                Evc3 = Math.Min(Evc3, Math.Abs(anchorPoints[i].X - leftBound));
+                Evc4 = Math.Min(Evc4, Math.Abs(anchorPoints[i].Y - topBound));
             }
 
             Cmin = Math.Min(Evc1, C_crsp_group);
