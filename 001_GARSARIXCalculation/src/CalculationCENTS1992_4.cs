@@ -2090,8 +2090,8 @@ namespace GARSARIX.Calculation
                 double A_3 = 0d;
                 double A_4 = 0d;
 
-                Rect anchorRectTest = Rect.Empty;
-                Rect secureRect = Rect.Empty;
+                Rect anchorRectX = Rect.Empty;
+                Rect anchorRectY = Rect.Empty;
                 for (int I = 0; I < Position.Geometry.AnchorPts.Count; I++)
                 {
                     // Only anchors with no hole-clearance offset in X, or all anchors when holes
@@ -2100,27 +2100,27 @@ namespace GARSARIX.Calculation
                     // distance.
                     if (Math.Abs(Position.Geometry.HolePts[I].X) < 0.00001 || Position.IsToFillHoles)
                     {
-                        if (anchorRectTest.IsEmpty)
-                            anchorRectTest = new Rect(Position.Geometry.AnchorPts[I], Position.Geometry.AnchorPts[I]);
+                        if (anchorRectX.IsEmpty)
+                            anchorRectX = new Rect(Position.Geometry.AnchorPts[I], Position.Geometry.AnchorPts[I]);
                         else
-                            anchorRectTest.Union(Position.Geometry.AnchorPts[I]);
+                            anchorRectX.Union(Position.Geometry.AnchorPts[I]);
                     }
                     if (Math.Abs(Position.Geometry.HolePts[I].Y) < 0.00001 || Position.IsToFillHoles)
                     {
-                        if (secureRect.IsEmpty)
-                            secureRect = new Rect(Position.Geometry.AnchorPts[I], Position.Geometry.AnchorPts[I]);
+                        if (anchorRectY.IsEmpty)
+                            anchorRectY = new Rect(Position.Geometry.AnchorPts[I], Position.Geometry.AnchorPts[I]);
                         else
-                            secureRect.Union(Position.Geometry.AnchorPts[I]);
+                            anchorRectY.Union(Position.Geometry.AnchorPts[I]);
                     }
                 }
 
                 // The effective edge distance adds the offset between the full anchor rectangle
                 // and the rectangle of load-carrying anchors. Inactive edges use the cut-off
                 // distance.
-                double c1 = rightEdgeC1 ? Math.Abs(anchorRect.Right - anchorRectTest.Right) + Position.Geometry.C1[Linear.mm] : dn;
-                double c2 = bottomEdgeC2 ? Math.Abs(anchorRect.Bottom - secureRect.Bottom) + Position.Geometry.C2[Linear.mm] : dn;
-                double c3 = leftEdgeC3 ? Math.Abs(anchorRect.Left - anchorRectTest.Left) + Position.Geometry.C3[Linear.mm] : dn;
-                double c4 = topEdgeC4 ? Math.Abs(anchorRect.Top - secureRect.Top) + Position.Geometry.C4[Linear.mm] : dn;
+                double c1 = rightEdgeC1 ? Math.Abs(anchorRect.Right - anchorRectX.Right) + Position.Geometry.C1[Linear.mm] : dn;
+                double c2 = bottomEdgeC2 ? Math.Abs(anchorRect.Bottom - anchorRectY.Bottom) + Position.Geometry.C2[Linear.mm] : dn;
+                double c3 = leftEdgeC3 ? Math.Abs(anchorRect.Left - anchorRectX.Left) + Position.Geometry.C3[Linear.mm] : dn;
+                double c4 = topEdgeC4 ? Math.Abs(anchorRect.Top - anchorRectY.Top) + Position.Geometry.C4[Linear.mm] : dn;
 
                 double h1 = Position.Basement.Thickness[Linear.mm];
 

@@ -3000,8 +3000,8 @@ namespace GARSARIX.Calculation
             else
             {
                 double Rightc1Rand, C2_Rand, C3_Rand, C4_Rand;
-                Rect rcVPMaxRight = Rect.Empty;
-                Rect rcVPMaxDown = Rect.Empty;
+                Rect anchorRectX = Rect.Empty;
+                Rect anchorRectY = Rect.Empty;
                 double cminusc1_2 = 0.0, cminusc2_2 = 0.0, cminusc3_2 = 0.0, cminusc4_2 = 0.0;
                 for (int i = 0; i < Position.Geometry.AnchorPts.Count; i++)
                 {
@@ -3010,24 +3010,24 @@ namespace GARSARIX.Calculation
                     // The edge distance is then taken from that rectangle plus the given c.
                     if (Math.Abs(Position.Geometry.HolePts[i].X) < 0.00001 || Position.IsToFillHoles)
                     {
-                        if (rcVPMaxRight.IsEmpty)
-                            rcVPMaxRight = new Rect(Position.Geometry.AnchorPts[i], Position.Geometry.AnchorPts[i]);
+                        if (anchorRectX.IsEmpty)
+                            anchorRectX = new Rect(Position.Geometry.AnchorPts[i], Position.Geometry.AnchorPts[i]);
                         else
-                            rcVPMaxRight.Union(Position.Geometry.AnchorPts[i]);
+                            anchorRectX.Union(Position.Geometry.AnchorPts[i]);
                     }
                     if (Math.Abs(Position.Geometry.HolePts[i].Y) < 0.00001 || Position.IsToFillHoles)
                     {
-                        if (rcVPMaxDown.IsEmpty)
-                            rcVPMaxDown = new Rect(Position.Geometry.AnchorPts[i], Position.Geometry.AnchorPts[i]);
+                        if (anchorRectY.IsEmpty)
+                            anchorRectY = new Rect(Position.Geometry.AnchorPts[i], Position.Geometry.AnchorPts[i]);
                         else
-                            rcVPMaxDown.Union(Position.Geometry.AnchorPts[i]);
+                            anchorRectY.Union(Position.Geometry.AnchorPts[i]);
                     }
                 }
 
-                Rightc1Rand = rightEdgeC1 ? (Math.Abs(anchorRect.Right - rcVPMaxRight.Right) + Position.Geometry.C1[Linear.mm]) : Pzmax;
-                C2_Rand = bottomEdgeC2 ? (Math.Abs(anchorRect.Bottom - rcVPMaxDown.Bottom) + Position.Geometry.C2[Linear.mm]) : Pzmax;
-                C3_Rand = leftEdgeC3 ? (Math.Abs(anchorRect.Left - rcVPMaxRight.Left) + Position.Geometry.C3[Linear.mm]) : Pzmax;
-                C4_Rand = topEdgeC4 ? (Math.Abs(anchorRect.Top - rcVPMaxDown.Top) + Position.Geometry.C4[Linear.mm]) : Pzmax;
+                Rightc1Rand = rightEdgeC1 ? (Math.Abs(anchorRect.Right - anchorRectX.Right) + Position.Geometry.C1[Linear.mm]) : Pzmax;
+                C2_Rand = bottomEdgeC2 ? (Math.Abs(anchorRect.Bottom - anchorRectY.Bottom) + Position.Geometry.C2[Linear.mm]) : Pzmax;
+                C3_Rand = leftEdgeC3 ? (Math.Abs(anchorRect.Left - anchorRectX.Left) + Position.Geometry.C3[Linear.mm]) : Pzmax;
+                C4_Rand = topEdgeC4 ? (Math.Abs(anchorRect.Top - anchorRectY.Top) + Position.Geometry.C4[Linear.mm]) : Pzmax;
 
                 double CstarcritR = Position.Basement.Thickness[Linear.mm];
                 // The critical depth for each edge is min(member thickness, 1.5·c).
