@@ -2279,16 +2279,16 @@ namespace GARSARIX.Calculation
                 double A_cV0 = 0d, A_cV = 0d;
                 if (results != null)
                     results.VCEF.Relevant = false;
-                double rx = Position.Loads.ActiveLoad.Vx[Pointload.kN];
-                double rz = Position.Loads.ActiveLoad.Vy[Pointload.kN];
-                double ry = activLoad.Mz[PointMoment.kNmm];
+                double dVedx = Position.Loads.ActiveLoad.Vx[Pointload.kN];
+                double dVedy = Position.Loads.ActiveLoad.Vy[Pointload.kN];
+                double dMt = activLoad.Mz[PointMoment.kNmm];
                 bool c1_is_controlling_case = false;
                 results.VCEF.UnconservativeCase = false;
                 // The C1 edge is loaded by positive Vx, by any Vy or by a torsional moment.
-                if (rightEdgeC1 && (rx > 0 || rz != 0 || ry != 0))
+                if (rightEdgeC1 && (dVedx > 0 || dVedy != 0 || dMt != 0))
                 {
                     double alpha_v, ev1;
-                    Ved_ConcreteEdgeBreakout("C1", rx, rz, ry, midAnchorGr, anchorRect, results, out ved, out alpha_v, out ev1);
+                    Ved_ConcreteEdgeBreakout("C1", dVedx, dVedy, dMt, midAnchorGr, anchorRect, results, out ved, out alpha_v, out ev1);
                     c1_is_controlling_case = false;
                     // The controlling-case flag marks narrow layouts close to the edge with an
                     // inclined load. It is reported as UnconservativeCase when this edge governs.
@@ -2346,12 +2346,12 @@ namespace GARSARIX.Calculation
                     }
                 }
 
-                rx = Position.Loads.ActiveLoad.Vx[Pointload.kN];
-                rz = Position.Loads.ActiveLoad.Vy[Pointload.kN];
-                if (bottomEdgeC2 && (rx != 0 || rz < 0 || ry != 0))
+                dVedx = Position.Loads.ActiveLoad.Vx[Pointload.kN];
+                dVedy = Position.Loads.ActiveLoad.Vy[Pointload.kN];
+                if (bottomEdgeC2 && (dVedx != 0 || dVedy < 0 || dMt != 0))
                 {
                     double alpha_v, ev2;
-                    Ved_ConcreteEdgeBreakout("C2", rx, rz, ry, midAnchorGr, anchorRect, results, out ved, out alpha_v, out ev2);
+                    Ved_ConcreteEdgeBreakout("C2", dVedx, dVedy, dMt, midAnchorGr, anchorRect, results, out ved, out alpha_v, out ev2);
                     c1_is_controlling_case = false;
                     if (c2 < 150 && c_234 < c2 && ved * Math.Sin(alpha_v) != 0 &&
                         ((Position.Geometry.AnchorGroupLayoutNr == AnchorGroupLayout.Anchor_2 &&
@@ -2403,12 +2403,12 @@ namespace GARSARIX.Calculation
                     }
                 }
 
-                rx = Position.Loads.ActiveLoad.Vx[Pointload.kN];
-                rz = Position.Loads.ActiveLoad.Vy[Pointload.kN];
-                if (leftEdgeC3 && (rx < 0 || rz != 0 || ry != 0))
+                dVedx = Position.Loads.ActiveLoad.Vx[Pointload.kN];
+                dVedy = Position.Loads.ActiveLoad.Vy[Pointload.kN];
+                if (leftEdgeC3 && (dVedx < 0 || dVedy != 0 || dMt != 0))
                 {
                     double alpha_v, ev3;
-                    Ved_ConcreteEdgeBreakout("C3", rx, rz, ry, midAnchorGr, anchorRect, results, out ved, out alpha_v, out ev3);
+                    Ved_ConcreteEdgeBreakout("C3", dVedx, dVedy, dMt, midAnchorGr, anchorRect, results, out ved, out alpha_v, out ev3);
                     c1_is_controlling_case = false;
                     if (c3 < 150 && c_121 < c3 && ved * Math.Sin(alpha_v) != 0 &&
                         ((Position.Geometry.AnchorGroupLayoutNr == AnchorGroupLayout.Anchor_2 &&
@@ -2458,12 +2458,12 @@ namespace GARSARIX.Calculation
                     }
                 }
 
-                rx = Position.Loads.ActiveLoad.Vx[Pointload.kN];
-                rz = Position.Loads.ActiveLoad.Vy[Pointload.kN];
-                if (topEdgeC4 && (rx != 0 || rz > 0 || ry != 0))
+                dVedx = Position.Loads.ActiveLoad.Vx[Pointload.kN];
+                dVedy = Position.Loads.ActiveLoad.Vy[Pointload.kN];
+                if (topEdgeC4 && (dVedx != 0 || dVedy > 0 || dMt != 0))
                 {
                     double alpha_v, ev4;
-                    Ved_ConcreteEdgeBreakout("C4", rx, rz, ry, midAnchorGr, anchorRect, results, out ved, out alpha_v, out ev4);
+                    Ved_ConcreteEdgeBreakout("C4", dVedx, dVedy, dMt, midAnchorGr, anchorRect, results, out ved, out alpha_v, out ev4);
                     c1_is_controlling_case = false;
                     if (c4 < 150 && c_341 < c4 && ved * Math.Sin(alpha_v) != 0 &&
                         ((Position.Geometry.AnchorGroupLayoutNr == AnchorGroupLayout.Anchor_2 &&
