@@ -2235,11 +2235,11 @@ namespace GARSARIX.Calculation
                                     double k = NRkc02*(A_cN_cp2/A_cN_cp0)*Psi_s_n2*Psi_re_n2*psiFactor;
                                     Vedsum = results.RSVedList[k2];
                                     double dNRkc3 = k3*k;
-                                    double temp = Vedsum/(dNRkc3/gamaM_cp);
+                                    double anchorBeta = Vedsum/(dNRkc3/gamaM_cp);
                                     VRkcp_Mt.Add(dNRkc3);
-                                    if (temp >= NedcbSum1)
+                                    if (anchorBeta >= NedcbSum1)
                                     {
-                                        NedcbSum1 = temp;
+                                        NedcbSum1 = anchorBeta;
                                         if (Math.Abs(Vedsum) < TOLERANCE)
                                             results.VCPF.Relevant = false;
                                         else
