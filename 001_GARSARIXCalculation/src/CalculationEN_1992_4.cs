@@ -2999,7 +2999,7 @@ namespace GARSARIX.Calculation
             }
             else
             {
-                double Rightc1Rand, C2_Rand, C3_Rand, C4_Rand;
+                double C1_Rand, C2_Rand, C3_Rand, C4_Rand;
                 Rect anchorRectX = Rect.Empty;
                 Rect anchorRectY = Rect.Empty;
                 double cminusc1_2 = 0.0, cminusc2_2 = 0.0, cminusc3_2 = 0.0, cminusc4_2 = 0.0;
@@ -3024,14 +3024,14 @@ namespace GARSARIX.Calculation
                     }
                 }
 
-                Rightc1Rand = rightEdgeC1 ? (Math.Abs(anchorRect.Right - anchorRectX.Right) + Position.Geometry.C1[Linear.mm]) : Pzmax;
+                C1_Rand = rightEdgeC1 ? (Math.Abs(anchorRect.Right - anchorRectX.Right) + Position.Geometry.C1[Linear.mm]) : Pzmax;
                 C2_Rand = bottomEdgeC2 ? (Math.Abs(anchorRect.Bottom - anchorRectY.Bottom) + Position.Geometry.C2[Linear.mm]) : Pzmax;
                 C3_Rand = leftEdgeC3 ? (Math.Abs(anchorRect.Left - anchorRectX.Left) + Position.Geometry.C3[Linear.mm]) : Pzmax;
                 C4_Rand = topEdgeC4 ? (Math.Abs(anchorRect.Top - anchorRectY.Top) + Position.Geometry.C4[Linear.mm]) : Pzmax;
 
                 double CstarcritR = Position.Basement.Thickness[Linear.mm];
                 // The critical depth for each edge is min(member thickness, 1.5·c).
-                double c1crit = Math.Min(Position.Basement.Thickness[Linear.mm], 1.5 * Rightc1Rand);
+                double c1crit = Math.Min(Position.Basement.Thickness[Linear.mm], 1.5 * C1_Rand);
                 double c2crit = Math.Min(Position.Basement.Thickness[Linear.mm], 1.5 * C2_Rand);
                 double c3crit = Math.Min(Position.Basement.Thickness[Linear.mm], 1.5 * C3_Rand);
                 double c4crit = Math.Min(Position.Basement.Thickness[Linear.mm], 1.5 * C4_Rand);
@@ -3094,24 +3094,24 @@ namespace GARSARIX.Calculation
                                 {
                                     if (k == 0)
                                     {
-                                        A1 += Math.Min(1.5 * Rightc1Rand, topEdgeC4 ? Position.Geometry.C4[Linear.mm] : 1.5 * Rightc1Rand);
+                                        A1 += Math.Min(1.5 * C1_Rand, topEdgeC4 ? Position.Geometry.C4[Linear.mm] : 1.5 * C1_Rand);
 
                                         if (uniqueYs.Count > k + 1)
-                                            A1 += Math.Min(1.5 * Rightc1Rand, (uniqueYs[k + 1] - uniqueYs[k]) / 2);
+                                            A1 += Math.Min(1.5 * C1_Rand, (uniqueYs[k + 1] - uniqueYs[k]) / 2);
                                         else
-                                            A1 += Math.Min(1.5 * Rightc1Rand, bottomEdgeC2 ? Position.Geometry.C2[Linear.mm] : 1.5 * Rightc1Rand);
+                                            A1 += Math.Min(1.5 * C1_Rand, bottomEdgeC2 ? Position.Geometry.C2[Linear.mm] : 1.5 * C1_Rand);
                                     }
                                     else
                                     {
                                         if (k == uniqueYs.Count - 1)
                                         {
-                                            A1 += Math.Min(1.5 * Rightc1Rand, (uniqueYs[k] - uniqueYs[k - 1]) / 2);
-                                            A1 += Math.Min(1.5 * Rightc1Rand, bottomEdgeC2 ? Position.Geometry.C2[Linear.mm] : 1.5 * Rightc1Rand);
+                                            A1 += Math.Min(1.5 * C1_Rand, (uniqueYs[k] - uniqueYs[k - 1]) / 2);
+                                            A1 += Math.Min(1.5 * C1_Rand, bottomEdgeC2 ? Position.Geometry.C2[Linear.mm] : 1.5 * C1_Rand);
                                         }
                                         else
                                         {
-                                            A1 += Math.Min(1.5 * Rightc1Rand, (uniqueYs[k] - uniqueYs[k - 1]) / 2);
-                                            A1 += Math.Min(1.5 * Rightc1Rand, (uniqueYs[k + 1] - uniqueYs[k]) / 2);
+                                            A1 += Math.Min(1.5 * C1_Rand, (uniqueYs[k] - uniqueYs[k - 1]) / 2);
+                                            A1 += Math.Min(1.5 * C1_Rand, (uniqueYs[k + 1] - uniqueYs[k]) / 2);
                                         }
                                     }
 
@@ -3206,12 +3206,12 @@ namespace GARSARIX.Calculation
 
                     Ved_ConcreteEdgeBreakout("C1", Vedx, Vedy, eTM, midAnchorGr, anchorRect, results, out Ved, out Alpha_V, out ev);
 
-                    double Cminusc1 = Rightc1Rand;
+                    double Cminusc1 = C1_Rand;
                     // This is the narrow-member rule. If both side edges and the thickness all lie
                     // within 1.5·c1, c1 is replaced by max(side distance, c1crit)/1.5, and for
                     // groups also by at least the spacing divided by 3. Example: c2 = c4 = 150
                     // with h 200 and c1 200 gives c1crit 200, so c' = 200/1.5 ≈ 133.
-                    if (bottomEdgeC2 && topEdgeC4 && (Math.Max(C2_Rand, C4_Rand) <= 1.5 * Rightc1Rand) && (Position.Basement.Thickness[Linear.mm] <= 1.5 * Rightc1Rand))
+                    if (bottomEdgeC2 && topEdgeC4 && (Math.Max(C2_Rand, C4_Rand) <= 1.5 * C1_Rand) && (Position.Basement.Thickness[Linear.mm] <= 1.5 * C1_Rand))
                     {
                         if (Position.Geometry.AnchorPts.Count == 1)
                             Cminusc1 = Math.Max(Math.Max(C2_Rand, C4_Rand), c1crit) / 1.5;
@@ -3245,7 +3245,7 @@ namespace GARSARIX.Calculation
                         betam = results.VCEF.Beta[0];
                         results.VCEF.UnconservativeCase = conserativeCase;
                         results.VCEF.Relevant = true;
-                        results.VCEF.C1[0] = Rightc1Rand;
+                        results.VCEF.C1[0] = C1_Rand;
                     }
                 }
 
@@ -3259,13 +3259,13 @@ namespace GARSARIX.Calculation
                     Ved_ConcreteEdgeBreakout("C2", Vedx, Vedy, eTM, midAnchorGr, anchorRect, results, out Ved, out Alpha_V, out ev);
 
                     double Cminusc2 = C2_Rand;
-                    if (rightEdgeC1 && leftEdgeC3 && (Math.Max(Rightc1Rand, C3_Rand) <= 1.5 * C2_Rand) && (Position.Basement.Thickness[Linear.mm] <= 1.5 * C2_Rand))
+                    if (rightEdgeC1 && leftEdgeC3 && (Math.Max(C1_Rand, C3_Rand) <= 1.5 * C2_Rand) && (Position.Basement.Thickness[Linear.mm] <= 1.5 * C2_Rand))
                     {
                         if (Position.Geometry.AnchorPts.Count == 1)
-                            Cminusc2 = Math.Max(Math.Max(Rightc1Rand, C3_Rand), c2crit) / 1.5;
+                            Cminusc2 = Math.Max(Math.Max(C1_Rand, C3_Rand), c2crit) / 1.5;
                         else
                         {
-                            Cminusc2 = Math.Max(Math.Max(Rightc1Rand, C3_Rand), c2crit) / 1.5;
+                            Cminusc2 = Math.Max(Math.Max(C1_Rand, C3_Rand), c2crit) / 1.5;
                             Cminusc2 = Math.Max(Cminusc2, Math.Max(cminusc1_2, cminusc3_2) / 3.0);
                         }
                     }
@@ -3273,9 +3273,9 @@ namespace GARSARIX.Calculation
                     if (!rightEdgeC1 && leftEdgeC3)
                         cminusc1 = C3_Rand;
                     else if (leftEdgeC3 && rightEdgeC1)
-                        cminusc1 = Math.Min(Rightc1Rand, C3_Rand);
+                        cminusc1 = Math.Min(C1_Rand, C3_Rand);
                     else if (rightEdgeC1 && !leftEdgeC3)
-                        cminusc1 = Rightc1Rand;
+                        cminusc1 = C1_Rand;
 
                     double dA_cV0 = 4.5 * Cminusc2 * Cminusc2;
                     double dA_cV = A2 * c2crit;
@@ -3350,14 +3350,14 @@ namespace GARSARIX.Calculation
                     Ved_ConcreteEdgeBreakout("C4", Vedx, Vedy, eTM, midAnchorGr, anchorRect, results, out Ved, out Alpha_V, out ev);
 
                     double Cminusc4 = C4_Rand;
-                    if (rightEdgeC1 && leftEdgeC3 && (Math.Max(Rightc1Rand, C3_Rand) <= 1.5 * C4_Rand) &&
+                    if (rightEdgeC1 && leftEdgeC3 && (Math.Max(C1_Rand, C3_Rand) <= 1.5 * C4_Rand) &&
                         (Position.Basement.Thickness[Linear.mm] <= 1.5 * C4_Rand))
                     {
                         if (Position.Geometry.AnchorPts.Count == 1)
-                            Cminusc4 = Math.Max(Math.Max(Rightc1Rand, C3_Rand), c4crit) / 1.5;
+                            Cminusc4 = Math.Max(Math.Max(C1_Rand, C3_Rand), c4crit) / 1.5;
                         else
                         {
-                            Cminusc4 = Math.Max(Math.Max(Rightc1Rand, C3_Rand), c4crit) / 1.5;
+                            Cminusc4 = Math.Max(Math.Max(C1_Rand, C3_Rand), c4crit) / 1.5;
                             Cminusc4 = Math.Max(Cminusc4, Math.Max(cminusc1_2, cminusc3_2) / 3.0);
                         }
                     }
@@ -3365,9 +3365,9 @@ namespace GARSARIX.Calculation
                     if (!rightEdgeC1 && leftEdgeC3)
                         cminusc2 = C3_Rand;
                     else if (rightEdgeC1 && leftEdgeC3)
-                        cminusc2 = Math.Min(Rightc1Rand, C3_Rand);
+                        cminusc2 = Math.Min(C1_Rand, C3_Rand);
                     else if (rightEdgeC1 && !leftEdgeC3)
-                        cminusc2 = Rightc1Rand;
+                        cminusc2 = C1_Rand;
 
                     double dA_cV0 = 4.5 * Cminusc4 * Cminusc4;
                     double dA_cV = A4 * c4crit;
@@ -3436,7 +3436,7 @@ namespace GARSARIX.Calculation
                             results.VCEF.VRkc[0] = results.VCEF.VRkc[0] * 0.8;
                             results.VCEF.Beta[0] = results.VCEF.Beta[0] / 0.8;
                             betam = Math.Max(results.VCEF.Beta[0], betam);
-                            results.VCEF.C1[0] = Rightc1Rand;
+                            results.VCEF.C1[0] = C1_Rand;
                         }
                     }
                     if (bottomEdgeC2 && minc23 >= 0 && minc24 >= 0)
@@ -3509,7 +3509,7 @@ namespace GARSARIX.Calculation
                 // Querlast mit Hebelarm
                 if (Position.Geometry.IsStandOff && Position.Geometry.Lever[Linear.mm] > 0)
                 {
-                    if ((rightEdgeC1 && (Vedx > 0 || Math.Abs(Vedy) > TOLERANCE || Math.Abs(eTM) > TOLERANCE)) && Rightc1Rand < Pzmax ||
+                    if ((rightEdgeC1 && (Vedx > 0 || Math.Abs(Vedy) > TOLERANCE || Math.Abs(eTM) > TOLERANCE)) && C1_Rand < Pzmax ||
                         (bottomEdgeC2 && (Math.Abs(Vedx) > TOLERANCE || Vedy < 0 || Math.Abs(eTM) > TOLERANCE)) && C2_Rand < Pzmax ||
                         (leftEdgeC3 && (Vedx < 0 || Math.Abs(Vedy) > TOLERANCE || Math.Abs(eTM) > TOLERANCE)) && C3_Rand < Pzmax ||
                         (topEdgeC4 && (Math.Abs(Vedx) > TOLERANCE || Vedy > 0 || Math.Abs(eTM) > TOLERANCE)) && C4_Rand < Pzmax)
