@@ -755,7 +755,7 @@ namespace GARSARIX.Calculation
             } while (neutralAxisDepth < width);
 
 
-            FRSLinK = ((IList<IDesignLoad>)Position.Loads.Pointloads)[0].My[PointMoment.Nmm] / (EModAnchor * boltArea);
+            FRSLinK = Position.Loads.Pointloads[0].My[PointMoment.Nmm] / (EModAnchor * boltArea);
             double FRSSum2 = 0;
             for (int i = 0; i < tr.Count; i++)
             {
