@@ -46,8 +46,7 @@ namespace GARSARIX.Calculation
 
         public static bool AreEqual(double d1, double d2)
         {
-            var value = Math.Abs(d1 - d2) < DOUBLE_ZERO ? true : false;
-            return value;
+            return Math.Abs(d1 - d2) < DOUBLE_ZERO;
         }
 
         public static string DoubleToStr(double value)
@@ -62,8 +61,7 @@ namespace GARSARIX.Calculation
         /// </summary>
         public static bool More(double d1, double d2)
         {
-            var value = (d1 - d2) > DOUBLE_ZERO ? true : false;
-            return value;
+            return (d1 - d2) > DOUBLE_ZERO;
         }
 
         /// <summary>
