@@ -356,7 +356,7 @@ namespace GARSARIX.ViewModel
             line = line.Replace("&", SymbolCodes.And);
             line = line.Replace("<", SymbolCodes.LessThan);
             line = line.Replace(">", SymbolCodes.GreaterThan);
-            line = line.Replace("\"", SymbolCodes.Backslash);
+            line = line.Replace("\"", SymbolCodes.Quote);
             return line;
         }
         /// <summary>

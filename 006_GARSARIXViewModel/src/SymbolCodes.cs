@@ -6,7 +6,7 @@ namespace GARSARIX.ViewModel
         public const string And = "&amp;";
         public const string LessThan = "&lt;";
         public const string GreaterThan = "&gt;";
-        public const string Backslash = "&quot;";
+        public const string Quote = "&quot;";
         public const string aplha = "α";
         public const string beta = "β";
         public const string gamma = "γ";
