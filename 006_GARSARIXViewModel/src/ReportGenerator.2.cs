@@ -34,7 +34,7 @@ namespace GARSARIX.ViewModel
 		#region Proof of splitting load RS
 		/// <summary>
 		/// Writes the tension, shear and interaction proof sections for the active load. The
-		/// bending load type selects the fire variants of every heading and formula, and rows are
+		/// fire load type selects the fire variants of every heading and formula, and rows are
 		/// gathered per block and flushed with WriteTableBlock.
 		/// </summary>
 		public void AddProofDetailsToReport_CENTS(IResults results)
@@ -45,9 +45,9 @@ namespace GARSARIX.ViewModel
 			var tblColWidthL = new List<int> { 65, 310, 270, 105 };
 			System.Globalization.CultureInfo ic = System.Globalization.CultureInfo.InvariantCulture;
 
-			// This is the ",fi" subscript tail appended to symbols in the fire-bending variants.
-			var mPPart = Subscript(",fi", "", false);
-			var isBend = pos2report.Loads.ActiveLoad.Type == ELoadType.FIRE;
+			// This is the ",fi" subscript tail appended to symbols in the fire variants.
+			var fireIndex = Subscript(",fi", "", false);
+			var isFireCase = pos2report.Loads.ActiveLoad.Type == ELoadType.FIRE;
 			// The edge flags are bits of Geometry.Edges. Bit 1 is the -x edge (C3, left), bit 2
 			// the -y edge (C1, right), bit 4 the +x edge (C4, top) and bit 8 the +y edge (C2,
 			// bottom). The same mapping is reused below for the splitting and blow-out checks, so
@@ -58,7 +58,7 @@ namespace GARSARIX.ViewModel
 			bool bym = (pos2report.Geometry.Edges & 2) == 2;
 
 			WriteFLine(GeneralResource.RSProofTitle, "Black", true, "", "16", false);
-			WriteFLine(isBend ? GeneralResource.RSProofTitleD32 : GeneralResource.RSProofTitle62, "Black", true, "", "14", false);
+			WriteFLine(isFireCase ? GeneralResource.RSProofTitleD32 : GeneralResource.RSProofTitle62, "Black", true, "", "14", false);
 
 
 			// The cube strength is the text after the "/" in the concrete name. For a grade
@@ -78,27 +78,27 @@ namespace GARSARIX.ViewModel
 			if (!pos2report.Results.VSTF.Relevant) { WriteFLine("n/a");  }
 			else
 			{
-				WriteFLine(isBend ? GeneralResource.RSProofTitleD321 : GeneralResource.RSProofTitle623);
+				WriteFLine(isFireCase ? GeneralResource.RSProofTitleD321 : GeneralResource.RSProofTitle623);
 
 				tblRow = new List<string>();
-				tblRow.Add(isBend ? $"N{Subscript("Rd,s")}" : $"N{Subscript("Rd,s,fi")}");
-				tblRow.Add(isBend ? $"= N{Subscript("Rk,s")} / {SymbolCodes.gamma}{Subscript("Ms")}" : $"= N{Subscript("Rk,s,fi")} / {SymbolCodes.gamma}{Subscript("Ms,fi")}");
+				tblRow.Add(isFireCase ? $"N{Subscript("Rd,s")}" : $"N{Subscript("Rd,s,fi")}");
+				tblRow.Add(isFireCase ? $"= N{Subscript("Rk,s")} / {SymbolCodes.gamma}{Subscript("Ms")}" : $"= N{Subscript("Rk,s,fi")} / {SymbolCodes.gamma}{Subscript("Ms,fi")}");
 				tblRow.Add($"= {pos2report.Results.VSTF.NRks.ToString("0.00", ic)} / {pos2report.Results.VSTF.GammaMs.ToString("0.00", ic)}");
 				tblRow.Add($"= {(pos2report.Results.VSTF.NRks / pos2report.Results.VSTF.GammaMs).ToString("0.00", ic)} kN");
 				tblRowsList.Add(tblRow);
 				WriteTableBlock(4, "", null, tblRowsList, "", "", "", "", false, tblColWidthL);
 				tblRowsList.Clear();
 
-				WriteFLine(isBend ? GeneralResource.RSProofTitleD322 : GeneralResource.RSProofTitle624);
+				WriteFLine(isFireCase ? GeneralResource.RSProofTitleD322 : GeneralResource.RSProofTitle624);
 
 				tblRow = new List<string>();
-				tblRow.Add(isBend ? $"N{Subscript("Rd,p")}" : $"N{Subscript("Rd,p,fi")}");
-				tblRow.Add(isBend ? $"= N{Subscript("Rk,p")} * {$"{SymbolCodes.psi}{Subscript("c")}"} / {SymbolCodes.gamma}{Subscript("Mc")}" : $"= N{Subscript("Rk,p,fi")} * {$"{SymbolCodes.psi}{Subscript("c")}"} / {SymbolCodes.gamma}{Subscript("Mc,fi")}");
+				tblRow.Add(isFireCase ? $"N{Subscript("Rd,p")}" : $"N{Subscript("Rd,p,fi")}");
+				tblRow.Add(isFireCase ? $"= N{Subscript("Rk,p")} * {$"{SymbolCodes.psi}{Subscript("c")}"} / {SymbolCodes.gamma}{Subscript("Mc")}" : $"= N{Subscript("Rk,p,fi")} * {$"{SymbolCodes.psi}{Subscript("c")}"} / {SymbolCodes.gamma}{Subscript("Mc,fi")}");
 				tblRow.Add($"= {pos2report.Results.VPOF.NRkp.ToString("0.00", ic)} * {pos2report.Results.VPOF.Psi_c.ToString("0.00", ic)} / {pos2report.Results.VPOF.GammaMp.ToString("0.00", ic)}");
 				tblRow.Add($"= {(pos2report.Results.VPOF.NRkp * results.VPOF.Psi_c / pos2report.Results.VPOF.GammaMp).ToString("0.00", ic)} kN");
 				tblRowsList.Add(tblRow);
 
-				if (isBend)
+				if (isFireCase)
 				{
 					//Lasteinwirkungsdauer
 					double fcr = 0.25;
@@ -118,12 +118,12 @@ namespace GARSARIX.ViewModel
 
 
 
-				WriteFLine(isBend ? GeneralResource.RSProofTitleD323 : GeneralResource.RSProofTitle625);
-				if (isBend)
+				WriteFLine(isFireCase ? GeneralResource.RSProofTitleD323 : GeneralResource.RSProofTitle625);
+				if (isFireCase)
 				{
 					tblRow = new List<string>();
 					tblRow.Add($"N{Subscript("Rd,c,fi")}");
-					tblRow.Add($"= N°{$"{Subscript("Rk,c") + mPPart}"} * A{Subscript("c,N")} / A°{Subscript("c,N")} * {$"{SymbolCodes.psi}{Subscript("s,N")}"} * {$"{SymbolCodes.psi}{Subscript("re,N")}"} * {$"{SymbolCodes.psi}{Subscript("ec,N")}"} / {SymbolCodes.gamma}{Subscript("Mc") + mPPart}");
+					tblRow.Add($"= N°{$"{Subscript("Rk,c") + fireIndex}"} * A{Subscript("c,N")} / A°{Subscript("c,N")} * {$"{SymbolCodes.psi}{Subscript("s,N")}"} * {$"{SymbolCodes.psi}{Subscript("re,N")}"} * {$"{SymbolCodes.psi}{Subscript("ec,N")}"} / {SymbolCodes.gamma}{Subscript("Mc") + fireIndex}");
 					tblRow.Add($"");
 					tblRow.Add($"= {(pos2report.Results.VCCF.NRkc/ pos2report.Results.VCCF.GammaMc).ToString("0.00", ic)} kN");
 					tblRowsList.Add(tblRow);
@@ -149,11 +149,11 @@ namespace GARSARIX.ViewModel
 				// The 0.8 factor is printed only for a one-hour fire; for longer durations the
 				// factor text is empty.
 				string c1 = "0.8 * ";
-				if (isBend) {
+				if (isFireCase) {
 					if (pos2report.Loads.ActiveLoad.Fireload.Duration != FireDuration.R60) c1 = "";
 			
 					tblRow = new List<string>();
-					tblRow.Add($"N°{Subscript("Rk,c") + mPPart}");
+					tblRow.Add($"N°{Subscript("Rk,c") + fireIndex}");
 					tblRow.Add($"= min [{c1}h{w}{Subscript("ef")} / 200 * N°{Subscript("Rk,c")}; N°{Subscript("Rk,c")}]");
 					tblRow.Add($"");
 					tblRow.Add($"= {pos2report.Results.VCCF.NRkc0.ToString("0.00", ic)} kN");
@@ -308,9 +308,9 @@ namespace GARSARIX.ViewModel
 				}
 
 				// The cone table is printed only without supplementary tension reinforcement, or
-				// in the bending case. The rows are cleared either way so they do not leak into
+				// in the fire case. The rows are cleared either way so they do not leak into
 				// the next table.
-				if (!pos2report.Basement.IsSupplementaryReinforced || isBend)
+				if (!pos2report.Basement.IsSupplementaryReinforced || isFireCase)
 				{
 					WriteTableBlock(4, "", null, tblRowsList, "", "", "", "", false, tblColWidthL);
 				}
@@ -325,7 +325,7 @@ namespace GARSARIX.ViewModel
 				double requiredEdgeDist;
 				bool isEdgeDistOK = true;
 				List<Double> requiredEdgeDists; //decisive required edge distances
-				if (isBend)
+				if (isFireCase)
 				{
 					WriteFLine(GeneralResource.RSProofTitleD324);
 					WriteFLine("n/a");
@@ -860,7 +860,7 @@ namespace GARSARIX.ViewModel
 					}
 				}
 
-				if (pos2report.Basement.IsSupplementaryReinforced && results.VRTSF.Relevant && !isBend)
+				if (pos2report.Basement.IsSupplementaryReinforced && results.VRTSF.Relevant && !isFireCase)
 				{
 					WriteFLine(GeneralResource.RSProofTitle628);
 
@@ -959,7 +959,7 @@ namespace GARSARIX.ViewModel
 			sb.Append("</Section>");
 
 
-			if (isBend) WriteFLine(GeneralResource.RSProofTitleD33, "Black", true, "", "14", false);
+			if (isFireCase) WriteFLine(GeneralResource.RSProofTitleD33, "Black", true, "", "14", false);
 			else WriteFLine(GeneralResource.RSProofTitle63, "Black", true, "", "14", false);
 
 
@@ -975,44 +975,44 @@ namespace GARSARIX.ViewModel
 				// no-lever value and the lever-arm value follow.
 				if (!pos2report.Geometry.IsStandOff)
 				{
-					if (isBend) WriteFLine(GeneralResource.RSProofTitleD331);
+					if (isFireCase) WriteFLine(GeneralResource.RSProofTitleD331);
 					else WriteFLine(GeneralResource.RSProofTitle633);
 
-					if (isBend) WriteFLine(GeneralResource.RSProofTitleD3311);
+					if (isFireCase) WriteFLine(GeneralResource.RSProofTitleD3311);
 					else WriteFLine(GeneralResource.RSProofTitle6331);
 
 
 					tblRow = new List<string>();
-					tblRow.Add(isBend ? $"V{Subscript("Rd,s")}" : $"V{Subscript("Rd,s,fi")}");
-					tblRow.Add(isBend ? $"= V{Subscript("Rk,s")} / {SymbolCodes.gamma}{Subscript("Ms")}" : $"= V{Subscript("Rk,s,fi")} / {SymbolCodes.gamma}{Subscript("Ms,fi")}");
+					tblRow.Add(isFireCase ? $"V{Subscript("Rd,s")}" : $"V{Subscript("Rd,s,fi")}");
+					tblRow.Add(isFireCase ? $"= V{Subscript("Rk,s")} / {SymbolCodes.gamma}{Subscript("Ms")}" : $"= V{Subscript("Rk,s,fi")} / {SymbolCodes.gamma}{Subscript("Ms,fi")}");
 					tblRow.Add($"= {pos2report.Results.VSSF.VRks.ToString("0.00", ic)} / {pos2report.Results.VSSF.GammaMs.ToString("0.00", ic)}");
 					tblRow.Add($"= {(pos2report.Results.VSSF.VRks / pos2report.Results.VSSF.GammaMs).ToString("0.00", ic)} kN");
 					tblRowsList.Add(tblRow);
 					WriteTableBlock(4, "", null, tblRowsList, "", "", "", "", false, tblColWidthL);
 					tblRowsList.Clear();
 
-					if (isBend) WriteFLine(GeneralResource.RSProofTitleD3312);
+					if (isFireCase) WriteFLine(GeneralResource.RSProofTitleD3312);
 					else WriteFLine(GeneralResource.RSProofTitle6332);
 					WriteFLine("n/a");
 				}
 				else
 				{
-					if (isBend) WriteFLine(GeneralResource.RSProofTitleD331);
+					if (isFireCase) WriteFLine(GeneralResource.RSProofTitleD331);
 					else WriteFLine(GeneralResource.RSProofTitle633);
 
-					if (isBend) WriteFLine(GeneralResource.RSProofTitleD3311);
+					if (isFireCase) WriteFLine(GeneralResource.RSProofTitleD3311);
 					else WriteFLine(GeneralResource.RSProofTitle6331);
 
 					tblRow = new List<string>();
-					tblRow.Add(isBend ? $"V{Subscript("Rd,s")}" : $"V{Subscript("Rd,s,fi")}");
-					tblRow.Add(isBend ? $"= V{Subscript("Rk,s")} / {SymbolCodes.gamma}{Subscript("Ms")}" : $"= V{Subscript("Rk,s,fi")} / {SymbolCodes.gamma}{Subscript("Ms,fi")}");
+					tblRow.Add(isFireCase ? $"V{Subscript("Rd,s")}" : $"V{Subscript("Rd,s,fi")}");
+					tblRow.Add(isFireCase ? $"= V{Subscript("Rk,s")} / {SymbolCodes.gamma}{Subscript("Ms")}" : $"= V{Subscript("Rk,s,fi")} / {SymbolCodes.gamma}{Subscript("Ms,fi")}");
 					tblRow.Add($"= {pos2report.Results.VSSF.VRks_nolever.ToString("0.00", ic)} / {pos2report.Results.VSSF.GammaMs_nolever.ToString("0.00", ic)}");
 					tblRow.Add($"= {(pos2report.Results.VSSF.VRks_nolever / pos2report.Results.VSSF.GammaMs_nolever).ToString("0.00", ic)} kN");
 					tblRowsList.Add(tblRow);
 					WriteTableBlock(4, "", null, tblRowsList, "", "", "", "", false, tblColWidthL);
 					tblRowsList.Clear();
 
-					if (isBend) WriteFLine(GeneralResource.RSProofTitleD3312);
+					if (isFireCase) WriteFLine(GeneralResource.RSProofTitleD3312);
 					else WriteFLine(GeneralResource.RSProofTitle6332);
 
 					// A lever-arm resistance of 0 or less prints fixed zeros, not a division
@@ -1020,15 +1020,15 @@ namespace GARSARIX.ViewModel
 					if (results.VSSF.VRks <= 0)
 					{
 						tblRow = new List<string>();
-						tblRow.Add(isBend ? $"V{Subscript("Rd,s")}" : $"V{Subscript("Rd,s,fi")}");
-						tblRow.Add(isBend ? $"= V{Subscript("Rk,s")} / {SymbolCodes.gamma}{Subscript("Ms")}" : $"= V{Subscript("Rk,s,fi")} / {SymbolCodes.gamma}{Subscript("Ms,fi")}");
+						tblRow.Add(isFireCase ? $"V{Subscript("Rd,s")}" : $"V{Subscript("Rd,s,fi")}");
+						tblRow.Add(isFireCase ? $"= V{Subscript("Rk,s")} / {SymbolCodes.gamma}{Subscript("Ms")}" : $"= V{Subscript("Rk,s,fi")} / {SymbolCodes.gamma}{Subscript("Ms,fi")}");
 						tblRow.Add($"= {"0.00"} / {pos2report.Results.VSSF.GammaMs.ToString("0.00", ic)}");
 						tblRow.Add("= 0.00 kN");
 						tblRowsList.Add(tblRow);
 
 						tblRow = new List<string>();
-						tblRow.Add(isBend ? $"V{Subscript("Rk,s")}" : $"V{Subscript("Rk,s,fi")}");
-						tblRow.Add(isBend ? $"= {SymbolCodes.aplha}{Subscript("M")} * M°{Subscript("Rk,s")} * (1 - N{Subscript("Ed")} / N{Subscript("Rd,s")}) / l" : $"= {SymbolCodes.aplha}{Subscript("M")} * M°{Subscript("Rk,s,fi")} * (1 - N{Subscript("Ed")} / N{Subscript("Rd,s,fi")}) / l");
+						tblRow.Add(isFireCase ? $"V{Subscript("Rk,s")}" : $"V{Subscript("Rk,s,fi")}");
+						tblRow.Add(isFireCase ? $"= {SymbolCodes.aplha}{Subscript("M")} * M°{Subscript("Rk,s")} * (1 - N{Subscript("Ed")} / N{Subscript("Rd,s")}) / l" : $"= {SymbolCodes.aplha}{Subscript("M")} * M°{Subscript("Rk,s,fi")} * (1 - N{Subscript("Ed")} / N{Subscript("Rd,s,fi")}) / l");
 						tblRow.Add($"= {pos2report.Results.VSSF.AlphaM.ToString("0.0", ic)} * {pos2report.Results.VSSF.MRks0.ToString("0.00", ic)} * (1 - {pos2report.Results.VSSF.Neds.ToString("0.00", ic)} / {pos2report.Results.VSSF.Nrds.ToString("0.00", ic)}) / {pos2report.Results.VSSF.Lever.ToString("0.0", ic)}");
 						tblRow.Add("= 0.00 kN");
 						tblRowsList.Add(tblRow);
@@ -1036,15 +1036,15 @@ namespace GARSARIX.ViewModel
 					else
 					{
 						tblRow = new List<string>();
-						tblRow.Add(isBend ? $"V{Subscript("Rd,s")}" : $"V{Subscript("Rd,s,fi")}");
-						tblRow.Add(isBend ? $"= V{Subscript("Rk,s")} / {SymbolCodes.gamma}{Subscript("Ms")}" : $"= V{Subscript("Rk,s,fi")} / {SymbolCodes.gamma}{Subscript("Ms,fi")}");
+						tblRow.Add(isFireCase ? $"V{Subscript("Rd,s")}" : $"V{Subscript("Rd,s,fi")}");
+						tblRow.Add(isFireCase ? $"= V{Subscript("Rk,s")} / {SymbolCodes.gamma}{Subscript("Ms")}" : $"= V{Subscript("Rk,s,fi")} / {SymbolCodes.gamma}{Subscript("Ms,fi")}");
 						tblRow.Add($"= {pos2report.Results.VSSF.VRks.ToString("0.00", ic)} / {pos2report.Results.VSSF.GammaMs.ToString("0.00", ic)}");
 						tblRow.Add($"= {(pos2report.Results.VSSF.VRks / pos2report.Results.VSSF.GammaMs).ToString("0.00", ic)} kN");
 						tblRowsList.Add(tblRow);
 
 						tblRow = new List<string>();
-						tblRow.Add(isBend ? $"V{Subscript("Rk,s")}" : $"V{Subscript("Rk,s,fi")}");
-						tblRow.Add(isBend ? $"= {SymbolCodes.aplha}{Subscript("M")} * M°{Subscript("Rk,s")} * (1 - N{Subscript("Ed")} / N{Subscript("Rd,s")}) / l" : $"= {SymbolCodes.aplha}{Subscript("M")} * M°{Subscript("Rk,s,fi")} * (1 - N{Subscript("Ed")} / N{Subscript("Rd,s,fi")}) / l");
+						tblRow.Add(isFireCase ? $"V{Subscript("Rk,s")}" : $"V{Subscript("Rk,s,fi")}");
+						tblRow.Add(isFireCase ? $"= {SymbolCodes.aplha}{Subscript("M")} * M°{Subscript("Rk,s")} * (1 - N{Subscript("Ed")} / N{Subscript("Rd,s")}) / l" : $"= {SymbolCodes.aplha}{Subscript("M")} * M°{Subscript("Rk,s,fi")} * (1 - N{Subscript("Ed")} / N{Subscript("Rd,s,fi")}) / l");
 						tblRow.Add($"= {pos2report.Results.VSSF.AlphaM.ToString("0.0", ic)} * {pos2report.Results.VSSF.MRks0.ToString("0.00", ic)} * (1 - {pos2report.Results.VSSF.Neds.ToString("0.00", ic)} / {pos2report.Results.VSSF.Nrds.ToString("0.00", ic)}) / {pos2report.Results.VSSF.Lever.ToString("0.0", ic)}");
 						tblRow.Add($"= {pos2report.Results.VSSF.VRks.ToString("0.00", ic)} kN");
 						tblRowsList.Add(tblRow);
@@ -1054,11 +1054,11 @@ namespace GARSARIX.ViewModel
 					tblRowsList.Clear();
 				}
 
-				if (isBend) WriteFLine(GeneralResource.RSProofTitleD333);
+				if (isFireCase) WriteFLine(GeneralResource.RSProofTitleD333);
 				else WriteFLine(GeneralResource.RSProofTitle635);
 				if (!results.VCEF.Relevant)
 				{
-					if (pos2report.Basement.IsSupplementaryReinforcedShear && results.VRSSF.Relevant && results.VRSSF.Edge != 0 && !isBend) WriteFLine($"n/a ({GeneralResource.RSRelyOnSupRe})");
+					if (pos2report.Basement.IsSupplementaryReinforcedShear && results.VRSSF.Relevant && results.VRSSF.Edge != 0 && !isFireCase) WriteFLine($"n/a ({GeneralResource.RSRelyOnSupRe})");
 					else WriteFLine("n/a");
 				}
 				else
@@ -1117,11 +1117,11 @@ namespace GARSARIX.ViewModel
 							tblRow.Add($"= {results.VCEF.C2[decCase].ToString("0.0", ic)} mm");
 							tblRowsList.Add(tblRow);
 						}
-						if (isBend)
+						if (isFireCase)
 						{
 							tblRow = new List<string>();
 							tblRow.Add($"V{Subscript("Rd,c,fi")}");
-							tblRow.Add($"= V°{Subscript("Rk,c") + mPPart} * A{Subscript("c,V")} / A°{Subscript("c,V")} * {$"{SymbolCodes.psi}{Subscript("s,V")}"} * {$"{SymbolCodes.psi}{Subscript("h,V")}"} * {$"{SymbolCodes.psi}{Subscript("ec,V")}"} * {$"{SymbolCodes.psi}{Subscript($"{SymbolCodes.aplha},V", "", true)}"} * {$"{SymbolCodes.psi}{Subscript("re,V")}"} / {$"{SymbolCodes.gamma}{Subscript("Mc") + mPPart}"}");
+							tblRow.Add($"= V°{Subscript("Rk,c") + fireIndex} * A{Subscript("c,V")} / A°{Subscript("c,V")} * {$"{SymbolCodes.psi}{Subscript("s,V")}"} * {$"{SymbolCodes.psi}{Subscript("h,V")}"} * {$"{SymbolCodes.psi}{Subscript("ec,V")}"} * {$"{SymbolCodes.psi}{Subscript($"{SymbolCodes.aplha},V", "", true)}"} * {$"{SymbolCodes.psi}{Subscript("re,V")}"} / {$"{SymbolCodes.gamma}{Subscript("Mc") + fireIndex}"}");
 							tblRow.Add("");
 							tblRow.Add($"= {(results.VCEF.VRkc[decCase] / results.VCEF.GammaMce).ToString("0.00", ic)} kN");
 							tblRowsList.Add(tblRow);
@@ -1135,14 +1135,14 @@ namespace GARSARIX.ViewModel
 							tblRow.Add($"= {(results.VCEF.VRkc[decCase] / results.VCEF.GammaMce).ToString("0.00", ic)} kN");
 							tblRowsList.Add(tblRow);
 						}
-						if (isBend)
+						if (isFireCase)
 						{ //Lasteinwirkungsdauer
 							var fcr = 0.25;
 							//zweite Faktor ist die Lasteinwirkungsdauer
 							if(pos2report.Loads.ActiveLoad.Fireload.Duration == FireDuration.R60) fcr = 0.2; // 1-hour fire
 
 							tblRow = new List<string>();
-							tblRow.Add($"V°{Subscript("Rk,c") + mPPart}");
+							tblRow.Add($"V°{Subscript("Rk,c") + fireIndex}");
 							tblRow.Add($"{fcr.ToString("0.00", ic)} * {$"V°{Subscript("Rk,c")}"}");
 							tblRow.Add("");
 							tblRow.Add($"= {pos2report.Results.VCEF.VRkc0[decCase].ToString("0.00", ic)} kN");
@@ -1257,7 +1257,7 @@ namespace GARSARIX.ViewModel
 						results.VCEF.Relevant = false;
 					}
 				}
-				if (isBend) WriteFLine(GeneralResource.RSProofTitleD332);
+				if (isFireCase) WriteFLine(GeneralResource.RSProofTitleD332);
 				else WriteFLine(GeneralResource.RSProofTitle634);
 
 				w = "";
@@ -1265,21 +1265,21 @@ namespace GARSARIX.ViewModel
 				if (pos2report.GarsarixAnchor.Hef > pos2report.Results.VCPF.Hef)
 					w = "'";
 
-				if (isBend)
+				if (isFireCase)
 				{
 
 					//Pryout
 					tblRow = new List<string>();
 					tblRow.Add($"V{Subscript("Rd,cp,fi")}");
-					tblRow.Add($"= k{Subscript("3")} * N{Subscript("Rk,c") + mPPart} / {SymbolCodes.gamma}{Subscript("Mc") + mPPart}");
+					tblRow.Add($"= k{Subscript("3")} * N{Subscript("Rk,c") + fireIndex} / {SymbolCodes.gamma}{Subscript("Mc") + fireIndex}");
 					tblRow.Add($"= {pos2report.Results.VCPF.K3.ToString("0.0", ic)} * {pos2report.Results.VCPF.NRkc.ToString("0.00", ic)} / {pos2report.Results.VCPF.GammaMcp.ToString("0.00", ic)}");
 					tblRow.Add($"= {(pos2report.Results.VCPF.K3 * pos2report.Results.VCPF.NRkc / pos2report.Results.VCPF.GammaMcp).ToString("0.00", ic)} kN");
 					tblRowsList.Add(tblRow);
 
 					//N°
 					tblRow = new List<string>();
-					tblRow.Add($"N{Subscript("Rk,c") + mPPart}");
-					tblRow.Add($"= N°{$"{Subscript("Rk,c")}" + mPPart} * A{Subscript("c,N")} / A°{Subscript("c,N")} * {$"{SymbolCodes.psi}{Subscript("s,N")}"} * {$"{SymbolCodes.psi}{Subscript("re,N")}"} * {$"{SymbolCodes.psi}{Subscript("ec,N")}"}");
+					tblRow.Add($"N{Subscript("Rk,c") + fireIndex}");
+					tblRow.Add($"= N°{$"{Subscript("Rk,c")}" + fireIndex} * A{Subscript("c,N")} / A°{Subscript("c,N")} * {$"{SymbolCodes.psi}{Subscript("s,N")}"} * {$"{SymbolCodes.psi}{Subscript("re,N")}"} * {$"{SymbolCodes.psi}{Subscript("ec,N")}"}");
 					tblRow.Add($"");
 					tblRow.Add($"= {pos2report.Results.VCPF.NRkc.ToString("0.00", ic)} kN");
 					tblRowsList.Add(tblRow);
@@ -1290,7 +1290,7 @@ namespace GARSARIX.ViewModel
 					if (pos2report.Loads.ActiveLoad.Fireload.Duration != FireDuration.R60) l1 = "";
 
 					tblRow = new List<string>();
-					tblRow.Add($"N°{Subscript("Rk,c") + mPPart}");
+					tblRow.Add($"N°{Subscript("Rk,c") + fireIndex}");
 					tblRow.Add($"= min [{l1}h{w}{Subscript("ef")} / 200 * N°{Subscript("Rk,c")}; N°{Subscript("Rk,c")}]");
 					tblRow.Add($"");
 					tblRow.Add($"= {pos2report.Results.VCCF.NRkc0.ToString("0.00", ic)} kN");
@@ -1413,7 +1413,7 @@ namespace GARSARIX.ViewModel
 				tblRowsList.Clear();
 
 				//break shear concrete
-				if (pos2report.Basement.IsSupplementaryReinforcedShear && results.VRSSF.Relevant && results.VRSSF.Edge != 0 && !isBend)
+				if (pos2report.Basement.IsSupplementaryReinforcedShear && results.VRSSF.Relevant && results.VRSSF.Edge != 0 && !isFireCase)
 				{
 					WriteFLine(GeneralResource.RSProofTitle6353);
 
@@ -1558,7 +1558,7 @@ namespace GARSARIX.ViewModel
 			sb.Append("<Section BreakPageBefore=\"true\">");
 			sb.Append("</Section>");
 
-			if (isBend) WriteFLine(GeneralResource.RSProofTitleD34, "Black", true, "", "14", false);
+			if (isFireCase) WriteFLine(GeneralResource.RSProofTitleD34, "Black", true, "", "14", false);
 			else WriteFLine(GeneralResource.RSProofTitle64, "Black", true, "", "14", false);
 
 			//INTERACTION NORMAL + SHEAR
@@ -1645,8 +1645,8 @@ namespace GARSARIX.ViewModel
 				}
 
 				// An interaction exponent of about 2/3 replaces whichever row was built above,
-				// except in the bending case. Only one row is ever added for this check.
-				if (Math.Abs(results.VCTSOF.Alpha - 2 / 3.0) < 0.01 && !isBend)
+				// except in the fire case. Only one row is ever added for this check.
+				if (Math.Abs(results.VCTSOF.Alpha - 2 / 3.0) < 0.01 && !isFireCase)
 				{
 					tblRow = new List<string>();
 					tblRow.Add($"{SymbolCodes.beta}{Subscript("N")}{Superscript("2/3")} + {SymbolCodes.beta}{Subscript("V")}{Superscript("2/3")}");

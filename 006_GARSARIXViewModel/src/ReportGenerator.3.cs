@@ -41,7 +41,7 @@ namespace GARSARIX.ViewModel
 
             // Fire-case suffix appended to partial safety factors and resistances in the fire-case
             // formulas.
-            string index_mz = Subscript(",fi");
+            string fireIndex = Subscript(",fi");
             bool isFireCase = this.pos2report.Loads.ActiveLoad.Type == ELoadType.FIRE;
 
             // Edges is a bit set, and each test masks out one EDistance flag. "Right" is paired
@@ -130,7 +130,7 @@ namespace GARSARIX.ViewModel
                         SymbolCodes.psi+Subscript("s,N", "", false),
                         SymbolCodes.psi+Subscript("re,N", "", false),
                         SymbolCodes.psi+Subscript("ec,N", "", false),
-                        SymbolCodes.gamma+Subscript("Mc", "", false)+index_mz,
+                        SymbolCodes.gamma+Subscript("Mc", "", false)+fireIndex,
                         SymbolCodes.psi+Subscript("M,N","",false)),
                        "",
                         string.Format("= {0} kN", (this.pos2report.Results.VCCF.NRkc/this.pos2report.Results.VCCF.GammaMc).ToString("0.00",format))
@@ -1425,7 +1425,7 @@ namespace GARSARIX.ViewModel
                     table.Add(new List<string>
                     {
                         string.Format("V{0}", Subscript("Rd,cp,fi")),
-                        string.Format("= k{0} * N{1} / {2}",Subscript("8"),Subscript("Rk,c")+index_mz,SymbolCodes.gamma+Subscript("Mc")+index_mz),
+                        string.Format("= k{0} * N{1} / {2}",Subscript("8"),Subscript("Rk,c")+fireIndex,SymbolCodes.gamma+Subscript("Mc")+fireIndex),
                         string.Format("= {0} * {1} / {2}",
                             this.pos2report.Results.VCPF.K3.ToString("0.0",format),
                             this.pos2report.Results.VCPF.NRkc.ToString("0.00",format),
@@ -1437,9 +1437,9 @@ namespace GARSARIX.ViewModel
                     // VCCF.NRkc0.
                     table.Add(new List<string>
                     {
-                        string.Format("N{0}", Subscript("Rk,c")+index_mz),
+                        string.Format("N{0}", Subscript("Rk,c")+fireIndex),
                         string.Format("= N°{0} * A{1} / A°{1} * {2} * {3} * {4} * {5}",
-                            Subscript("Rk,c") + index_mz,
+                            Subscript("Rk,c") + fireIndex,
                             Subscript("c,N"),
                             SymbolCodes.psi+Subscript("s,N"),
                             SymbolCodes.psi+Subscript("re,N"),
@@ -1454,7 +1454,7 @@ namespace GARSARIX.ViewModel
 
                     table.Add(new List<string>
                     {
-                        string.Format("N°{0}", Subscript("Rk,c")+index_mz),
+                        string.Format("N°{0}", Subscript("Rk,c")+fireIndex),
                         string.Format("= min [{0}{1} / 200 * {2}; {2}]", fac, "h"+relevance_hint+Subscript("ef"), "N°"+Subscript("Rk,c")),
                         "",
                         string.Format("= {0} kN", this.pos2report.Results.VCCF.NRkc0.ToString("0.00",format))
@@ -1817,7 +1817,7 @@ namespace GARSARIX.ViewModel
                                     SymbolCodes.psi+Subscript("h,V"),
                                     SymbolCodes.psi+Subscript("ec,V"),
                                     SymbolCodes.psi+Subscript(SymbolCodes.aplha +",V", "", true),
-                                    SymbolCodes.psi+Subscript("re,V"),SymbolCodes.gamma+Subscript("Mc")+index_mz),
+                                    SymbolCodes.psi+Subscript("re,V"),SymbolCodes.gamma+Subscript("Mc")+fireIndex),
                                     "",
                                     string.Format("= {0} kN",(results.VCEF.VRkc[idirection]/results.VCEF.GammaMce).ToString("0.00",format))
                                 });
@@ -1832,7 +1832,7 @@ namespace GARSARIX.ViewModel
                                 fac = 0.2;
                             table.Add(new List<string>
                             {
-                                string.Format("V°{0}", Subscript("Rk,c")+index_mz),
+                                string.Format("V°{0}", Subscript("Rk,c")+fireIndex),
                                 string.Format("= {0} * {1}", fac.ToString("0.00",format), string.Format("V°{0}", Subscript("Rk,c",""))),
                                 "",
                                 string.Format("= {0} kN",pos2report.Results.VCEF.VRkc0[idirection].ToString("0.00",format))

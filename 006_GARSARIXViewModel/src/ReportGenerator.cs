@@ -171,17 +171,17 @@ namespace GARSARIX.ViewModel
             };
             table.Add(rowlist0);
             // This is the ",fi" subscript appended to symbols when the fire approach is active.
-            var tmp = Subscript(",fi", "", false);
+            var fireIndex = Subscript(",fi", "", false);
             // True only for fire loads. It adds the ",fi" index to the resistance and factor
             // symbols, adds the fire row, and hides the supplementary-reinforcement checks.
-            bool IsNewMoortalApproach = pos2report.Loads.ActiveLoad.Type == ELoadType.FIRE;
+            bool isFireCase = pos2report.Loads.ActiveLoad.Type == ELoadType.FIRE;
             var rowlist1 = new List<string>() { GeneralResource.RSHef, "h" + Subscript("ef", "", false) };
             rowlist1.Add(pos2report.GarsarixAnchor.Hef.ToString("0.0", ci) + " [mm]");
             rowlist0 = rowlist1;
             table.Add(rowlist0);
             var rowlist2 = new List<string> { GeneralResource.RSRksTension };
-            rowlist2.Add(IsNewMoortalApproach
-                ? "N" + Subscript("Rk,s", "", false) + tmp
+            rowlist2.Add(isFireCase
+                ? "N" + Subscript("Rk,s", "", false) + fireIndex
                 : "N" + Subscript("Rk,s", "", false));
             rowlist2.Add(pos2report.Results.VSTF.NRks.ToString("0.00", ci) + " [kN]");
             rowlist0 = rowlist2;
@@ -195,8 +195,8 @@ namespace GARSARIX.ViewModel
                 {
                     GeneralResource.RSRksShear
                 };
-                rowlist3.Add(IsNewMoortalApproach
-                    ? "V" + Subscript("Rk,s", "", false) + tmp + " / M°" + Subscript("Rk,s", "", false) + tmp
+                rowlist3.Add(isFireCase
+                    ? "V" + Subscript("Rk,s", "", false) + fireIndex + " / M°" + Subscript("Rk,s", "", false) + fireIndex
                     : "V" + Subscript("Rk,s", "", false) + " / M°" + Subscript("Rk,s", "", false));
                 rowlist3.Add(pos2report.Results.VSSF.VRks_nolever.ToString("0.00", ci) + " [kN] / " + pos2report.Results.VSSF.MRks0.ToString("0.00", ci) + " [Nm]");
                 rowlist0 = rowlist3;
@@ -207,8 +207,8 @@ namespace GARSARIX.ViewModel
                 {
                     GeneralResource.RSRksShear
                 };
-                rowlist3.Add(IsNewMoortalApproach
-                    ? "V" + Subscript("Rk,s", "", false) + tmp
+                rowlist3.Add(isFireCase
+                    ? "V" + Subscript("Rk,s", "", false) + fireIndex
                     : "V" + Subscript("Rk,s", "", false));
                 rowlist3.Add(pos2report.Results.VSSF.VRks.ToString("0.00", ci) + " [kN]");
                 rowlist0 = rowlist3;
@@ -220,8 +220,8 @@ namespace GARSARIX.ViewModel
             {
                 "- " + GeneralResource.RSPartialSafetyFactorTension
             };
-            rowlist4a.Add(IsNewMoortalApproach
-                ? $"{SymbolCodes.gamma}{Subscript("Ms," + GeneralResource.RSTensionIndex, "", false)}" + tmp
+            rowlist4a.Add(isFireCase
+                ? $"{SymbolCodes.gamma}{Subscript("Ms," + GeneralResource.RSTensionIndex, "", false)}" + fireIndex
                 : $"{SymbolCodes.gamma}{Subscript("Ms," + GeneralResource.RSTensionIndex, "", false)}");
             rowlist4a.Add(pos2report.Results.VSTF.GammaMs.ToString("0.00", ci));
             rowlist0 = rowlist4a;
@@ -234,8 +234,8 @@ namespace GARSARIX.ViewModel
                 {
                     "- " + GeneralResource.RSPartialSafetyFactorShear
                 };
-                rowlist4b.Add(IsNewMoortalApproach
-                    ? $"{SymbolCodes.gamma}{Subscript("Ms," + GeneralResource.RSShearIndex, "", false)}" + tmp
+                rowlist4b.Add(isFireCase
+                    ? $"{SymbolCodes.gamma}{Subscript("Ms," + GeneralResource.RSShearIndex, "", false)}" + fireIndex
                     : $"{SymbolCodes.gamma}{Subscript("Ms," + GeneralResource.RSShearIndex, "", false)}");
                 rowlist4b.Add(pos2report.Results.VSSF.GammaMs_nolever.ToString("0.00", ci) + " / " + pos2report.Results.VSSF.GammaMs.ToString("0.00", ci));
                 rowlist0 = rowlist4b;
@@ -246,8 +246,8 @@ namespace GARSARIX.ViewModel
                 {
                 "- " + GeneralResource.RSPartialSafetyFactorShear
                 };
-                rowlist0.Add(IsNewMoortalApproach
-                    ? $"{SymbolCodes.gamma}{Subscript("Ms," + GeneralResource.RSShearIndex, "", false)}" + tmp
+                rowlist0.Add(isFireCase
+                    ? $"{SymbolCodes.gamma}{Subscript("Ms," + GeneralResource.RSShearIndex, "", false)}" + fireIndex
                     : $"{SymbolCodes.gamma}{Subscript("Ms," + GeneralResource.RSShearIndex, "", false)}");
                 rowlist0.Add(pos2report.Results.VSSF.GammaMs.ToString("0.00", ci));
             }
@@ -282,11 +282,11 @@ namespace GARSARIX.ViewModel
                 var rowlist7 = new List<string>
                 {
                     GeneralResource.RSPartialSafetyFactorConcrete+ "<LineBreak/>" +
-                    $"{SymbolCodes.gamma}{Subscript("Mc", "", false)}"+tmp+"= "+
-                    $"{SymbolCodes.gamma}{Subscript("Mp","",false)}" + tmp+"= "+
-                     $"{SymbolCodes.gamma}{Subscript("c", "", false)}" + tmp
+                    $"{SymbolCodes.gamma}{Subscript("Mc", "", false)}"+fireIndex+"= "+
+                    $"{SymbolCodes.gamma}{Subscript("Mp","",false)}" + fireIndex+"= "+
+                     $"{SymbolCodes.gamma}{Subscript("c", "", false)}" + fireIndex
                 };
-                rowlist7.Add($"{SymbolCodes.gamma}{Subscript("c", "", false)}" + tmp);
+                rowlist7.Add($"{SymbolCodes.gamma}{Subscript("c", "", false)}" + fireIndex);
                 rowlist7.Add("1.00");
                 rowlist0 = rowlist7;
             }
@@ -360,7 +360,7 @@ namespace GARSARIX.ViewModel
 
             // Fire takes precedence over extraordinary. Any other load type is labelled static.
             var loadtypestr = MenuResource.StaticLoad;
-            if (IsNewMoortalApproach)
+            if (isFireCase)
                 loadtypestr = MenuResource.FireLoad;
             else if (pos2report.Loads.ActiveLoad.Type == ELoadType.EXTRAORDINARY)
                 loadtypestr = MenuResource.ExtraordinaryLoad;
@@ -402,7 +402,7 @@ namespace GARSARIX.ViewModel
 
             table.Add(rowlist0);
 
-            if (IsNewMoortalApproach)
+            if (isFireCase)
             {
                 var rowlist16 = new List<string> { MenuResource.GrpNameFire, "" };
                 var fd = pos2report.Loads.ActiveLoad.Fireload.Duration;
@@ -800,7 +800,7 @@ namespace GARSARIX.ViewModel
             // The supplementary tension reinforcement rows appear only when that reinforcement is
             // selected and the load is not fire.
             if (results.VRTSF != null && pos2report.Basement.IsSupplementaryReinforced
-                && !IsNewMoortalApproach)
+                && !isFireCase)
             {
                 tensionheaderstrings[0] = GeneralResource.RSSupReTSteelFailure;
                 if (!results.VRTSF.Relevant)
@@ -818,7 +818,7 @@ namespace GARSARIX.ViewModel
                 }
             }
             if (results.VRTAF != null && pos2report.Basement.IsSupplementaryReinforced
-                && !IsNewMoortalApproach)
+                && !isFireCase)
             {
                 tensionheaderstrings[0] = GeneralResource.RSSupReTAnchorageFailure;
                 if (!results.VRTAF.Relevant)
@@ -1024,7 +1024,7 @@ namespace GARSARIX.ViewModel
             // selected, an edge is set and the load is not fire. Its header uses N symbols for
             // tension in the reinforcement.
             if (results.VRSSF != null && pos2report.Basement.IsSupplementaryReinforcedShear &&
-                results.VRSSF.Edge != 0 && !IsNewMoortalApproach)
+                results.VRSSF.Edge != 0 && !isFireCase)
             {
                 var shearheaderrow1 = new List<string> { "",
                 "N" + Subscript("Ed", "", false)  + " [kN]",
@@ -1140,7 +1140,7 @@ namespace GARSARIX.ViewModel
                 // An Alpha within 0.01 of 2/3 replaces the label chosen above with the
                 // 2/3-exponent form, but only for non-fire loads. This check must stay after the
                 // linear/power choice so that it can override it.
-                if (Math.Abs(results.VCTSOF.Alpha - 2.0 / 3.0) < 0.01 && !IsNewMoortalApproach)
+                if (Math.Abs(results.VCTSOF.Alpha - 2.0 / 3.0) < 0.01 && !isFireCase)
                     tensionheaderstrings[0] = $@"{SymbolCodes.beta}{Subscript("N", "", false)}{Superscript("2/3", "", false)} + " +
                     $@"{SymbolCodes.beta}{Subscript("V", "", false)}{Superscript("2/3", "", false)} &lt;= 1";
                 if (!results.VCTSOF.Relevant)
