@@ -286,10 +286,10 @@ namespace GARSARIX.ViewModel
             {
                 if (value != edges)
                 {
-                    int tmp = edges;
+                    int oldEdges = edges;
                     edges = value;
                     Position.Geometry.Edges = edges;
-                    if ((edges & 2) != 2 && (tmp & 2) == 2 || (edges & 2) == 2 && (tmp & 2) != 2)
+                    if ((edges & 2) != 2 && (oldEdges & 2) == 2 || (edges & 2) == 2 && (oldEdges & 2) != 2)
                     {
                         if ((edges & 2) != 2)
                         {
@@ -307,7 +307,7 @@ namespace GARSARIX.ViewModel
                             }
                         }  
                     }
-                    if ((edges & 8) != 8 && (tmp & 8) == 8 || (edges & 8) == 8 && (tmp & 8) != 8)
+                    if ((edges & 8) != 8 && (oldEdges & 8) == 8 || (edges & 8) == 8 && (oldEdges & 8) != 8)
                     {
                         if ((edges & 8) != 8)
                         {
@@ -323,7 +323,7 @@ namespace GARSARIX.ViewModel
                             }
                         }  
                     }
-                    if ((edges & 1) != 1 && (tmp & 1) == 1 || (edges & 1) == 1 && (tmp & 1) != 1)
+                    if ((edges & 1) != 1 && (oldEdges & 1) == 1 || (edges & 1) == 1 && (oldEdges & 1) != 1)
                     {
                         if ((edges & 1) != 1)
                         {
@@ -341,7 +341,7 @@ namespace GARSARIX.ViewModel
                             }
                         }  
                     }
-                    if ((edges & 4) != 4 && (tmp & 4) == 4 || (edges & 4) == 4 && (tmp & 4) != 4)
+                    if ((edges & 4) != 4 && (oldEdges & 4) == 4 || (edges & 4) == 4 && (oldEdges & 4) != 4)
                     {
                         if ((edges & 4) != 4)
                         {
@@ -411,9 +411,9 @@ namespace GARSARIX.ViewModel
             // property.
             set
             {
-                var thick = FactoryService.createMeasurementProperty<SellaVia.Measurement.Linear>("Lever");
-                thick[Linear.mm] = value;
-                Position.Geometry.Lever = thick;
+                var lever = FactoryService.createMeasurementProperty<SellaVia.Measurement.Linear>("Lever");
+                lever[Linear.mm] = value;
+                Position.Geometry.Lever = lever;
                 firePropertyChangedEvent("Geometry.Lever");
             }
         }
@@ -448,24 +448,24 @@ namespace GARSARIX.ViewModel
                 
                 if (load == null)
                     return new Vector( 0,  0);
-                Point cor1 =new Point();
-                Point cor2 = new Point();
+                Point boxCentre =new Point();
+                Point centroid = new Point();
                 int anchornr = AnchorPts.Count;
                 double sumx = 0;
                 double sumy = 0;
-                Rect r = new Rect(AnchorPts[0],AnchorPts[0]);
+                Rect bounds = new Rect(AnchorPts[0],AnchorPts[0]);
                 for (int i = 0; i < anchornr; i++)
                 {
                     sumx += AnchorPts[i].X;
                     sumy += AnchorPts[i].Y;
-                    r.Union(AnchorPts[i]);
+                    bounds.Union(AnchorPts[i]);
                 }
-                cor1.X = (r.Left + r.Right) / 2;
-                cor1.Y = (r.Top + r.Bottom) / 2;
+                boxCentre.X = (bounds.Left + bounds.Right) / 2;
+                boxCentre.Y = (bounds.Top + bounds.Bottom) / 2;
 
-                cor2.X = sumx / anchornr;
-                cor2.Y = sumy / anchornr;
-                return new Vector(cor2.X - cor1.X, cor2.Y - cor1.Y);
+                centroid.X = sumx / anchornr;
+                centroid.Y = sumy / anchornr;
+                return new Vector(centroid.X - boxCentre.X, centroid.Y - boxCentre.Y);
             }
         }
 
@@ -482,19 +482,19 @@ namespace GARSARIX.ViewModel
                 path += "GARSARIXProject\\";
                 string prjname = Application.Current.MainWindow.Title;
                 int index=prjname.IndexOf('-');
-                string t1 = prjname.Substring(index+1);
-                if (!string.IsNullOrEmpty(t1))
+                string name = prjname.Substring(index+1);
+                if (!string.IsNullOrEmpty(name))
                 {
-                    t1 = t1.Replace('\\','_');
-                    t1 = t1.Replace('/','_');
-                    t1 = t1.Replace(':','_');
-                    t1 = t1.Replace('*','_');
-                    t1 = t1.Replace('?','_');
-                    t1 = t1.Replace('"','_');
-                    t1 = t1.Replace('<','_');
-                    t1 = t1.Replace('>','_');
-                    t1 = t1.Replace('|','_');
-                    path += t1;
+                    name = name.Replace('\\','_');
+                    name = name.Replace('/','_');
+                    name = name.Replace(':','_');
+                    name = name.Replace('*','_');
+                    name = name.Replace('?','_');
+                    name = name.Replace('"','_');
+                    name = name.Replace('<','_');
+                    name = name.Replace('>','_');
+                    name = name.Replace('|','_');
+                    path += name;
                 }
                 else
                     path += "tempPrj";
