@@ -86,12 +86,12 @@ namespace GARSARIX.ViewModel
         /// </summary>
         private void InitializeCountries()
         {
-            LanguageCollector gl = new LanguageCollector();
+            LanguageCollector languageCollector = new LanguageCollector();
             int nSelectedLanguage = 0;
-            CultureInfoDisplayItem[] cultures = gl.GetLanguages(LanguageCollector.LanguageNameDisplay.CultureInfoNativeName, out nSelectedLanguage);
+            CultureInfoDisplayItem[] cultures = languageCollector.GetLanguages(LanguageCollector.LanguageNameDisplay.CultureInfoNativeName, out nSelectedLanguage);
             string currentculturelanguage = Thread.CurrentThread.CurrentCulture.Name;
             Debug.WriteLine("selected culture: " + currentculturelanguage);
-            int culturelanguage = -1;
+            int preselectedIndex = -1;
             //ckeck if in registry ic current language selected
             string culturefromreg = SellaVia.Setting.GetValue<string>("Culture", "CurrentCulture", "");
             ImageSource source = null;
@@ -106,47 +106,47 @@ namespace GARSARIX.ViewModel
                     if (System.Text.RegularExpressions.Regex.IsMatch(cultures[i].CultureInfo.Name, @"^\w\w-\p{Lu}\p{Lu}$"))
                     {
                         ncountryindex++;
-                        source = LoadBitmap(gl.GetNationalFlag(cultures[i].CultureInfo));
+                        source = LoadBitmap(languageCollector.GetNationalFlag(cultures[i].CultureInfo));
                         if (source == null)
                         {
                             // A missing flag is replaced by a blank 16x16 white image so that
                             // every entry has an image.
-                            System.Drawing.Bitmap tmpbmp = new System.Drawing.Bitmap(16, 16);
-                            System.Drawing.Graphics tmpg = System.Drawing.Graphics.FromImage(tmpbmp);
-                            tmpg.Clear(System.Drawing.Color.White);
-                            source = LoadBitmap(tmpbmp);
+                            System.Drawing.Bitmap blankBitmap = new System.Drawing.Bitmap(16, 16);
+                            System.Drawing.Graphics graphics = System.Drawing.Graphics.FromImage(blankBitmap);
+                            graphics.Clear(System.Drawing.Color.White);
+                            source = LoadBitmap(blankBitmap);
                         }
                         countries.Add(new Country(cultures[i].CultureInfo, cultures[i].DisplayName, source));
                         //if currentculturelanguage is in langugages selected this
                         if (culturefromreg.Length > 0)
                         {
                             if (cultures[i].CultureInfo.Name == culturefromreg)
-                                culturelanguage = ncountryindex;
+                                preselectedIndex = ncountryindex;
                         }
                         else
                         {
                             if (cultures[i].CultureInfo.Name == currentculturelanguage)
-                                culturelanguage = ncountryindex;
+                                preselectedIndex = ncountryindex;
                         }
                     }
                 }
             }
             else
             {
-                source = LoadBitmap(gl.GetNationalFlag(Thread.CurrentThread.CurrentCulture));
+                source = LoadBitmap(languageCollector.GetNationalFlag(Thread.CurrentThread.CurrentCulture));
                 if (source == null)
                 {
-                    System.Drawing.Bitmap tmpbmp = new System.Drawing.Bitmap(16, 16);
-                    System.Drawing.Graphics tmpg = System.Drawing.Graphics.FromImage(tmpbmp);
-                    tmpg.Clear(System.Drawing.Color.White);
-                    source = LoadBitmap(tmpbmp);
+                    System.Drawing.Bitmap blankBitmap = new System.Drawing.Bitmap(16, 16);
+                    System.Drawing.Graphics graphics = System.Drawing.Graphics.FromImage(blankBitmap);
+                    graphics.Clear(System.Drawing.Color.White);
+                    source = LoadBitmap(blankBitmap);
                 }
                 countries.Add(new Country(Thread.CurrentThread.CurrentCulture, Thread.CurrentThread.CurrentCulture.NativeName, source));
-                culturelanguage = 0;
+                preselectedIndex = 0;
             }
-            if (culturelanguage > -1)
+            if (preselectedIndex > -1)
             {
-                SelectedCountryIndex = culturelanguage;
+                SelectedCountryIndex = preselectedIndex;
             }
             else
             {
