@@ -71,7 +71,7 @@ namespace GARSARIX.ViewModel
 			// C70/85 input prints and uses 60.
 			if (fckCube >= 60) { fckCube = 60; }
 
-			string w = "";
+			string prime = "";
 
 			// If steel tension is not relevant, the whole tension section, including cone,
 			// splitting and blow-out, collapses to "n/a".
@@ -140,21 +140,21 @@ namespace GARSARIX.ViewModel
 					tblRow.Add($"= {(pos2report.Results.VCCF.NRkc / pos2report.Results.VCCF.GammaMc).ToString("0.00", ic)} kN");
 					tblRowsList.Add(tblRow);
 				}
-				w = "";
+				prime = "";
 				// The prime mark flags that the hef used in the check is smaller than the anchor's
 				// own hef, for example a value reduced near edges. It also marks scr,N and ccr,N.
 				if (pos2report.GarsarixAnchor.Hef > pos2report.Results.VCCF.Hef)
-					w = "'";
+					prime = "'";
 
 				// The 0.8 factor is printed only for a one-hour fire; for longer durations the
 				// factor text is empty.
-				string c1 = "0.8 * ";
+				string fireFactor = "0.8 * ";
 				if (isFireCase) {
-					if (pos2report.Loads.ActiveLoad.Fireload.Duration != FireDuration.R60) c1 = "";
+					if (pos2report.Loads.ActiveLoad.Fireload.Duration != FireDuration.R60) fireFactor = "";
 			
 					tblRow = new List<string>();
 					tblRow.Add($"N°{Subscript("Rk,c") + fireIndex}");
-					tblRow.Add($"= min [{c1}h{w}{Subscript("ef")} / 200 * N°{Subscript("Rk,c")}; N°{Subscript("Rk,c")}]");
+					tblRow.Add($"= min [{fireFactor}h{prime}{Subscript("ef")} / 200 * N°{Subscript("Rk,c")}; N°{Subscript("Rk,c")}]");
 					tblRow.Add($"");
 					tblRow.Add($"= {pos2report.Results.VCCF.NRkc0.ToString("0.00", ic)} kN");
 					tblRowsList.Add(tblRow);
@@ -183,21 +183,21 @@ namespace GARSARIX.ViewModel
 
 
 				tblRow = new List<string>();
-				tblRow.Add($"h{w}{Subscript("ef")}");
+				tblRow.Add($"h{prime}{Subscript("ef")}");
 				tblRow.Add($"");
 				tblRow.Add($"");
 				tblRow.Add($"= {pos2report.Results.VCCF.Hef.ToString("0.0", ic)} mm");
 				tblRowsList.Add(tblRow);
 
 				tblRow = new List<string>();
-				tblRow.Add($"s{w}{Subscript("cr,N")}");
+				tblRow.Add($"s{prime}{Subscript("cr,N")}");
 				tblRow.Add($"");
 				tblRow.Add($"");
 				tblRow.Add($"= {pos2report.Results.VCCF.S_crN.ToString("0.0", ic)} mm");
 				tblRowsList.Add(tblRow);
 
 				tblRow = new List<string>();
-				tblRow.Add($"c{w}{Subscript("cr,N")}");
+				tblRow.Add($"c{prime}{Subscript("cr,N")}");
 				tblRow.Add($"");
 				tblRow.Add($"");
 				tblRow.Add($"= {pos2report.Results.VCCF.C_crN.ToString("0.0", ic)} mm");
@@ -438,14 +438,14 @@ namespace GARSARIX.ViewModel
 
 						// This is the same prime rule as for the cone, here against the splitting
 						// hef.
-						w = "";
+						prime = "";
 						if (pos2report.GarsarixAnchor.Hef > pos2report.Results.VSPF.Hef)
-							w = "'";
+							prime = "'";
 
 
 
 						tblRow = new List<string>();
-						tblRow.Add($"h{w}{Subscript("ef")}");
+						tblRow.Add($"h{prime}{Subscript("ef")}");
 						tblRow.Add($"");
 						tblRow.Add($"");
 						tblRow.Add($"= {pos2report.Results.VSPF.Hef.ToString("0.0", ic)} mm");
@@ -454,7 +454,7 @@ namespace GARSARIX.ViewModel
 
 
 						tblRow = new List<string>();
-						tblRow.Add($"s{w}{Subscript("cr,sp")}");
+						tblRow.Add($"s{prime}{Subscript("cr,sp")}");
 						tblRow.Add($"");
 						tblRow.Add($"");
 						tblRow.Add($"= {pos2report.Results.VSPF.S_crsp.ToString("0.0", ic)} mm");
@@ -463,7 +463,7 @@ namespace GARSARIX.ViewModel
 
 
 						tblRow = new List<string>();
-						tblRow.Add($"c{w}{Subscript("cr,sp")}");
+						tblRow.Add($"c{prime}{Subscript("cr,sp")}");
 						tblRow.Add($"");
 						tblRow.Add($"");
 						tblRow.Add($"= {pos2report.Results.VSPF.C_crsp.ToString("0.0", ic)} mm");
@@ -1260,10 +1260,10 @@ namespace GARSARIX.ViewModel
 				if (isFireCase) WriteFLine(GeneralResource.RSProofTitleD332);
 				else WriteFLine(GeneralResource.RSProofTitle634);
 
-				w = "";
+				prime = "";
 				// This is the same prime rule as for the cone, here against the pry-out hef.
 				if (pos2report.GarsarixAnchor.Hef > pos2report.Results.VCPF.Hef)
-					w = "'";
+					prime = "'";
 
 				if (isFireCase)
 				{
@@ -1286,12 +1286,12 @@ namespace GARSARIX.ViewModel
 
 					// This is the same rule as the cone fire row: "0.8 *" is printed only for a
 					// one-hour fire.
-					var l1 = $"0.8 * ";
-					if (pos2report.Loads.ActiveLoad.Fireload.Duration != FireDuration.R60) l1 = "";
+					var fireFactor = $"0.8 * ";
+					if (pos2report.Loads.ActiveLoad.Fireload.Duration != FireDuration.R60) fireFactor = "";
 
 					tblRow = new List<string>();
 					tblRow.Add($"N°{Subscript("Rk,c") + fireIndex}");
-					tblRow.Add($"= min [{l1}h{w}{Subscript("ef")} / 200 * N°{Subscript("Rk,c")}; N°{Subscript("Rk,c")}]");
+					tblRow.Add($"= min [{fireFactor}h{prime}{Subscript("ef")} / 200 * N°{Subscript("Rk,c")}; N°{Subscript("Rk,c")}]");
 					tblRow.Add($"");
 					tblRow.Add($"= {pos2report.Results.VCCF.NRkc0.ToString("0.00", ic)} kN");
 					tblRowsList.Add(tblRow);
@@ -1329,7 +1329,7 @@ namespace GARSARIX.ViewModel
 
 
 				tblRow = new List<string>();
-				tblRow.Add($"h{w}{Subscript("ef")}");
+				tblRow.Add($"h{prime}{Subscript("ef")}");
 				tblRow.Add("");
 				tblRow.Add("");
 				tblRow.Add($"= {pos2report.Results.VCPF.Hef.ToString("0.0", ic)} mm");
@@ -1338,7 +1338,7 @@ namespace GARSARIX.ViewModel
 
 
 				tblRow = new List<string>();
-				tblRow.Add($"s{w}{Subscript("cr,N")}");
+				tblRow.Add($"s{prime}{Subscript("cr,N")}");
 				tblRow.Add("");
 				tblRow.Add("");
 				tblRow.Add($"= {pos2report.Results.VCPF.S_crN.ToString("0.0", ic)} mm");
@@ -1347,7 +1347,7 @@ namespace GARSARIX.ViewModel
 
 
 				tblRow = new List<string>();
-				tblRow.Add($"c{w}{Subscript("cr,N")}");
+				tblRow.Add($"c{prime}{Subscript("cr,N")}");
 				tblRow.Add("");
 				tblRow.Add("");
 				tblRow.Add($"= {pos2report.Results.VCPF.C_crN.ToString("0.0", ic)} mm");

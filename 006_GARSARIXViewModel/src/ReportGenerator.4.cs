@@ -40,8 +40,8 @@ namespace GARSARIX.ViewModel
                 string s = DetailReport();
                 StringReader stringReader = new StringReader(s);
                 XmlReader xmlReader = XmlReader.Create(stringReader);
-                FlowDocument tmpDoc = (FlowDocument)XamlReader.Load(xmlReader);
-                DocumentPaginator dp = ((IDocumentPaginatorSource)tmpDoc).DocumentPaginator;
+                FlowDocument flowDocument = (FlowDocument)XamlReader.Load(xmlReader);
+                DocumentPaginator dp = ((IDocumentPaginatorSource)flowDocument).DocumentPaginator;
                 // 794 x 1123 is the A4 sheet in WPF units of 1/96 inch (210 mm x 297 mm), and 24
                 // on each side is a quarter-inch margin. The wrapper also adds page numbers from
                 // PageStartNr with the prefix and suffix, and the watermark.
@@ -83,10 +83,10 @@ namespace GARSARIX.ViewModel
                 XmlReader xmlReader = XmlReader.Create(stringReader);
                 Dispatcher.Invoke(() =>
                 {
-                    FlowDocument tmpDoc = XamlReader.Load(xmlReader) as FlowDocument;
+                    FlowDocument flowDocument = XamlReader.Load(xmlReader) as FlowDocument;
                     // The "as" cast gives null for XAML whose root is not a FlowDocument, and the
                     // null-conditional then passes a null paginator to the wrapper.
-                    DocumentPaginator dp = ((IDocumentPaginatorSource)tmpDoc)?.DocumentPaginator;
+                    DocumentPaginator dp = ((IDocumentPaginatorSource)flowDocument)?.DocumentPaginator;
                     dp = new DocumentPaginatorWrapper(dp, new Size { Width = 794, Height = 1123 },
                                                 new Size { Width = 24, Height = 24 }, Pos2Report, PageStartNr, PageNrPrefix, PageNrSuffix, Showwatermaker);
                     writer.Write(dp);

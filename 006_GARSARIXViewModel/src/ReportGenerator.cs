@@ -393,12 +393,12 @@ namespace GARSARIX.ViewModel
             table.Add(rowlist0);
 
             // αM is printed as a fixed text: 1.0 when free to rotate and 2.0 when restrained.
-            var str = pos2report.Geometry.IsFreeRotate
+            var rotationText = pos2report.Geometry.IsFreeRotate
                 ? $"{GeneralResource.RSFreeRoatate} ({SymbolCodes.aplha}{Subscript("M", "", false)} = 1.0)"
                 : $"{GeneralResource.RSNotFreeRoatate} ({SymbolCodes.aplha}{Subscript("M", "", false)} = 2.0)";
             rowlist0 = new List<string> { GeneralResource.RSStandoff, "" };
 
-            rowlist0.Add(!pos2report.Geometry.IsStandOff ? GeneralResource.RSNo : $"{GeneralResource.RSYes}, {GeneralResource.RSLever} l{Subscript("a", "", false)} = {pos2report.Geometry.Lever[Linear.mm].ToString("0.0", ci)} mm, {str}");
+            rowlist0.Add(!pos2report.Geometry.IsStandOff ? GeneralResource.RSNo : $"{GeneralResource.RSYes}, {GeneralResource.RSLever} l{Subscript("a", "", false)} = {pos2report.Geometry.Lever[Linear.mm].ToString("0.0", ci)} mm, {rotationText}");
 
             table.Add(rowlist0);
 

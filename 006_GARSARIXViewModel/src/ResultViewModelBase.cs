@@ -172,13 +172,13 @@ namespace GARSARIX.ViewModel
             }
             if (lines != null)
             {
-                foreach (List<string> w in lines)
+                foreach (List<string> row in lines)
                 {
-                    if (w != null)
+                    if (row != null)
                     {
                         sb.Append("<TableRow>");
                         int nCount = 1;
-                        foreach (string s in w)
+                        foreach (string s in row)
                         {
                             if (showBorder)
                                 sb.Append("<TableCell BorderBrush=\"Black\" BorderThickness=\"0.3\">");
@@ -281,13 +281,13 @@ namespace GARSARIX.ViewModel
             if (lines != null)
             {
                 int nrow = 0;
-                foreach (List<string> w in lines)
+                foreach (List<string> row in lines)
                 {
-                    if (w != null)
+                    if (row != null)
                     {
                         sb.Append("<TableRow>");
                         int nCount = 1;
-                        foreach (string s in w)
+                        foreach (string s in row)
                         {
                             sb.Append("<TableCell Padding=\"0,2,0,2\"");
                             if (showBorder)
