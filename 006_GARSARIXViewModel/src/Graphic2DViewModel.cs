@@ -289,8 +289,7 @@ namespace GARSARIX.ViewModel
         public string this[string columnName]
         {
             get {
-                string result = null;
-                return result;
+                return null;
             }
         }
         #endregion

@@ -442,11 +442,7 @@ namespace GARSARIX.ViewModel
         {
             get
             {
-                IDesignLoad load = null;
-                
-                    load = ActiveLoad;
-                
-                if (load == null)
+                if (ActiveLoad == null)
                     return new Vector( 0,  0);
                 Point boxCentre =new Point();
                 Point centroid = new Point();

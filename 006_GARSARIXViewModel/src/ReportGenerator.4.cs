@@ -37,8 +37,7 @@ namespace GARSARIX.ViewModel
                 // closes it and deletes the file, and Clear deletes the file if it is still there.
                 XpsDocument doc = new XpsDocument(tempfile, System.IO.FileAccess.ReadWrite);
                 XpsDocumentWriter writer = XpsDocument.CreateXpsDocumentWriter(doc);
-                string s = DetailReport();
-                StringReader stringReader = new StringReader(s);
+                StringReader stringReader = new StringReader(DetailReport());
                 XmlReader xmlReader = XmlReader.Create(stringReader);
                 FlowDocument flowDocument = (FlowDocument)XamlReader.Load(xmlReader);
                 DocumentPaginator dp = ((IDocumentPaginatorSource)flowDocument).DocumentPaginator;
@@ -78,8 +77,7 @@ namespace GARSARIX.ViewModel
                 tempfile += ".xps";
                 XpsDocument doc = new XpsDocument(tempfile, System.IO.FileAccess.ReadWrite);
                 XpsDocumentWriter writer = XpsDocument.CreateXpsDocumentWriter(doc);
-                string s = DetailReport();
-                StringReader stringReader = new StringReader(s);
+                StringReader stringReader = new StringReader(DetailReport());
                 XmlReader xmlReader = XmlReader.Create(stringReader);
                 Dispatcher.Invoke(() =>
                 {
@@ -223,8 +221,7 @@ namespace GARSARIX.ViewModel
             PrintDialog printDialog = new PrintDialog();
             printDialog.PageRangeSelection = PageRangeSelection.AllPages;
             printDialog.UserPageRangeEnabled = true;
-            bool? res = printDialog.ShowDialog();
-            if (res == true)
+            if (printDialog.ShowDialog() == true)
             {
                 FixedDocumentSequence fds = xpsDocument.GetFixedDocumentSequence();
                 if (fds != null)

@@ -177,15 +177,13 @@ namespace GARSARIX.ViewModel
             bool isFireCase = pos2report.Loads.ActiveLoad.Type == ELoadType.FIRE;
             var rowlist1 = new List<string>() { GeneralResource.RSHef, "h" + Subscript("ef", "", false) };
             rowlist1.Add(pos2report.GarsarixAnchor.Hef.ToString("0.0", ci) + " [mm]");
-            rowlist0 = rowlist1;
-            table.Add(rowlist0);
+            table.Add(rowlist1);
             var rowlist2 = new List<string> { GeneralResource.RSRksTension };
             rowlist2.Add(isFireCase
                 ? "N" + Subscript("Rk,s", "", false) + fireIndex
                 : "N" + Subscript("Rk,s", "", false));
             rowlist2.Add(pos2report.Results.VSTF.NRks.ToString("0.00", ci) + " [kN]");
-            rowlist0 = rowlist2;
-            table.Add(rowlist0);
+            table.Add(rowlist2);
             // A positive lever means the anchor acts with a lever arm. The row then shows the
             // lever-free shear resistance together with the bending resistance M°Rk,s. Otherwise
             // only VRks is shown.
@@ -224,8 +222,7 @@ namespace GARSARIX.ViewModel
                 ? $"{SymbolCodes.gamma}{Subscript("Ms," + GeneralResource.RSTensionIndex, "", false)}" + fireIndex
                 : $"{SymbolCodes.gamma}{Subscript("Ms," + GeneralResource.RSTensionIndex, "", false)}");
             rowlist4a.Add(pos2report.Results.VSTF.GammaMs.ToString("0.00", ci));
-            rowlist0 = rowlist4a;
-            table.Add(rowlist0);
+            table.Add(rowlist4a);
             // With a lever, two factors are shown as lever-free / with-lever. This matches the
             // order of the two values in the shear resistance row above.
             if (pos2report.Results.VSSF.Lever > 0)
@@ -268,12 +265,10 @@ namespace GARSARIX.ViewModel
             table.Add(rowlist0);
             var rowlist5 = new List<string> { MenuResource.ConcreteCover, "c" + Subscript("nom", "", false) };
             rowlist5.Add(pos2report.Basement.Cnom[Linear.mm].ToString("0.0", ci) + " [mm]");
-            rowlist0 = rowlist5;
-            table.Add(rowlist0);
+            table.Add(rowlist5);
             var rowlist6 = new List<string> { MenuResource.CrackedConcrete, "" };
             rowlist6.Add(pos2report.Basement.IsCracked ? GeneralResource.RSYes : GeneralResource.RSNo);
-            rowlist0 = rowlist6;
-            table.Add(rowlist0);
+            table.Add(rowlist6);
             // The concrete partial factor is printed as a literal, not read from the results: 1.00
             // for fire, 1.20 for extraordinary loads and 1.50 otherwise. Changing the factors used
             // in the calculation needs the same change here.
@@ -325,8 +320,7 @@ namespace GARSARIX.ViewModel
             };
             // Only the value 1 reads as dense reinforcement; any other value is reported as "no".
             rowlist8.Add(pos2report.Basement.Reinforcement == 1 ? GeneralResource.RSYes : GeneralResource.RSNo);
-            rowlist0 = rowlist8;
-            table.Add(rowlist0);
+            table.Add(rowlist8);
             var rowlist9 = new List<string>
             {
                 MenuResource.SpiltReinforcement,
@@ -369,28 +363,22 @@ namespace GARSARIX.ViewModel
             table.Add(rowlist0);
             var rowlist10 = new List<string> { GeneralResource.RSTensionLoad, "N" + Subscript("Ed,z", "", false) };
             rowlist10.Add(pos2report.Loads.ActiveLoad.Nd[Pointload.kN].ToString("0.00", ci) + " [kN]");
-            rowlist0 = rowlist10;
-            table.Add(rowlist0);
+            table.Add(rowlist10);
             var rowlist11 = new List<string> { string.Format(GeneralResource.RSShearLoad, "x"), "V" + Subscript("Ed,x", "", false) };
             rowlist11.Add(pos2report.Loads.ActiveLoad.Vx[Pointload.kN].ToString("0.00", ci) + " [kN]");
-            rowlist0 = rowlist11;
-            table.Add(rowlist0);
+            table.Add(rowlist11);
             var rowlist12 = new List<string> { string.Format(GeneralResource.RSShearLoad, " y"), "V" + Subscript("Ed,y", "", false) };
             rowlist12.Add(pos2report.Loads.ActiveLoad.Vy[Pointload.kN].ToString("0.00", ci) + " [kN]");
-            rowlist0 = rowlist12;
-            table.Add(rowlist0);
+            table.Add(rowlist12);
             var rowlist13 = new List<string> { string.Format(GeneralResource.RSMomentLoad, "x"), "M" + Subscript("Ed,x", "", false) };
             rowlist13.Add(pos2report.Loads.ActiveLoad.Mx[PointMoment.kNm].ToString("0.00", ci) + " [kNm]");
-            rowlist0 = rowlist13;
-            table.Add(rowlist0);
+            table.Add(rowlist13);
             var rowlist14 = new List<string> { string.Format(GeneralResource.RSMomentLoad, "y"), "M" + Subscript("Ed,y", "", false) };
             rowlist14.Add(pos2report.Loads.ActiveLoad.My[PointMoment.kNm].ToString("0.00", ci) + " [kNm]");
-            rowlist0 = rowlist14;
-            table.Add(rowlist0);
+            table.Add(rowlist14);
             var rowlist15 = new List<string> { string.Format(GeneralResource.RSTorsionLoad, "z"), "M" + Subscript("Ed,T", "", false) };
             rowlist15.Add(pos2report.Loads.ActiveLoad.Mz[PointMoment.kNm].ToString("0.00", ci) + " [kNm]");
-            rowlist0 = rowlist15;
-            table.Add(rowlist0);
+            table.Add(rowlist15);
 
             // αM is printed as a fixed text: 1.0 when free to rotate and 2.0 when restrained.
             var rotationText = pos2report.Geometry.IsFreeRotate
@@ -405,11 +393,9 @@ namespace GARSARIX.ViewModel
             if (isFireCase)
             {
                 var rowlist16 = new List<string> { MenuResource.GrpNameFire, "" };
-                var fd = pos2report.Loads.ActiveLoad.Fireload.Duration;
-                rowlist16.Add(fd.ToString() +
+                rowlist16.Add(pos2report.Loads.ActiveLoad.Fireload.Duration.ToString() +
                     ", " + (pos2report.Loads.ActiveLoad.Fireload.Multiside ? MenuResource.MoreThanOneSide : MenuResource.OneSide));
-                rowlist0 = rowlist16;
-                table.Add(rowlist0);
+                table.Add(rowlist16);
             }
 
 
@@ -439,25 +425,21 @@ namespace GARSARIX.ViewModel
 
                 var rowlist18 = new List<string> { GeneralResource.RSSupReTDs, "Ø" };
                 rowlist18.Add(pos2report.SupReT.ReT_Ds.ToString("0.0", ci) + " [mm]");
-                rowlist0 = rowlist18;
-                table.Add(rowlist0);
+                table.Add(rowlist18);
                 var rowlist19 = new List<string> { GeneralResource.RSSupReTBond, "" };
                 // A bond value of 0 selects RSSupReBondG and anything else selects RSSupReBondM.
                 // Likewise, a shape value of 0 is reported as hooked.
                 rowlist19.Add(pos2report.SupReT.ReT_Bond == 0 ? GeneralResource.RSSupReBondG : GeneralResource.RSSupReBondM);
-                rowlist0 = rowlist19;
-                table.Add(rowlist0);
+                table.Add(rowlist19);
 
                 var rowlist20 = new List<string> { GeneralResource.RSSupReTHooked, "" };
                 rowlist20.Add(pos2report.SupReT.ReT_Shape == 0 ? GeneralResource.RSYes : GeneralResource.RSNo);
-                rowlist0 = rowlist20;
-                table.Add(rowlist0);
+                table.Add(rowlist20);
                 rowlist0 = new List<string> { GeneralResource.RSSupReTCount, "n", pos2report.SupReT.ReT_Count.ToString() };
                 table.Add(rowlist0);
                 var rowlist21 = new List<string> { GeneralResource.RSSupReTFyk, "f" + Subscript("yk", "", false) };
                 rowlist21.Add(pos2report.SupReT.ReT_Fyk.ToString("0.0", ci) + " [N/mm²]");
-                rowlist0 = rowlist21;
-                table.Add(rowlist0);
+                table.Add(rowlist21);
                 WriteTableBlock(3, "", null, table, "", "", "", "", false, width, null, "Center");
 
 
@@ -491,23 +473,19 @@ namespace GARSARIX.ViewModel
 
                 var rowlist18 = new List<string> { GeneralResource.RSSupReSDs, "Ø" };
                 rowlist18.Add(pos2report.SupReS.ReS_Ds.ToString("0.0", ci) + " [mm]");
-                rowlist0 = rowlist18;
-                table.Add(rowlist0);
+                table.Add(rowlist18);
                 var rowlist19 = new List<string> { GeneralResource.RSSupReSBond, "" };
                 rowlist19.Add(pos2report.SupReS.ReS_Bond == 0 ? GeneralResource.RSSupReBondG : GeneralResource.RSSupReBondM);
-                rowlist0 = rowlist19;
-                table.Add(rowlist0);
+                table.Add(rowlist19);
 
                 var rowlist20 = new List<string> { GeneralResource.RSSupReSHooked, "" };
                 rowlist20.Add(pos2report.SupReS.ReS_Shape == 0 ? GeneralResource.RSYes : GeneralResource.RSNo);
-                rowlist0 = rowlist20;
-                table.Add(rowlist0);
+                table.Add(rowlist20);
                 rowlist0 = new List<string> { GeneralResource.RSSupReSCount, "n", pos2report.SupReS.ReS_Count.ToString() };
                 table.Add(rowlist0);
                 var rowlist21 = new List<string> { GeneralResource.RSSupReSFyk, "f" + Subscript("yk", "", false) };
                 rowlist21.Add(pos2report.SupReS.ReS_Fyk.ToString("0.0", ci) + " [N/mm²]");
-                rowlist0 = rowlist21;
-                table.Add(rowlist0);
+                table.Add(rowlist21);
                 WriteTableBlock(3, "", null, table, "", "", "", "", false, width, null, "Center");
 
 
@@ -585,8 +563,7 @@ namespace GARSARIX.ViewModel
                 rowlist17.Add(results.RSVedList[i].ToString("F3", ci));
                 rowlist17.Add(results.RSVedxList[i].ToString("F3", ci));
                 rowlist17.Add(results.RSVedyList[i].ToString("F3", ci));
-                List<string> rowlist18 = rowlist17;
-                resulttable.Add(rowlist18);
+                resulttable.Add(rowlist17);
             }
             width = new List<int>() { 100, 100, 100, 100, 100 };
             WriteTableBlock(5, "", forcesheaderrow, resulttable, gridbcolor, gridfcolor, tablebcolor, tablefcolor, true, width, null, "Center", "Center", "Center");
@@ -1001,8 +978,7 @@ namespace GARSARIX.ViewModel
                             results.VCEF.Ved[iMaxBeta].ToString("F3", ci),
                            Math.Min(results.VCEF.VRdh,results.VCEF.VRdhM).ToString("F3", ci),
                             strbeta};
-                            prlist1 = prlist2;
-                            shearpartlist.Add(prlist1);
+                            shearpartlist.Add(prlist2);
                         }
                     }
                     else
@@ -1280,11 +1256,10 @@ namespace GARSARIX.ViewModel
                 hintlines.Add("");
                 hintlines.Add(GeneralResource.StandOffHintReport);
             }
-            var tmpstr = GeneralResource.RSHintLines3;
             if (pos2report.IsToFillHoles)
             {
                 hintlines.Add("");
-                hintlines.Add(tmpstr);
+                hintlines.Add(GeneralResource.RSHintLines3);
             }
             // The fire hint is added when the fire load coincides with either the hole-filling
             // hint or the stand-off hint condition.
