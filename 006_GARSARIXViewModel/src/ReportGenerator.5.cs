@@ -121,10 +121,10 @@ namespace GARSARIX.ViewModel
             {
                 IGeometry geometry = pos2report.Geometry;
                 IGarsarixAnchor anchor = pos2report.GarsarixAnchor;
-                return !((geometry.Edges & 2) == 2 && geometry.C1[Linear.mm] < anchor.Cmin
-                    || (geometry.Edges & 8) == 8 && geometry.C2[Linear.mm] < anchor.Cmin
-                    || (geometry.Edges & 1) == 1 && geometry.C3[Linear.mm] < anchor.Cmin
-                    || (geometry.Edges & 4) == 4 && geometry.C4[Linear.mm] < anchor.Cmin
+                return !((geometry.Edges & (int)EDistance.X_Neg) == (int)EDistance.X_Neg && geometry.C1[Linear.mm] < anchor.Cmin
+                    || (geometry.Edges & (int)EDistance.Y_Neg) == (int)EDistance.Y_Neg && geometry.C2[Linear.mm] < anchor.Cmin
+                    || (geometry.Edges & (int)EDistance.X_Pos) == (int)EDistance.X_Pos && geometry.C3[Linear.mm] < anchor.Cmin
+                    || (geometry.Edges & (int)EDistance.Y_Pos) == (int)EDistance.Y_Pos && geometry.C4[Linear.mm] < anchor.Cmin
                     || geometry.Xmin - anchor.Smin < -0.01 || geometry.Ymin - anchor.Smin < -0.01
                     || (geometry.R1[Linear.mm] - anchor.Df * 1.2 < -0.01 || geometry.R2[Linear.mm] - anchor.Df * 1.2 < -0.01) && geometry.AnchorGroupLayoutNr != AnchorGroupLayout.Anchor_0
                     || anchor.Hnom + pos2report.Basement.Cnom[Linear.mm] > pos2report.Basement.Thickness[Linear.mm]);

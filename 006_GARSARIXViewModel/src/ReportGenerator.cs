@@ -452,16 +452,16 @@ namespace GARSARIX.ViewModel
                 // leave the direction empty, so the heading shows no direction text.
                 switch (results.VRSSF.Edge)
                 {
-                    case 0b0001:
+                    case (int)EDistance.X_Pos:
                         direction = "+x";
                         break;
-                    case 0b0010:
+                    case (int)EDistance.X_Neg:
                         direction = "-x";
                         break;
-                    case 0b0100:
+                    case (int)EDistance.Y_Pos:
                         direction = "+y";
                         break;
-                    case 0b1000:
+                    case (int)EDistance.Y_Neg:
                         direction = "-y";
                         break;
                     case 0b0011:
@@ -1018,16 +1018,16 @@ namespace GARSARIX.ViewModel
                     var direction = "";
                     switch (results.VRSSF.Edge)
                     {
-                        case 0b0001:
+                        case (int)EDistance.X_Pos:
                             direction = "+x";
                             break;
-                        case 0b0010:
+                        case (int)EDistance.X_Neg:
                             direction = "-x";
                             break;
-                        case 0b0100:
+                        case (int)EDistance.Y_Pos:
                             direction = "+y";
                             break;
-                        case 0b1000:
+                        case (int)EDistance.Y_Neg:
                             direction = "-y";
                             break;
                         case 0b0011:
@@ -1180,13 +1180,13 @@ namespace GARSARIX.ViewModel
                 if(IsPlusVersionEnabled && results.BetaMax <= results.PermittedMaxUtilisation/100)
                 {
                     // Überprüfung der Randabstände (Ermäßigung über htef und vorhn. Abstände
-                    if( ((pos2report.Geometry.Edges & 2)==2 && 
+                    if( ((pos2report.Geometry.Edges & (int)EDistance.X_Neg)==(int)EDistance.X_Neg && 
                             pos2report.Geometry.C1[Linear.mm]< pos2report.GarsarixAnchor.Cmin ) ||
-                        ((pos2report.Geometry.Edges & 8)==8 && 
+                        ((pos2report.Geometry.Edges & (int)EDistance.Y_Neg)==(int)EDistance.Y_Neg && 
                             pos2report.Geometry.C2[Linear.mm]< pos2report.GarsarixAnchor.Cmin ) ||
-                        ((pos2report.Geometry.Edges & 1)==1 && 
+                        ((pos2report.Geometry.Edges & (int)EDistance.X_Pos)==(int)EDistance.X_Pos && 
                             pos2report.Geometry.C3[Linear.mm]< pos2report.GarsarixAnchor.Cmin ) ||
-                        ((pos2report.Geometry.Edges & 4)==4 && 
+                        ((pos2report.Geometry.Edges & (int)EDistance.Y_Pos)==(int)EDistance.Y_Pos && 
                             pos2report.Geometry.C4[Linear.mm]< pos2report.GarsarixAnchor.Cmin )||
                         ( pos2report.Geometry.Xmin- pos2report.GarsarixAnchor.Smin< -0.01) ||
                         ( pos2report.Geometry.Ymin- pos2report.GarsarixAnchor.Smin< -0.01) ||
@@ -1219,13 +1219,13 @@ namespace GARSARIX.ViewModel
                 if(IsPlusVersionEnabled)
                 {
                    // Überprüfung der Randabstände (Ermäßigung über htef und vorhn. Abstände
-                    if( ((pos2report.Geometry.Edges & 2)==2 && 
+                    if( ((pos2report.Geometry.Edges & (int)EDistance.X_Neg)==(int)EDistance.X_Neg && 
                             pos2report.Geometry.C1[Linear.mm]< pos2report.GarsarixAnchor.Cmin ) ||
-                        ((pos2report.Geometry.Edges & 8)==8 && 
+                        ((pos2report.Geometry.Edges & (int)EDistance.Y_Neg)==(int)EDistance.Y_Neg && 
                             pos2report.Geometry.C2[Linear.mm]< pos2report.GarsarixAnchor.Cmin ) ||
-                        ((pos2report.Geometry.Edges & 1)==1 && 
+                        ((pos2report.Geometry.Edges & (int)EDistance.X_Pos)==(int)EDistance.X_Pos && 
                             pos2report.Geometry.C3[Linear.mm]< pos2report.GarsarixAnchor.Cmin ) ||
-                        ((pos2report.Geometry.Edges & 4)==4 && 
+                        ((pos2report.Geometry.Edges & (int)EDistance.Y_Pos)==(int)EDistance.Y_Pos && 
                             pos2report.Geometry.C4[Linear.mm]< pos2report.GarsarixAnchor.Cmin )||
                         ( pos2report.Geometry.Xmin- pos2report.GarsarixAnchor.Smin< -0.01) ||
                         ( pos2report.Geometry.Ymin- pos2report.GarsarixAnchor.Smin< -0.01) ||
