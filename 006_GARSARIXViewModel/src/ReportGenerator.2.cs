@@ -1065,16 +1065,16 @@ namespace GARSARIX.ViewModel
 				{
 					var decCase = 0;
 					var decCaseTxt = "";
-					var vRkDec = 0.0;
+					var maxBeta = 0.0;
 					// The decisive shear edge is the direction with the largest Beta. A direction
 					// is skipped when the supplementary shear reinforcement covers it (VRSSF.Edge
 					// 1, 8, 2, 4 for +x, -y, -x, +y), the same codes as the switch further down.
 					// The test uses strict ">", so on a tie the earlier direction stays decisive.
 					// If no Beta is above 0, decCaseTxt stays empty.
-					if ((results.VCEF.Beta[0] > vRkDec) && results.VRSSF.Edge != 1) { decCase = 0; vRkDec = results.VCEF.Beta[0]; decCaseTxt = "+x"; }
-					if ((results.VCEF.Beta[1] > vRkDec) && results.VRSSF.Edge != 8) { decCase = 1; vRkDec = results.VCEF.Beta[1]; decCaseTxt = "-y"; }
-					if ((results.VCEF.Beta[2] > vRkDec) && results.VRSSF.Edge != 2) { decCase = 2; vRkDec = results.VCEF.Beta[2]; decCaseTxt = "-x"; }
-					if ((results.VCEF.Beta[3] > vRkDec) && results.VRSSF.Edge != 4) { decCase = 3; vRkDec = results.VCEF.Beta[3]; decCaseTxt = "+y"; }
+					if ((results.VCEF.Beta[0] > maxBeta) && results.VRSSF.Edge != 1) { decCase = 0; maxBeta = results.VCEF.Beta[0]; decCaseTxt = "+x"; }
+					if ((results.VCEF.Beta[1] > maxBeta) && results.VRSSF.Edge != 8) { decCase = 1; maxBeta = results.VCEF.Beta[1]; decCaseTxt = "-y"; }
+					if ((results.VCEF.Beta[2] > maxBeta) && results.VRSSF.Edge != 2) { decCase = 2; maxBeta = results.VCEF.Beta[2]; decCaseTxt = "-x"; }
+					if ((results.VCEF.Beta[3] > maxBeta) && results.VRSSF.Edge != 4) { decCase = 3; maxBeta = results.VCEF.Beta[3]; decCaseTxt = "+y"; }
 					if (decCaseTxt != "" && results.VCEF.Relevant)
 					{
 						// This writes the chosen direction back into the results object.
@@ -1231,15 +1231,15 @@ namespace GARSARIX.ViewModel
 						tblRowsList.Add(tblRow);
 
 						//psi re,V
-						var const_re = MenuResource.UncrackedConcrete;
+						var concreteState = MenuResource.UncrackedConcrete;
 						if (pos2report.Basement.IsCracked)
-							if (pos2report.Basement.EdgeReinforcement == 1) const_re = MenuResource.CrackedConcrete + ", " + MenuResource.StraightEdgeReinforcement;
-							else if (pos2report.Basement.EdgeReinforcement == 2) const_re = MenuResource.CrackedConcrete + ", " + MenuResource.StraightEdgeReinforcementAndStirrups;
-							else const_re = MenuResource.CrackedConcrete + ", " + MenuResource.NoEdgeReinforcement;
+							if (pos2report.Basement.EdgeReinforcement == 1) concreteState = MenuResource.CrackedConcrete + ", " + MenuResource.StraightEdgeReinforcement;
+							else if (pos2report.Basement.EdgeReinforcement == 2) concreteState = MenuResource.CrackedConcrete + ", " + MenuResource.StraightEdgeReinforcementAndStirrups;
+							else concreteState = MenuResource.CrackedConcrete + ", " + MenuResource.NoEdgeReinforcement;
 
 						tblRow = new List<string>();
 						tblRow.Add($"{SymbolCodes.psi}{Subscript("re,V")}");
-						tblRow.Add($"({const_re})");
+						tblRow.Add($"({concreteState})");
 						tblRow.Add("");
 						tblRow.Add($"= {pos2report.Results.VCEF.Psi_rev[decCase].ToString("0.00", ic)}");
 						tblRowsList.Add(tblRow);
@@ -1317,13 +1317,13 @@ namespace GARSARIX.ViewModel
 
 				// The kcr shown is 8.5 for cracked and 11.9 for uncracked concrete. The value
 				// column, however, is computed from VCCF.K_cr and VCCF.Hef, not from this text.
-				var decCaseTxt1 = "11.9";
-				if (pos2report.Basement.IsCracked) decCaseTxt1 = "8.5";
+				var kcrText = "11.9";
+				if (pos2report.Basement.IsCracked) kcrText = "8.5";
 
 				tblRow = new List<string>();
 				tblRow.Add($"N°{Subscript("Rk,c")}");
 				tblRow.Add($"= k{Subscript("cr")} * f{Subscript("ck,cube")}{Superscript("0.5")} * h{Subscript("ef")}{Superscript("1.5")}");
-				tblRow.Add($"= {decCaseTxt1} * {fckCube.ToString("0.0", ic)}{Superscript("0.5")} * {pos2report.Results.VCPF.Hef.ToString("0.0", ic)}{Superscript("1.5")}");
+				tblRow.Add($"= {kcrText} * {fckCube.ToString("0.0", ic)}{Superscript("0.5")} * {pos2report.Results.VCPF.Hef.ToString("0.0", ic)}{Superscript("1.5")}");
 				tblRow.Add($"= {(pos2report.Results.VCCF.K_cr * Math.Sqrt(fckCube) * Math.Pow(pos2report.Results.VCCF.Hef, 1.5) / 1000).ToString("0.00", ic)} kN");
 				tblRowsList.Add(tblRow);
 
