@@ -1071,10 +1071,10 @@ namespace GARSARIX.ViewModel
 					// 1, 8, 2, 4 for +x, -y, -x, +y), the same codes as the switch further down.
 					// The test uses strict ">", so on a tie the earlier direction stays decisive.
 					// If no Beta is above 0, decCaseTxt stays empty.
-					if ((results.VCEF.Beta[0] > maxBeta) && results.VRSSF.Edge != 1) { decCase = 0; maxBeta = results.VCEF.Beta[0]; decCaseTxt = "+x"; }
-					if ((results.VCEF.Beta[1] > maxBeta) && results.VRSSF.Edge != 8) { decCase = 1; maxBeta = results.VCEF.Beta[1]; decCaseTxt = "-y"; }
-					if ((results.VCEF.Beta[2] > maxBeta) && results.VRSSF.Edge != 2) { decCase = 2; maxBeta = results.VCEF.Beta[2]; decCaseTxt = "-x"; }
-					if ((results.VCEF.Beta[3] > maxBeta) && results.VRSSF.Edge != 4) { decCase = 3; maxBeta = results.VCEF.Beta[3]; decCaseTxt = "+y"; }
+					if ((results.VCEF.Beta[0] > maxBeta) && results.VRSSF.Edge != (int)EDistance.X_Pos) { decCase = 0; maxBeta = results.VCEF.Beta[0]; decCaseTxt = "+x"; }
+					if ((results.VCEF.Beta[1] > maxBeta) && results.VRSSF.Edge != (int)EDistance.Y_Neg) { decCase = 1; maxBeta = results.VCEF.Beta[1]; decCaseTxt = "-y"; }
+					if ((results.VCEF.Beta[2] > maxBeta) && results.VRSSF.Edge != (int)EDistance.X_Neg) { decCase = 2; maxBeta = results.VCEF.Beta[2]; decCaseTxt = "-x"; }
+					if ((results.VCEF.Beta[3] > maxBeta) && results.VRSSF.Edge != (int)EDistance.Y_Pos) { decCase = 3; maxBeta = results.VCEF.Beta[3]; decCaseTxt = "+y"; }
 					if (decCaseTxt != "" && results.VCEF.Relevant)
 					{
 						// This writes the chosen direction back into the results object.
@@ -1422,16 +1422,16 @@ namespace GARSARIX.ViewModel
 					// direction text empty.
 					switch (results.VRSSF.Edge)
 					{
-						case 1:
+						case (int)EDistance.X_Pos:
 							decDir = "+x";
 							break;
-						case 2:
+						case (int)EDistance.X_Neg:
 							decDir = "-x";
 							break;
-						case 4:
+						case (int)EDistance.Y_Pos:
 							decDir = "+y";
 							break;
-						case 8:
+						case (int)EDistance.Y_Neg:
 							decDir = "-y";
 							break;
 					}
