@@ -941,15 +941,14 @@ namespace DrawToolsLib
                     rect);
             }
             pen = new Pen(new SolidColorBrush(ObjectColor), ActualLineWidth * 0.5);
-            // Despite their names, blackfillBrush is white and whitefillBrush is dark gray.
-            SolidColorBrush blackfillBrush = new SolidColorBrush(Colors.White);
-            SolidColorBrush whitefillBrush = new SolidColorBrush(Colors.DarkGray);
+            SolidColorBrush whiteFillBrush = new SolidColorBrush(Colors.White);
+            SolidColorBrush darkGrayFillBrush = new SolidColorBrush(Colors.DarkGray);
             for (int i = 0; i < sortedXAnchorPts.Count; i++)
             {
                 // With FillHoles set, every anchor gets a white disk of radius 12 behind it, and
                 // slot vectors are ignored.
                 if (FillHoles)
-                    drawingContext.DrawEllipse(blackfillBrush,
+                    drawingContext.DrawEllipse(whiteFillBrush,
                     new Pen(new SolidColorBrush(Colors.White), ActualLineWidth),
                     sortedXAnchorPts[i], 12, 12);
                 else
@@ -968,13 +967,13 @@ namespace DrawToolsLib
                         {
                             lholept.X += 10;
                             rholept.X -= 10;
-                            drawingContext.DrawRectangle(whitefillBrush,
+                            drawingContext.DrawRectangle(darkGrayFillBrush,
                             new Pen(new SolidColorBrush(Colors.DarkGray), ActualLineWidth),
                             holeRect);
-                            drawingContext.DrawEllipse(whitefillBrush,
+                            drawingContext.DrawEllipse(darkGrayFillBrush,
                             new Pen(new SolidColorBrush(Colors.DarkGray), ActualLineWidth),
                             lholept, 10, 10);
-                            drawingContext.DrawEllipse(whitefillBrush,
+                            drawingContext.DrawEllipse(darkGrayFillBrush,
                             new Pen(new SolidColorBrush(Colors.DarkGray), ActualLineWidth),
                             rholept, 10, 10);
                         }
@@ -982,13 +981,13 @@ namespace DrawToolsLib
                         {
                             lholept.Y += 10;
                             rholept.Y -= 10;
-                            drawingContext.DrawRectangle(whitefillBrush,
+                            drawingContext.DrawRectangle(darkGrayFillBrush,
                             new Pen(new SolidColorBrush(Colors.DarkGray), ActualLineWidth),
                             holeRect);
-                            drawingContext.DrawEllipse(whitefillBrush,
+                            drawingContext.DrawEllipse(darkGrayFillBrush,
                             new Pen(new SolidColorBrush(Colors.DarkGray), ActualLineWidth),
                             lholept, 10, 10);
-                            drawingContext.DrawEllipse(whitefillBrush,
+                            drawingContext.DrawEllipse(darkGrayFillBrush,
                             new Pen(new SolidColorBrush(Colors.DarkGray), ActualLineWidth),
                             rholept, 10, 10);
                         }
@@ -1013,7 +1012,7 @@ namespace DrawToolsLib
                 string dimtextAnchor = (i + 1).ToString();
                 double fontSizeAnchor = 8;
                 var typefaceAnchor = new Typeface(new FontFamily(DrawToolsLib.Properties.Settings.Default.DefaultFontFamily), FontStyles.Normal, FontWeights.Normal, FontStretches.Normal);
-                var formattedDimTextAnchor = new FormattedText(dimtextAnchor, System.Globalization.CultureInfo.InvariantCulture, FlowDirection.LeftToRight, typefaceAnchor, fontSizeAnchor, blackfillBrush);
+                var formattedDimTextAnchor = new FormattedText(dimtextAnchor, System.Globalization.CultureInfo.InvariantCulture, FlowDirection.LeftToRight, typefaceAnchor, fontSizeAnchor, whiteFillBrush);
                 double dimTextWidthAnchor = formattedDimTextAnchor.Width + 2;
                 double dimTextHeigthAnchor = fontSizeAnchor + 2;
                 Rect rectText = new Rect(dimposAnchor.X - dimTextWidthAnchor / 2, dimposAnchor.Y, dimTextWidthAnchor, dimTextHeigthAnchor);
@@ -1034,8 +1033,8 @@ namespace DrawToolsLib
             double l = ptdimlt.X;
             double r = dimRect.Left;
             double t = ptdimlt.Y - diminset;
-            // Despite its name, this brush is opaque red. It marks values below their minimum.
-            Brush blacktextBrush = new SolidColorBrush(Color.FromArgb(255, 255, 0, 0));
+            // Opaque red marks values below their minimum.
+            Brush redTextBrush = new SolidColorBrush(Color.FromArgb(255, 255, 0, 0));
             if ((edges & 1) == 1)
             {
                 string textdim = "";
@@ -1044,7 +1043,7 @@ namespace DrawToolsLib
                 if (C3 > deltaC3)
                     textdim = "(" + C3.ToString("0.00") + ")";
                 if (C3 < Cmin)
-                    DrawXDimension(drawingContext, ptdimlt, l, r, t, 1, textdim, blacktextBrush);
+                    DrawXDimension(drawingContext, ptdimlt, l, r, t, 1, textdim, redTextBrush);
                 else
                     DrawXDimension(drawingContext, ptdimlt, l, r, t, 1, textdim);
             }
@@ -1069,7 +1068,7 @@ namespace DrawToolsLib
                     {
                         // A spacing more than 0.01 below Smin is drawn in red.
                         if (sortedXAnchorPts[s].X - sortedXAnchorPts[i].X - Smin < -0.01)
-                            DrawXDimension(drawingContext, sortedXAnchorPts[i], sortedXAnchorPts[i].X, sortedXAnchorPts[s].X, t, 1, "", blacktextBrush);
+                            DrawXDimension(drawingContext, sortedXAnchorPts[i], sortedXAnchorPts[i].X, sortedXAnchorPts[s].X, t, 1, "", redTextBrush);
                         else
                             DrawXDimension(drawingContext, sortedXAnchorPts[i], sortedXAnchorPts[i].X, sortedXAnchorPts[s].X, t, 1);
                         dimS1Arr.Add(sortedXAnchorPts[s].X);
@@ -1086,7 +1085,7 @@ namespace DrawToolsLib
                 if (C1 > deltaC1)
                     textdim = "(" + C1.ToString("0.00") + ")";
                 if (C1 < Cmin)
-                    DrawXDimension(drawingContext, ptdimrt, r, l, t, 1, textdim, blacktextBrush);
+                    DrawXDimension(drawingContext, ptdimrt, r, l, t, 1, textdim, redTextBrush);
                 else
                     DrawXDimension(drawingContext, ptdimrt, r, l, t, 1, textdim);
             }
@@ -1105,7 +1104,7 @@ namespace DrawToolsLib
                 else if (Math.Abs(rectangleTop - deltaC4 - rd2Pl) < diminset)
                     rd2Pl = t - diminset;
                 if (R1 < CSmin)
-                    DrawXDimension(drawingContext, ptdimrt, r, l, rd2Pl, 1, "", blacktextBrush);
+                    DrawXDimension(drawingContext, ptdimrt, r, l, rd2Pl, 1, "", redTextBrush);
                 else
                     DrawXDimension(drawingContext, ptdimrt, r, l, rd2Pl, 1, "");
             }
@@ -1118,7 +1117,7 @@ namespace DrawToolsLib
                 if (C4 > deltaC4)
                     textdim = "(" + C4.ToString("0.00") + ")";
                 if (C4 < Cmin)
-                    DrawYDimension(drawingContext, ptdimrb, r, l, t, 1, textdim, blacktextBrush);
+                    DrawYDimension(drawingContext, ptdimrb, r, l, t, 1, textdim, redTextBrush);
                 else
                     DrawYDimension(drawingContext, ptdimrb, r, l, t, 1, textdim);
             }
@@ -1136,7 +1135,7 @@ namespace DrawToolsLib
                     if (sortedYAnchorPts[s].Y - sortedYAnchorPts[i].Y > 0)
                     {
                         if (sortedYAnchorPts[s].Y - sortedYAnchorPts[i].Y - Smin < -0.01)
-                            DrawYDimension(drawingContext, sortedYAnchorPts[i], sortedYAnchorPts[i].Y, sortedYAnchorPts[s].Y, t, 1, "", blacktextBrush);
+                            DrawYDimension(drawingContext, sortedYAnchorPts[i], sortedYAnchorPts[i].Y, sortedYAnchorPts[s].Y, t, 1, "", redTextBrush);
                         else
                             DrawYDimension(drawingContext, sortedYAnchorPts[i], sortedYAnchorPts[i].Y, sortedYAnchorPts[s].Y, t, 1);
                         dimS2Arr.Add(sortedYAnchorPts[s].Y);
@@ -1154,7 +1153,7 @@ namespace DrawToolsLib
                 if (C2 > deltaC2)
                     textdim = "(" + C2.ToString("0.00") + ")";
                 if (C2 < Cmin)
-                    DrawYDimension(drawingContext, ptdimrb, r, l, t, 1, textdim, blacktextBrush);
+                    DrawYDimension(drawingContext, ptdimrb, r, l, t, 1, textdim, redTextBrush);
                 else
                     DrawYDimension(drawingContext, ptdimrb, r, l, t, 1, textdim);
             }
@@ -1171,7 +1170,7 @@ namespace DrawToolsLib
                 else if (Math.Abs(rd1Pl - rectangleRight - deltaC1) < distdim)
                     rd1Pl = t + distdim;
                 if (R2 < CSmin)
-                    DrawYDimension(drawingContext, dimRect.TopLeft, r, l, rd1Pl, 1, "", blacktextBrush);
+                    DrawYDimension(drawingContext, dimRect.TopLeft, r, l, rd1Pl, 1, "", redTextBrush);
                 else
                     DrawYDimension(drawingContext, dimRect.TopLeft, r, l, rd1Pl, 1, "");
             }
@@ -1474,8 +1473,8 @@ namespace DrawToolsLib
                 // The text is placed one line lower than in Draw, to account for how ExportText
                 // places its text.
                 dimposAnchor.Y += 10 + fontSizeAnchor + 2;
-                SolidColorBrush blackfillBrush = new SolidColorBrush(Colors.White);
-                ExportText(xParent, dimposAnchor, dimtextAnchor, fontSizeAnchor, blackfillBrush, 0.1);
+                SolidColorBrush whiteFillBrush = new SolidColorBrush(Colors.White);
+                ExportText(xParent, dimposAnchor, dimtextAnchor, fontSizeAnchor, whiteFillBrush, 0.1);
             }
             Point mid = new Point((Rectangle.Left + Rectangle.Right) / 2, (Rectangle.Top + Rectangle.Bottom) / 2);
             ExportUcsSymbol(xParent, mid);
@@ -1492,14 +1491,14 @@ namespace DrawToolsLib
             double t = ptdimlt.Y - diminsetCmd;
             string textdim = "";
             // Opaque red, as in Draw.
-            Brush blacktextBrush = new SolidColorBrush(Color.FromArgb(255, 255, 0, 0));
+            Brush redTextBrush = new SolidColorBrush(Color.FromArgb(255, 255, 0, 0));
 
             if ((edges & 1) == 1)
             {
                 if (C3 > deltaC3)
                     textdim = "(" + C3.ToString("0.00") + ")";
                 if (C3 < Cmin)
-                    ExportXDimension(xParent, ptdimlt, l, r, t, 1, textdim, blacktextBrush);
+                    ExportXDimension(xParent, ptdimlt, l, r, t, 1, textdim, redTextBrush);
                 else
                     ExportXDimension(xParent, ptdimlt, l, r, t, 1, textdim);
             }
@@ -1520,7 +1519,7 @@ namespace DrawToolsLib
                     else
                     {
                         if (sortedXAnchorPts[s].X - sortedXAnchorPts[i].X - Smin < -0.01)
-                            ExportXDimension(xParent, sortedXAnchorPts[i], sortedXAnchorPts[i].X, sortedXAnchorPts[s].X, t, 1, "", blacktextBrush);
+                            ExportXDimension(xParent, sortedXAnchorPts[i], sortedXAnchorPts[i].X, sortedXAnchorPts[s].X, t, 1, "", redTextBrush);
                         else
                             ExportXDimension(xParent, sortedXAnchorPts[i], sortedXAnchorPts[i].X, sortedXAnchorPts[s].X, t, 1);
                         dimS1Arr.Add(sortedXAnchorPts[s].X);
@@ -1537,7 +1536,7 @@ namespace DrawToolsLib
                 if (C1 > deltaC1)
                     textdim = "(" + C1.ToString("0.00") + ")";
                 if (C1 < Cmin)
-                    ExportXDimension(xParent, ptdimrt, r, l, t, 1, textdim, blacktextBrush);
+                    ExportXDimension(xParent, ptdimrt, r, l, t, 1, textdim, redTextBrush);
                 else
                     ExportXDimension(xParent, ptdimrt, r, l, t, 1, textdim);
             }
@@ -1552,7 +1551,7 @@ namespace DrawToolsLib
                 if (C4 > deltaC4)
                     textdim = "(" + C4.ToString("0.00") + ")";
                 if (C4 < Cmin)
-                    ExportYDimension(xParent, ptdimrb, r, l, t, 1, textdim, blacktextBrush);
+                    ExportYDimension(xParent, ptdimrb, r, l, t, 1, textdim, redTextBrush);
                 else
                     ExportYDimension(xParent, ptdimrb, r, l, t, 1, textdim);
             }
@@ -1568,7 +1567,7 @@ namespace DrawToolsLib
                     if (sortedYAnchorPts[s].Y - sortedYAnchorPts[i].Y > 0)
                     {
                         if (sortedYAnchorPts[s].Y - sortedYAnchorPts[i].Y - Smin < -0.01)
-                            ExportYDimension(xParent, sortedYAnchorPts[i], sortedYAnchorPts[i].Y, sortedYAnchorPts[s].Y, t, 1, "", blacktextBrush);
+                            ExportYDimension(xParent, sortedYAnchorPts[i], sortedYAnchorPts[i].Y, sortedYAnchorPts[s].Y, t, 1, "", redTextBrush);
                         else
                             ExportYDimension(xParent, sortedYAnchorPts[i], sortedYAnchorPts[i].Y, sortedYAnchorPts[s].Y, t, 1);
                         dimS2Arr.Add(sortedYAnchorPts[s].Y);
@@ -1586,7 +1585,7 @@ namespace DrawToolsLib
                 if (C2 > deltaC2)
                     textdim = "(" + C2.ToString("0.00") + ")";
                 if (C2 < Cmin)
-                    ExportYDimension(xParent, ptdimrb, r, l, t, 1, textdim, blacktextBrush);
+                    ExportYDimension(xParent, ptdimrb, r, l, t, 1, textdim, redTextBrush);
                 else
                     ExportYDimension(xParent, ptdimrb, r, l, t, 1, textdim);
             }
@@ -1605,7 +1604,7 @@ namespace DrawToolsLib
                 else if (Math.Abs(rectangleTop - deltaC4 - rd2Pl) < diminsetCmd)
                     rd2Pl = t - diminsetCmd;
                 if (R1 < CSmin)
-                    ExportXDimension(xParent, ptdimrt, r, l, rd2Pl, 1, "", blacktextBrush);
+                    ExportXDimension(xParent, ptdimrt, r, l, rd2Pl, 1, "", redTextBrush);
                 else
                     ExportXDimension(xParent, ptdimrt, r, l, rd2Pl, 1, "");
                 r = dimRect.Top - R2;
@@ -1617,7 +1616,7 @@ namespace DrawToolsLib
                 else if (Math.Abs(rd2Pl - rectangleRight - deltaC1) < distdimCmd)
                     rd2Pl = t + distdimCmd;
                 if (R2 < CSmin)
-                    ExportYDimension(xParent, dimRect.TopLeft, r, l, rd2Pl, 1, "", blacktextBrush);
+                    ExportYDimension(xParent, dimRect.TopLeft, r, l, rd2Pl, 1, "", redTextBrush);
                 else
                     ExportYDimension(xParent, dimRect.TopLeft, r, l, rd2Pl, 1, "");
             }
