@@ -782,7 +782,7 @@ namespace DrawToolsLib
                         R2 += deltaY;
                         // Without a real top edge, C2 and C4 follow the plate margin: R2 + 50, but
                         // at least 100. Example: R2 = 80 gives 130, and R2 = 40 gives 100.
-                        if (!((Edges & 4) == 4))
+                        if (!((Edges & (int)eEdges.Top) == (int)eEdges.Top))
                         {
                             C4 = R2 > 50 ? R2 + 50 : 100;
                             C2 = R2 > 50 ? R2 + 50 : 100;
@@ -795,7 +795,7 @@ namespace DrawToolsLib
                         deltaX = point.X - (rectangleRight + R1);
                         R1 += deltaX;
                         // Without a real right edge, both C1 and C3 follow R1 the same way.
-                        if (!((Edges & 2) == 2))
+                        if (!((Edges & (int)eEdges.Right) == (int)eEdges.Right))
                         {
                             C1 = R1 > 50 ? R1 + 50 : 100;
                             C3 = R1 > 50 ? R1 + 50 : 100;
@@ -807,7 +807,7 @@ namespace DrawToolsLib
                     {
                         deltaY = point.Y - (rectangleBottom + R2);
                         R2 += deltaY;
-                        if (!((Edges & 8) == 8))
+                        if (!((Edges & (int)eEdges.Bottom) == (int)eEdges.Bottom))
                         {
                             C2 = R2 > 50 ? R2 + 50 : 100;
                             C4 = R2 > 50 ? R2 + 50 : 100;
@@ -819,7 +819,7 @@ namespace DrawToolsLib
                     {
                         deltaX = rectangleLeft - R1 - point.X;
                         R1 += deltaX;
-                        if (!((Edges & 1) == 1))
+                        if (!((Edges & (int)eEdges.Left) == (int)eEdges.Left))
                         {
                             C3 = R1 > 50 ? R1 + 50 : 100;
                             C1 = R1 > 50 ? R1 + 50 : 100;
@@ -829,7 +829,7 @@ namespace DrawToolsLib
                 case 9: // top dummy
                     // A concrete distance can be dragged only on a side that has a real edge, and
                     // never inside the plate.
-                    if ((edges & 4) == 4)
+                    if ((edges & (int)eEdges.Top) == (int)eEdges.Top)
                     {
                         if (point.Y < rectangleTop - R2)
                         {
@@ -842,7 +842,7 @@ namespace DrawToolsLib
                     }
                     break;
                 case 10: // right dummy
-                    if ((edges & 2) == 2)
+                    if ((edges & (int)eEdges.Right) == (int)eEdges.Right)
                     {
                         if (point.X > rectangleRight + R1)
                         {
@@ -852,7 +852,7 @@ namespace DrawToolsLib
                     }
                     break;
                 case 11: // bottom dummy
-                    if ((edges & 8) == 8)
+                    if ((edges & (int)eEdges.Bottom) == (int)eEdges.Bottom)
                     {
                         if (point.Y > rectangleBottom + R2)
                         {
@@ -862,7 +862,7 @@ namespace DrawToolsLib
                     }
                     break;
                 case 12: // left dummy
-                    if ((edges & 1) == 1)
+                    if ((edges & (int)eEdges.Left) == (int)eEdges.Left)
                     {
                         if (point.X < rectangleLeft - R1)
                         {
@@ -915,19 +915,19 @@ namespace DrawToolsLib
             penD.DashStyle = myDashStyle;
             // A real edge is drawn four times thicker. An open side is dashed and runs ext past
             // the corners.
-            if ((edges & 4) == 4)
+            if ((edges & (int)eEdges.Top) == (int)eEdges.Top)
                 drawingContext.DrawLine(pen, ucsTopLeft, ucsTopRight);
             else
                 drawingContext.DrawLine(penD, ucsTopLeft - ucsx, ucsTopRight + ucsx);
-            if ((edges & 8) == 8)
+            if ((edges & (int)eEdges.Bottom) == (int)eEdges.Bottom)
                 drawingContext.DrawLine(pen, ucsBottomLeft, ucsBottomRight);
             else
                 drawingContext.DrawLine(penD, ucsBottomLeft - ucsx, ucsBottomRight + ucsx);
-            if ((edges & 1) == 1)
+            if ((edges & (int)eEdges.Left) == (int)eEdges.Left)
                 drawingContext.DrawLine(pen, ucsTopLeft, ucsBottomLeft);
             else
                 drawingContext.DrawLine(penD, ucsTopLeft - ucsy, ucsBottomLeft + ucsy);
-            if ((edges & 2) == 2)
+            if ((edges & (int)eEdges.Right) == (int)eEdges.Right)
                 drawingContext.DrawLine(pen, ucsTopRight, ucsBottomRight);
             else
                 drawingContext.DrawLine(penD, ucsTopRight - ucsy, ucsBottomRight + ucsy);
@@ -1035,7 +1035,7 @@ namespace DrawToolsLib
             double t = ptdimlt.Y - diminset;
             // Opaque red marks values below their minimum.
             Brush redTextBrush = new SolidColorBrush(Color.FromArgb(255, 255, 0, 0));
-            if ((edges & 1) == 1)
+            if ((edges & (int)eEdges.Left) == (int)eEdges.Left)
             {
                 string textdim = "";
                 // When the distance was capped for drawing, the label shows the real value in
@@ -1079,7 +1079,7 @@ namespace DrawToolsLib
             }
             r = dimRect.Right;
             l = ptdimrt.X;
-            if ((edges & 2) == 2)
+            if ((edges & (int)eEdges.Right) == (int)eEdges.Right)
             {
                 string textdim = "";
                 if (C1 > deltaC1)
@@ -1111,7 +1111,7 @@ namespace DrawToolsLib
             r = ptdimrt.Y;
             l = dimRect.Top;
             t = ptdimrt.X + distdim;
-            if ((edges & 4) == 4)
+            if ((edges & (int)eEdges.Top) == (int)eEdges.Top)
             {
                 string textdim = "";
                 if (C4 > deltaC4)
@@ -1147,7 +1147,7 @@ namespace DrawToolsLib
             }
             r = dimRect.Bottom;
             l = ptdimrb.Y;
-            if ((edges & 8) == 8)
+            if ((edges & (int)eEdges.Bottom) == (int)eEdges.Bottom)
             {
                 string textdim = "";
                 if (C2 > deltaC2)
@@ -1229,7 +1229,7 @@ namespace DrawToolsLib
             // which needs an empty pattern.
             dashbeton = "20,10,1,10";
 
-            if ((edges & 4) == 4)
+            if ((edges & (int)eEdges.Top) == (int)eEdges.Top)
                 xParent.Add(new System.Xml.Linq.XElement("Line",
                                     new System.Xml.Linq.XAttribute("X1", ucsTopLeft.X.ToString(numberInfo)),
                                     new System.Xml.Linq.XAttribute("Y1", ucsTopLeft.Y.ToString(numberInfo)),
@@ -1246,7 +1246,7 @@ namespace DrawToolsLib
                                     new System.Xml.Linq.XAttribute("Stroke", ObjectColor.ToString()),
                                     new System.Xml.Linq.XAttribute("StrokeDashArray", dashbeton),
                                     new System.Xml.Linq.XAttribute("StrokeThickness", ActualLineWidth)));
-            if ((edges & 8) == 8)
+            if ((edges & (int)eEdges.Bottom) == (int)eEdges.Bottom)
                 xParent.Add(new System.Xml.Linq.XElement("Line",
                                     new System.Xml.Linq.XAttribute("X1", ucsBottomLeft.X.ToString(numberInfo)),
                                     new System.Xml.Linq.XAttribute("Y1", ucsBottomLeft.Y.ToString(numberInfo)),
@@ -1263,7 +1263,7 @@ namespace DrawToolsLib
                                     new System.Xml.Linq.XAttribute("Stroke", ObjectColor.ToString()),
                                     new System.Xml.Linq.XAttribute("StrokeDashArray", dashbeton),
                                     new System.Xml.Linq.XAttribute("StrokeThickness", ActualLineWidth)));
-            if ((edges & 1) == 1)
+            if ((edges & (int)eEdges.Left) == (int)eEdges.Left)
                 xParent.Add(new System.Xml.Linq.XElement("Line",
                                     new System.Xml.Linq.XAttribute("X1", ucsTopLeft.X.ToString(numberInfo)),
                                     new System.Xml.Linq.XAttribute("Y1", ucsTopLeft.Y.ToString(numberInfo)),
@@ -1280,7 +1280,7 @@ namespace DrawToolsLib
                                     new System.Xml.Linq.XAttribute("Stroke", ObjectColor.ToString()),
                                     new System.Xml.Linq.XAttribute("StrokeDashArray", dashbeton),
                                     new System.Xml.Linq.XAttribute("StrokeThickness", ActualLineWidth)));
-            if ((edges & 2) == 2)
+            if ((edges & (int)eEdges.Right) == (int)eEdges.Right)
                 xParent.Add(new System.Xml.Linq.XElement("Line",
                                     new System.Xml.Linq.XAttribute("X1", ucsTopRight.X.ToString(numberInfo)),
                                     new System.Xml.Linq.XAttribute("Y1", ucsTopRight.Y.ToString(numberInfo)),
@@ -1493,7 +1493,7 @@ namespace DrawToolsLib
             // Opaque red, as in Draw.
             Brush redTextBrush = new SolidColorBrush(Color.FromArgb(255, 255, 0, 0));
 
-            if ((edges & 1) == 1)
+            if ((edges & (int)eEdges.Left) == (int)eEdges.Left)
             {
                 if (C3 > deltaC3)
                     textdim = "(" + C3.ToString("0.00") + ")";
@@ -1530,7 +1530,7 @@ namespace DrawToolsLib
             }
             r = dimRect.Right;
             l = ptdimrt.X;
-            if ((edges & 2) == 2)
+            if ((edges & (int)eEdges.Right) == (int)eEdges.Right)
             {
                 textdim = "";
                 if (C1 > deltaC1)
@@ -1546,7 +1546,7 @@ namespace DrawToolsLib
             l = dimRect.Top;
             t = ptdimrt.X + distdimCmd;
             textdim = "";
-            if ((edges & 4) == 4)
+            if ((edges & (int)eEdges.Top) == (int)eEdges.Top)
             {
                 if (C4 > deltaC4)
                     textdim = "(" + C4.ToString("0.00") + ")";
@@ -1579,7 +1579,7 @@ namespace DrawToolsLib
             }
             r = dimRect.Bottom;
             l = ptdimrb.Y;
-            if ((edges & 8) == 8)
+            if ((edges & (int)eEdges.Bottom) == (int)eEdges.Bottom)
             {
                 textdim = "";
                 if (C2 > deltaC2)
@@ -1712,7 +1712,7 @@ namespace DrawToolsLib
                     t = ucsTopLeft.Y - diminset;
                     // An open side shows "∞". A capped distance shows its real value. Otherwise
                     // the measured length is used.
-                    if ((edges & 2) != 2)
+                    if ((edges & (int)eEdges.Right) != (int)eEdges.Right)
                         textdim = "∞";
                     else
                         textdim = C1 > deltaC1 ? C1.ToString("0.00") : "";
@@ -1721,7 +1721,7 @@ namespace DrawToolsLib
                     l = Rectangle.Bottom;
                     r = ucsBottomRight.Y;
                     t = ucsTopRight.X + dist;
-                    if ((edges & 8) != 8)
+                    if ((edges & (int)eEdges.Bottom) != (int)eEdges.Bottom)
                         textdim = "∞";
                     else
                         textdim = C2 > deltaC2 ? C2.ToString("0.00") : "";
@@ -1730,7 +1730,7 @@ namespace DrawToolsLib
                     l = ucsTopLeft.X;
                     r = Rectangle.Left;
                     t = ucsTopLeft.Y - diminset;
-                    if ((edges & 1) != 1)
+                    if ((edges & (int)eEdges.Left) != (int)eEdges.Left)
                         textdim = "∞";
                     else
                         textdim = C3 > deltaC3 ? C3.ToString("0.00") : "";
@@ -1739,7 +1739,7 @@ namespace DrawToolsLib
                     l = ucsTopRight.Y;
                     r = Rectangle.Top;
                     t = ucsTopRight.X + dist;
-                    if ((edges & 4) != 4)
+                    if ((edges & (int)eEdges.Top) != (int)eEdges.Top)
                         textdim = "∞";
                     else
                         textdim = C4 > deltaC4 ? C4.ToString("0.00") : "";
