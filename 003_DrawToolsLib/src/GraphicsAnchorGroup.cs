@@ -152,10 +152,10 @@ namespace DrawToolsLib
             ImageBrush brushConc = new ImageBrush();
             // The textures load from the control assembly's resources. A missing resource fails
             // here, during construction.
-            brushConc.ImageSource = (ImageSource)new System.Windows.Media.Imaging.BitmapImage(new Uri("pack://application:,,,/GARSARIX.Windows.Controls;component/Images/Textures/txBeton.jpg"));
+            brushConc.ImageSource = new System.Windows.Media.Imaging.BitmapImage(new Uri("pack://application:,,,/GARSARIX.Windows.Controls;component/Images/Textures/txBeton.jpg"));
             this.fillBrushConcret = brushConc;
             ImageBrush brushPlate = new ImageBrush();
-            brushPlate.ImageSource = (ImageSource)new System.Windows.Media.Imaging.BitmapImage(new Uri("pack://application:,,,/GARSARIX.Windows.Controls;component/Images/Textures/txAnkerplatte.jpg"));
+            brushPlate.ImageSource = new System.Windows.Media.Imaging.BitmapImage(new Uri("pack://application:,,,/GARSARIX.Windows.Controls;component/Images/Textures/txAnkerplatte.jpg"));
             this.fillBrushPlate = brushPlate;
         }
         /// <summary>
@@ -210,10 +210,10 @@ namespace DrawToolsLib
             var brushAnchor = new SolidColorBrush(Colors.Red);
             this.fillBrushAnchor = brushAnchor;
             ImageBrush brushConc = new ImageBrush();
-            brushConc.ImageSource = (ImageSource)new System.Windows.Media.Imaging.BitmapImage(new Uri("pack://application:,,,/GARSARIX.Windows.Controls;component/Images/Textures/txBeton.jpg"));
+            brushConc.ImageSource = new System.Windows.Media.Imaging.BitmapImage(new Uri("pack://application:,,,/GARSARIX.Windows.Controls;component/Images/Textures/txBeton.jpg"));
             this.fillBrushConcret = brushConc;
             ImageBrush brushPlate = new ImageBrush();
-            brushPlate.ImageSource = (ImageSource)new System.Windows.Media.Imaging.BitmapImage(new Uri("pack://application:,,,/GARSARIX.Windows.Controls;component/Images/Textures/txAnkerplatte.jpg"));
+            brushPlate.ImageSource = new System.Windows.Media.Imaging.BitmapImage(new Uri("pack://application:,,,/GARSARIX.Windows.Controls;component/Images/Textures/txAnkerplatte.jpg"));
             this.fillBrushPlate = brushPlate;
         }
 

@@ -509,7 +509,7 @@ namespace DrawToolsLib
 				Vector mp = new Vector(point.X - this.MidPt.X, point.Y - this.MidPt.Y);
 				Vector v = new Vector(lineEnd.X - lineStart.X, lineEnd.Y - lineStart.Y);
 				double a = Vector.AngleBetween(mp, v);
-				double hy = Math.Sin(Math.PI * a / (double)180) * mp.Length;
+				double hy = Math.Sin(Math.PI * a / 180) * mp.Length;
 				double cross = Vector.CrossProduct(v, mp);
 				Vector MovementVec = this.LotVec * hy;
 				lineStart = lineStart - MovementVec;
