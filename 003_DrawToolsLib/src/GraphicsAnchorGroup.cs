@@ -147,8 +147,7 @@ namespace DrawToolsLib
             this.graphicsActualScale = actualScale;
             // Anchors are always filled with solid red. Export reads this brush back as a
             // SolidColorBrush.
-            var brushAnchor = new SolidColorBrush(Colors.Red);
-            this.fillBrushAnchor = brushAnchor;
+            this.fillBrushAnchor = new SolidColorBrush(Colors.Red);
             ImageBrush brushConc = new ImageBrush();
             // The textures load from the control assembly's resources. A missing resource fails
             // here, during construction.
@@ -200,15 +199,13 @@ namespace DrawToolsLib
                 }
             }
             sortedYAnchorPts = new System.Collections.Generic.List<Point>(sortedXAnchorPts);
-            PointCompareYX sortyx = new PointCompareYX();
-            sortedYAnchorPts.Sort(sortyx);
+            sortedYAnchorPts.Sort(yxcompare);
             // The hole vectors are copied only after the centre entry may have been removed.
             holevecs = new System.Collections.Generic.List<Vector>(holepts);
             this.graphicsLineWidth = lineWidth;
             this.graphicsObjectColor = objectColor;
             this.graphicsActualScale = actualScale;
-            var brushAnchor = new SolidColorBrush(Colors.Red);
-            this.fillBrushAnchor = brushAnchor;
+            this.fillBrushAnchor = new SolidColorBrush(Colors.Red);
             ImageBrush brushConc = new ImageBrush();
             brushConc.ImageSource = new System.Windows.Media.Imaging.BitmapImage(new Uri("pack://application:,,,/GARSARIX.Windows.Controls;component/Images/Textures/txBeton.jpg"));
             this.fillBrushConcret = brushConc;
@@ -874,8 +871,7 @@ namespace DrawToolsLib
             }
             // The Y-sorted list is rebuilt after every handle move. Draw reads both lists.
             sortedYAnchorPts = new System.Collections.Generic.List<Point>(sortedXAnchorPts);
-            PointCompareYX sortyx = new PointCompareYX();
-            sortedYAnchorPts.Sort(sortyx);
+            sortedYAnchorPts.Sort(yxcompare);
             RefreshDrawing();
         }
 

@@ -292,9 +292,7 @@ namespace DrawToolsLib
 				// Start plus half of the start-to-end vector; (0,0) to (100,100) gives (50,50).
 				Vector v = new Vector(lineEnd.X - lineStart.X, lineEnd.Y - lineStart.Y);
 				v = Vector.Divide(v, 2);
-				Point pt = new Point();
-				pt = Vector.Add(v, lineStart);
-				return pt;
+				return Vector.Add(v, lineStart);
 			}
 		}
 
@@ -309,8 +307,7 @@ namespace DrawToolsLib
 			{
 				Vector v = new Vector(lineEnd.X - lineStart.X, lineEnd.Y - lineStart.Y);
 				Vector vx = new Vector(10,0);
-				double d = Vector.AngleBetween(vx, v);
-				return d;
+				return Vector.AngleBetween(vx, v);
 			}
 		}
 
