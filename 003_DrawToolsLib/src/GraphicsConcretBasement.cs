@@ -298,26 +298,26 @@ namespace DrawToolsLib
 
 				// Each dimension is drawn only when its side's bit is set: Left measures along the
 				// top, Top along the left, Right along the bottom, Bottom along the right.
-				double d1 = r.Left;
-				double d2 = pr.X;
-				double d3 = rectangleTop - hTextOfs;
+				double dimFrom = r.Left;
+				double dimTo = pr.X;
+				double dimOffset = rectangleTop - hTextOfs;
 				if ((edges & (int)eEdges.Left) == (int)eEdges.Left)
-					DrawXDimension(drawingContext, pr, d1, d2, d3, 1);
-				d1 = r.Top;
-				d2 = pr.Y;
-				d3 = rectangleLeft - vTextOfs;
+					DrawXDimension(drawingContext, pr, dimFrom, dimTo, dimOffset, 1);
+				dimFrom = r.Top;
+				dimTo = pr.Y;
+				dimOffset = rectangleLeft - vTextOfs;
 				if ((edges & (int)eEdges.Top) == (int)eEdges.Top)
-					DrawYDimension(drawingContext, pr, d1, d2, d3, -1);
-				d1 = r.Right;
-				d2 = pr3.X;
-				d3 = rectangleBottom + hTextOfs;
+					DrawYDimension(drawingContext, pr, dimFrom, dimTo, dimOffset, -1);
+				dimFrom = r.Right;
+				dimTo = pr3.X;
+				dimOffset = rectangleBottom + hTextOfs;
 				if ((edges & (int)eEdges.Right) == (int)eEdges.Right)
-					DrawXDimension(drawingContext, pr3, d1, d2, d3, -1);
-				d1 = pr3.Y;
-				d2 = r.Bottom;
-				d3 = rectangleRight + vTextOfs;
+					DrawXDimension(drawingContext, pr3, dimFrom, dimTo, dimOffset, -1);
+				dimFrom = pr3.Y;
+				dimTo = r.Bottom;
+				dimOffset = rectangleRight + vTextOfs;
 				if ((edges & (int)eEdges.Bottom) == (int)eEdges.Bottom)
-					DrawYDimension(drawingContext, pr3, d1, d2, d3, 1);
+					DrawYDimension(drawingContext, pr3, dimFrom, dimTo, dimOffset, 1);
 
 				// Let the base class draw any tracking handles if we are selected.
 				base.Draw(drawingContext);
@@ -498,26 +498,26 @@ namespace DrawToolsLib
 			Point pr3 = new Point(rectangleRight - c1, rectangleBottom - c2);
 
 			// The same side-to-dimension pairing and 15 unit offset as in Draw.
-			double d1 = r.Left;
-			double d2 = pr.X;
-			double d3 = rectangleTop - hTextOfs;
+			double dimFrom = r.Left;
+			double dimTo = pr.X;
+			double dimOffset = rectangleTop - hTextOfs;
 			if ((edges & (int)eEdges.Left) == (int)eEdges.Left)
-				ExportXDimension(xParent, pr, d1, d2, d3, 1);
-			d1 = r.Top;
-			d2 = pr.Y;
-			d3 = rectangleLeft - vTextOfs;
+				ExportXDimension(xParent, pr, dimFrom, dimTo, dimOffset, 1);
+			dimFrom = r.Top;
+			dimTo = pr.Y;
+			dimOffset = rectangleLeft - vTextOfs;
 			if ((edges & (int)eEdges.Top) == (int)eEdges.Top)
-			ExportYDimension(xParent, pr, d1, d2, d3, -1);
-			d1 = r.Right;
-			d2 = pr3.X;
-			d3 = rectangleBottom + hTextOfs;
+			ExportYDimension(xParent, pr, dimFrom, dimTo, dimOffset, -1);
+			dimFrom = r.Right;
+			dimTo = pr3.X;
+			dimOffset = rectangleBottom + hTextOfs;
 			if ((edges & (int)eEdges.Right) == (int)eEdges.Right)
-				ExportXDimension(xParent, pr3, d1, d2, d3, -1);
-			d1 = pr3.Y;
-			d2 = r.Bottom;
-			d3 = rectangleRight + vTextOfs;
+				ExportXDimension(xParent, pr3, dimFrom, dimTo, dimOffset, -1);
+			dimFrom = pr3.Y;
+			dimTo = r.Bottom;
+			dimOffset = rectangleRight + vTextOfs;
 			if ((edges & (int)eEdges.Bottom) == (int)eEdges.Bottom)
-				ExportYDimension(xParent, pr3, d1, d2, d3, 1);
+				ExportYDimension(xParent, pr3, dimFrom, dimTo, dimOffset, 1);
 		}    
     }
 }
