@@ -29,7 +29,7 @@ namespace DrawToolsLib
         const double dimFontSize = 12;
 
         /// <summary>
-        /// The stroke of exported texts, as 003 exports its anchor numbers.
+        /// The stroke of exported texts, as GraphicsAnchorGroup exports its anchor numbers.
         /// </summary>
         const double textStrokeThickness = 0.1;
 
