@@ -41,19 +41,19 @@ namespace GARSARIX.MergedReport {
 
 				// Characters not allowed in Windows file names become '_', e.g. "A/1" gives
 				// "Pos_A_1.png"; names differing only in these characters write the same file.
-				var p = Pos2Draw.Name;
-				p = p.Replace('\\', '_');
-				p = p.Replace('/', '_');
-				p = p.Replace(':', '_');
-				p = p.Replace('*', '_');
-				p = p.Replace('?', '_');
-				p = p.Replace('"', '_');
-				p = p.Replace('<', '_');
-				p = p.Replace('>', '_');
-				p = p.Replace('|', '_');
+				var posName = Pos2Draw.Name;
+				posName = posName.Replace('\\', '_');
+				posName = posName.Replace('/', '_');
+				posName = posName.Replace(':', '_');
+				posName = posName.Replace('*', '_');
+				posName = posName.Replace('?', '_');
+				posName = posName.Replace('"', '_');
+				posName = posName.Replace('<', '_');
+				posName = posName.Replace('>', '_');
+				posName = posName.Replace('|', '_');
 
 
-				path = Path.Combine(imagePathRoot, string.Format("Pos_{0}.{1}", p, "png"));
+				path = Path.Combine(imagePathRoot, string.Format("Pos_{0}.{1}", posName, "png"));
 				Viewports[0].WriteToFileRaster(1f, path, System.Drawing.Imaging.ImageFormat.Png, false, true);
 				Pos2Draw.Geometry.ImagePath = path;
 
