@@ -124,8 +124,7 @@ namespace GARSARIX.MergedReport
 
 	    private void CheckSort_Unchecked(object sender, RoutedEventArgs e)
 	    {
-		    var pList = new ObservableCollection<ReportPos>(this.mrViewModel.PostionsToUse);
-		   this.projects[0].PostionsToUse = pList;
+		    this.projects[0].PostionsToUse = new ObservableCollection<ReportPos>(this.mrViewModel.PostionsToUse);
 		    this.PosTreeView.ItemsSource = new List<ProjectToReport>(this.projects);
 		    this.PosTreeView.ExpandAll();
 	    }
