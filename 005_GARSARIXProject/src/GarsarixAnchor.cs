@@ -342,83 +342,83 @@ namespace GARSARIX.Project
         {
             get
             {
-                string btmp = "";
+                string name = "";
 
                 switch (anchorType)
                 {
                     case EAnchorType.TFIXX_GV:
                         {
-                            btmp += "T-FIXX GV";
+                            name += "T-FIXX GV";
                         }
                         break;
                     case EAnchorType.TFIXX_A4:
                         {
-                            btmp += "T-FIXX A4";
+                            name += "T-FIXX A4";
                         }
                         break;
                     case EAnchorType.BOLT_1988_GV:
                         {
-                            btmp += "1988 GV";
+                            name += "1988 GV";
                         }
                         break;
                     case EAnchorType.BOLT_1988_FV:
                         {
-                            btmp += "1988 FV";
+                            name += "1988 FV";
                         }
                         break;
                     case EAnchorType.BOLT_1988_A4_50:
                         {
-                            btmp += "1988 A4-50";
+                            name += "1988 A4-50";
                         }
                         break;
                     case EAnchorType.BOLT_1988_A4_80:
                         {
-                            btmp += "1988 A4-80 (bolt 8.8 FV)";
+                            name += "1988 A4-80 (bolt 8.8 FV)";
                         }
                         break;
                     case EAnchorType.BOLT_1988_A4_80_BOLT_A4:
                         {
-                            btmp += "1988 A4-80 (bolt A4-80)";
+                            name += "1988 A4-80 (bolt A4-80)";
                         }
                         break;
                     case EAnchorType.BOLT_1985_GV:
                         {
-                            btmp += "1985 GV";
+                            name += "1985 GV";
                         }
                         break;
                     case EAnchorType.PLATE_1980_GV:
                         {
-                            btmp += "1980-P GV";
+                            name += "1980-P GV";
                         }
                         break;
                     case EAnchorType.PLATE_1980_FV:
                         {
-                            btmp += "1980-P FV";
+                            name += "1980-P FV";
                         }
                         break;
                     case EAnchorType.PLATE_1980_A4_80:
                         {
-                            btmp += "1980-P A4-80";
+                            name += "1980-P A4-80";
                         }
                         break;
                     case EAnchorType.HAB_H:
                         {
-                            btmp += "HAB H";
+                            name += "HAB H";
                         }
                         break;
                     case EAnchorType.TWS_GV:
                         {
-                            btmp += "TWS GV";
+                            name += "TWS GV";
                         }
                         break;
                     default:
                         return "";
                 }
 
-                btmp += " " + Thread;
-                btmp += "x" + this.length[Linear.mm].ToString("#");
+                name += " " + Thread;
+                name += "x" + this.length[Linear.mm].ToString("#");
 
-                return btmp;
+                return name;
             }
         }
         /// <summary>
@@ -429,73 +429,73 @@ namespace GARSARIX.Project
         {
             get
             {
-                var sa = "TAB_";
+                var tabName = "TAB_";
 
                 switch (anchorType)
                 {
                     case EAnchorType.TFIXX_GV:
                         {
-                            sa += "TFIXX_GV";
+                            tabName += "TFIXX_GV";
                         }
                         break;
                     case EAnchorType.TFIXX_A4:
                         {
-                            sa += "TFIXX_A4";
+                            tabName += "TFIXX_A4";
                         }
                         break;
                     case EAnchorType.BOLT_1988_GV:
                         {
-                            sa += "1988_GV";
+                            tabName += "1988_GV";
                         }
                         break;
                     case EAnchorType.BOLT_1988_FV:
                         {
-                            sa += "1988_FV";
+                            tabName += "1988_FV";
                         }
                         break;
                     case EAnchorType.BOLT_1988_A4_50:
                         {
-                            sa += "1988_A4_50";
+                            tabName += "1988_A4_50";
                         }
                         break;
                     case EAnchorType.BOLT_1988_A4_80:
                         {
-                            sa += "1988_A4_80";
+                            tabName += "1988_A4_80";
                         }
                         break;
                     case EAnchorType.BOLT_1985_GV:
                         {
-                            sa += "1985_GV";
+                            tabName += "1985_GV";
                         }
                         break;
                     case EAnchorType.PLATE_1980_GV:
                         {
-                            sa += "1980_GV";
+                            tabName += "1980_GV";
                         }
                         break;
                     case EAnchorType.PLATE_1980_FV:
                         {
-                            sa += "1980_FV";
+                            tabName += "1980_FV";
                         }
                         break;
                     case EAnchorType.PLATE_1980_A4_80:
                         {
-                            sa += "1980_A4_80";
+                            tabName += "1980_A4_80";
                         }
                         break;
                     case EAnchorType.BOLT_1988_A4_80_BOLT_A4:
                         {
-                            sa += "1988_A4_80_BOLT_A4";
+                            tabName += "1988_A4_80_BOLT_A4";
                         }
                         break;
                     case EAnchorType.HAB_H:
                         {
-                            sa += "HAB_H";
+                            tabName += "HAB_H";
                         }
                         break;
                     case EAnchorType.TWS_GV:
                         {
-                            sa += "TWS_GV";
+                            tabName += "TWS_GV";
                         }
                         break;
 
@@ -503,7 +503,7 @@ namespace GARSARIX.Project
                         return "";
                 }
 
-                return sa;
+                return tabName;
             }
         }
 
