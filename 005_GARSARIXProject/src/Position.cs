@@ -365,26 +365,26 @@ namespace GARSARIX.Project
 				if (curLoad == null) return false;
 				else
 				{
-					Vector centroi = new Vector();
-					Vector anchroi = new Vector();
+					Vector boxCentre = new Vector();
+					Vector anchorMean = new Vector();
 					int iNoAnchors = Geometry.AnchorPts.Count;
-					double middx = 0, middy = 0;
+					double sumX = 0, sumY = 0;
 
 					// A zero-size rectangle at the first anchor point, grown by Union, so the box
 					// never includes the origin unless an anchor lies there.
-					Rect rAncho = new Rect(Geometry.AnchorPts[0], Geometry.AnchorPts[0]);
+					Rect anchorBox = new Rect(Geometry.AnchorPts[0], Geometry.AnchorPts[0]);
 					for (int i = 0; i < iNoAnchors; i++)
 					{
-						middx += Geometry.AnchorPts[i].X;
-						middy += Geometry.AnchorPts[i].Y;
-						rAncho.Union(Geometry.AnchorPts[i]);
+						sumX += Geometry.AnchorPts[i].X;
+						sumY += Geometry.AnchorPts[i].Y;
+						anchorBox.Union(Geometry.AnchorPts[i]);
 					}
-					centroi.X = (rAncho.Left + rAncho.Right) / 2;
-					centroi.Y = (rAncho.Top + rAncho.Bottom) / 2;
-					anchroi.X = middx / iNoAnchors;
-					anchroi.Y = middy / iNoAnchors;
-					double offcx = Math.Abs(anchroi.X - centroi.X);
-					double offcy = Math.Abs(anchroi.Y - centroi.Y);
+					boxCentre.X = (anchorBox.Left + anchorBox.Right) / 2;
+					boxCentre.Y = (anchorBox.Top + anchorBox.Bottom) / 2;
+					anchorMean.X = sumX / iNoAnchors;
+					anchorMean.Y = sumY / iNoAnchors;
+					double offcx = Math.Abs(anchorMean.X - boxCentre.X);
+					double offcy = Math.Abs(anchorMean.Y - boxCentre.Y);
 					// Offsets up to this tolerance count as centred, so rounding in symmetric
 					// layouts does not report biaxial bending.
 					double eps = 0.001;
