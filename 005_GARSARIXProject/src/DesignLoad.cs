@@ -43,7 +43,7 @@ namespace GARSARIX.Project
             this.Mz = new MeasurementProperty<PointMoment>("Mz");
             this.Type = ELoadType.STATIC;
             // A fire load always exists after construction, because GetXMLValues and SetXMLValues
-            // cast and use it without a null check.
+            // use it without a null check.
             this.Fireload = new FireLoad();
         }
         /// <summary>
@@ -332,7 +332,7 @@ namespace GARSARIX.Project
             sbValues.Append(XML.ValueString("Type", this.m_type.ToString()));
             // Fire data is written only for Design loads. A Cold load round-trips without it.
             if (this.Type == ELoadType.FIRE)
-                sbValues.Append(((IDataXMLValues)this.m_fireload).GetXMLValues());
+                sbValues.Append(this.m_fireload.GetXMLValues());
             sbValues.Append("</Load>");
             return sbValues.ToString();
         }
@@ -360,7 +360,7 @@ namespace GARSARIX.Project
             // Fire data is read only when the loaded type is Design. For other types the existing
             // fire load keeps its previous values.
             if (this.m_type == ELoadType.FIRE)
-                ((IDataXMLValues)this.m_fireload).SetXMLValues(xmlNode.SelectSingleNode("FireLoad"));
+                this.m_fireload.SetXMLValues(xmlNode.SelectSingleNode("FireLoad"));
             // Derived classes read their extra children here, after all base values are in place.
             this.xmlValues(xmlNode);
         }

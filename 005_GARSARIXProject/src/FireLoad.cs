@@ -93,7 +93,7 @@ namespace GARSARIX.Project
             info.SetType(GetType());
 
             // The enum is boxed and added as an object, then read back with typeof(FireDuration).
-            info.AddValue(nameof(Duration), (object) duration);
+            info.AddValue(nameof(Duration), duration);
             info.AddValue(nameof(Multiside), multiside);
         }
 

@@ -39,7 +39,7 @@ namespace GARSARIX.Project
             // Row and Column data
             ARow = 2;
             ACol = 2;
-            Edges = (int)Side.Left;
+            Edges = Side.Left;
             // The field already holds TriTriRadial, so this assignment changes nothing and builds
             // no anchors or holes; the lists are filled by hand below. A real layout change reads
             // R1 and R2, which is why they are created first.
@@ -1451,7 +1451,7 @@ namespace GARSARIX.Project
             isRight = ((Edges & (short)Side.Right) == (short)Side.Right);
             isTop = ((Edges & (short)Side.Top) == (short)Side.Top);
 
-            double minCh = ((int)(Edges & (short)Side.Bottom) == (short)Side.Bottom ? C1[Linear.mm] : double.MaxValue);
+            double minCh = ((Edges & (short)Side.Bottom) == (short)Side.Bottom ? C1[Linear.mm] : double.MaxValue);
             minCh = (isRight ? Math.Min(C2[Linear.mm], minCh) : minCh);
             minCh = (isTop ? Math.Min(C3[Linear.mm], minCh) : minCh);
             minCh = (isLeft ? Math.Min(C4[Linear.mm], minCh) : minCh);

@@ -738,14 +738,13 @@ namespace GARSARIX.Project
 
         /// <summary>
         /// Two results are equal when their XML text matches. Failure modes, messages, VedBoltMax
-        /// and PermittedMaxUtilisation take no part in the comparison. obj must also implement
-        /// IDataXMLValues, or the cast throws InvalidCastException.
+        /// and PermittedMaxUtilisation take no part in the comparison.
         /// </summary>
         public bool Equals(IResults obj)
         {
             if (obj == null) return false;
 
-            return string.Equals(this.GetXMLValues(), ((IDataXMLValues)obj).GetXMLValues());
+            return string.Equals(this.GetXMLValues(), obj.GetXMLValues());
         }
 
         #endregion
