@@ -54,10 +54,9 @@ namespace GARSARIX.Project
         {
             Pointloads = new NotifyPropertyChangedList<IDesignLoad>();
 
-            var pointloads = (INotifyPropertyChangedList<IDesignLoad>) info.GetValue("Pointloads",
-                typeof(INotifyPropertyChangedList<IDesignLoad>));
             // Assigning through the property subscribes to the deserialized list's change events.
-            Pointloads = pointloads;
+            Pointloads = (INotifyPropertyChangedList<IDesignLoad>) info.GetValue("Pointloads",
+                typeof(INotifyPropertyChangedList<IDesignLoad>));
         }
 
         #endregion
@@ -93,9 +92,7 @@ namespace GARSARIX.Project
 
         public void AddDesignLoad()
         {
-            IDesignLoad designLoad = new DesignLoad();
-
-            Pointloads.Add(designLoad);
+            Pointloads.Add(new DesignLoad());
         }
 
         /// <summary>
