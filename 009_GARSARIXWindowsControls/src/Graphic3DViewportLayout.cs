@@ -67,14 +67,14 @@ namespace GARSARIX.Windows.Controls
             {
                 //These two fields must be NonPublic to avoid .NET Security error 
                 //https://support.microsoft.com/en-us/kb/2698981
-                FieldInfo pixelsPerDip_FieldInfo = typeof(System.Windows.Window).GetField(
+                FieldInfo actualLeftFieldInfo = typeof(System.Windows.Window).GetField(
                     "_actualLeft", BindingFlags.NonPublic | BindingFlags.Instance);
-                FieldInfo pixelsPerDipY_FieldInfo = typeof(System.Windows.Window).GetField(
+                FieldInfo actualTopFieldInfo = typeof(System.Windows.Window).GetField(
                     "_actualTop", BindingFlags.NonPublic | BindingFlags.Instance);
 
                 return new Point(
-                             (double)pixelsPerDip_FieldInfo.GetValue(window),
-                             (double)pixelsPerDipY_FieldInfo.GetValue(window));
+                             (double)actualLeftFieldInfo.GetValue(window),
+                             (double)actualTopFieldInfo.GetValue(window));
             }
             //Window sizes are not maximized 
             return new Point(window.Left, window.Top);
@@ -312,7 +312,7 @@ namespace GARSARIX.Windows.Controls
                     inputDialog.Dimtext = dimToEdit.TextOverride;
                 // The old distance is captured before the dialog. The SX and SY cases need the
                 // difference between the new and old spacing, not the new value itself.
-                double DoubleString = dimToEdit.Distance;
+                double oldDistance = dimToEdit.Distance;
 
                 inputDialog.ShowDialog();
                 if (inputDialog.DialogResult.HasValue && inputDialog.DialogResult.Value)
@@ -363,16 +363,16 @@ namespace GARSARIX.Windows.Controls
                                     model.R2 = (value - height) / 2;
                                     break;
                                 case "SX1":
-                                    UpdateSXAt(1, value - DoubleString);
+                                    UpdateSXAt(1, value - oldDistance);
                                     break;
                                 case "SX2":
-                                    UpdateSXAt(2, value - DoubleString);
+                                    UpdateSXAt(2, value - oldDistance);
                                     break;
                                 case "SY1":
-                                    UpdateSYAt(1, value - DoubleString);
+                                    UpdateSYAt(1, value - oldDistance);
                                     break;
                                 case "SY2":
-                                    UpdateSYAt(2, value - DoubleString);
+                                    UpdateSYAt(2, value - oldDistance);
                                     break;
                                 case "BaseH":
                                     model.BaseThick = value;
