@@ -204,8 +204,8 @@ namespace GARSARIX.Windows.Controls
             if (value != null &&
                 value is Boolean)
             {
-                Boolean isZTVINgtype = (Boolean)value;
-                if (isZTVINgtype)
+                Boolean isFireType = (Boolean)value;
+                if (isFireType)
                     return ELoadType.FIRE;
                 else
                     return ELoadType.STATIC;
