@@ -62,13 +62,13 @@ namespace GARSARIX.Windows.Controls
             // Both textures are read from pack resources of the GARSARIX.Windows.Controls
             // assembly.
             System.Windows.Resources.StreamResourceInfo src = System.Windows.Application.GetResourceStream(new Uri("pack://application:,,,/GARSARIX.Windows.Controls;component/Images/Textures/txAnkerplatte.jpg"));
-            Bitmap texht = new Bitmap(src.Stream);
+            Bitmap plateTexture = new Bitmap(src.Stream);
             src = System.Windows.Application.GetResourceStream(new Uri("pack://application:,,,/GARSARIX.Windows.Controls;component/Images/Textures/txBeton.jpg"));
             Bitmap obergrund = new Bitmap(src.Stream);
             Material matBeton = new Material(concreteMatName, System.Drawing.Color.FromArgb(100, 100, 100), System.Drawing.Color.White, 1.0f, obergrund);
             matBeton.Density = 0.0025;
             this.Materials.Add(matBeton);
-            Material matMetal = new Material(metalMatName, System.Drawing.Color.FromArgb(100, 100, 100), System.Drawing.Color.White, 1.0f, texht);
+            Material matMetal = new Material(metalMatName, System.Drawing.Color.FromArgb(100, 100, 100), System.Drawing.Color.White, 1.0f, plateTexture);
             matMetal.Density = 0.0078;
             this.Materials.Add(matMetal);
             this.TextStyles.Add(new TextStyle("Arial", "Arial", System.Drawing.FontStyle.Regular, 1.0));
@@ -644,7 +644,7 @@ namespace GARSARIX.Windows.Controls
                 //anchor points arrangement inside outline
                 double dx = (anchorBounds.Left + anchorBounds.Right) / 2;
                 double dy = (anchorBounds.Top + anchorBounds.Bottom) / 2;
-                List<Point2D> tmpAnchorPts = new List<Point2D>();
+                List<Point2D> centredAnchorPts = new List<Point2D>();
                 // Starting from an empty rect at (0,0) changes nothing, because the centred box
                 // always contains the origin.
                 Rect newAnchorBounds = new Rect(0, 0, 0, 0);
@@ -653,10 +653,10 @@ namespace GARSARIX.Windows.Controls
                     // Anchors are shifted so the centre of their bounding box lies at the origin,
                     // and Y is mirrored (dy − Y). Everything placed below, including the arrows
                     // and axes at x = 0 and y = 0, is relative to that centre.
-                    tmpAnchorPts.Add(new Point2D((Pos2Draw.Geometry.AnchorPts[cnt].X - dx), (dy - Pos2Draw.Geometry.AnchorPts[cnt].Y)));
+                    centredAnchorPts.Add(new Point2D((Pos2Draw.Geometry.AnchorPts[cnt].X - dx), (dy - Pos2Draw.Geometry.AnchorPts[cnt].Y)));
                     newAnchorBounds.Union(new System.Windows.Point(Pos2Draw.Geometry.AnchorPts[cnt].X - dx, dy - Pos2Draw.Geometry.AnchorPts[cnt].Y));
                 }
-                sortedXAnchorPts = new List<Point2D>(tmpAnchorPts);
+                sortedXAnchorPts = new List<Point2D>(centredAnchorPts);
                 sortedXAnchorPts.Sort(xycompare);
                 sortedYAnchorPts = new List<Point2D>(sortedXAnchorPts);
                 sortedYAnchorPts.Sort(yxcompare);
@@ -698,8 +698,8 @@ namespace GARSARIX.Windows.Controls
                         // of radius 6.
                         if (Pos2Draw.Geometry.HolePts.Count > i && Pos2Draw.Geometry.HolePts[i].Length >= 0.5)
                         {
-                            Point3D LeftPt = new Point3D(tmpAnchorPts[i].X, tmpAnchorPts[i].Y, b_th);
-                            Point3D RightPt = new Point3D(tmpAnchorPts[i].X, tmpAnchorPts[i].Y, b_th);
+                            Point3D LeftPt = new Point3D(centredAnchorPts[i].X, centredAnchorPts[i].Y, b_th);
+                            Point3D RightPt = new Point3D(centredAnchorPts[i].X, centredAnchorPts[i].Y, b_th);
 
                             if (Math.Abs(Pos2Draw.Geometry.HolePts[i].X) > 0.5)
                             {
@@ -762,7 +762,7 @@ namespace GARSARIX.Windows.Controls
                         }
                         else
                         {
-                            Circle anchorCutShape = new Circle(tmpAnchorPts[i].X, tmpAnchorPts[i].Y, b_th, holeRadius);
+                            Circle anchorCutShape = new Circle(centredAnchorPts[i].X, centredAnchorPts[i].Y, b_th, holeRadius);
                             anchorCutShapes[i] = anchorCutShape;
 
                             if (Pos2Draw.IsToFillHoles == true)
@@ -771,7 +771,7 @@ namespace GARSARIX.Windows.Controls
                                 // hole of radius 6 in a plate 10 thick.
                                 Mesh anchorCutMesh = Mesh.CreateCylinder(holeRadius + 4, shapeDepth + 0.1, 64);
                                 double normalRiseHeight = (Pos2Draw.Geometry.IsStandOff) ? b_th + Pos2Draw.Geometry.Lever[Linear.mm] : b_th;
-                                Translation t = new Translation(tmpAnchorPts[i].X, tmpAnchorPts[i].Y, normalRiseHeight);
+                                Translation t = new Translation(centredAnchorPts[i].X, centredAnchorPts[i].Y, normalRiseHeight);
                                 anchorCutMesh.TransformBy(t);
                                 Entities.Add(anchorCutMesh, "Default", cutShapeColor);
 
@@ -787,11 +787,11 @@ namespace GARSARIX.Windows.Controls
                     buildRegionList.AddRange(anchorCutShapes);
                     Region finalCut = new Region(buildRegionList);
 
-                    Mesh m0 = finalCut.ConvertToMesh(0.15, Mesh.natureType.Plain);
-                    m0.ExtrudePlanar(new Vector3D(0, 0, shapeDepth));
+                    Mesh plateMesh = finalCut.ConvertToMesh(0.15, Mesh.natureType.Plain);
+                    plateMesh.ExtrudePlanar(new Vector3D(0, 0, shapeDepth));
                     if (Pos2Draw.Geometry.IsStandOff && (Pos2Draw.Geometry.AnchorGroupLayoutNr != AnchorGroupLayout.None))
                     {
-                        m0.Translate(new Vector3D(0, 0, Pos2Draw.Geometry.Lever[Linear.mm]));
+                        plateMesh.Translate(new Vector3D(0, 0, Pos2Draw.Geometry.Lever[Linear.mm]));
 
                         // Under a raised plate, a solid block of Lever height fills the gap when
                         // Mx or My is non-zero, or when Nd is negative and the anchor centroid is
@@ -802,14 +802,14 @@ namespace GARSARIX.Windows.Controls
                             || ((Pos2Draw.Loads.ActiveLoad.Nd[Pointload.kN] < 0) && (Eccentricity.Length > 0.001)))
                         {
                             Region extrudeEmptyfinalCutReg = new Region(buildRegionList);
-                            Mesh m2l = extrudeEmptyfinalCutReg.ConvertToMesh(0.15, Mesh.natureType.Plain);
-                            m2l.ExtrudePlanar(new Vector3D(0, 0, Pos2Draw.Geometry.Lever[Linear.mm]));
-                            m2l.Selectable = false;
-                            Entities.Add(m2l, "Default", cutShapeColor);
+                            Mesh leverBlockMesh = extrudeEmptyfinalCutReg.ConvertToMesh(0.15, Mesh.natureType.Plain);
+                            leverBlockMesh.ExtrudePlanar(new Vector3D(0, 0, Pos2Draw.Geometry.Lever[Linear.mm]));
+                            leverBlockMesh.Selectable = false;
+                            Entities.Add(leverBlockMesh, "Default", cutShapeColor);
                         }
                     }
-                    m0.Selectable = false;
-                    AddEntityWithMaterial(ref m0, metalMatName);
+                    plateMesh.Selectable = false;
+                    AddEntityWithMaterial(ref plateMesh, metalMatName);
                 }
                 else
                     shapeDepth = 0;
@@ -818,7 +818,7 @@ namespace GARSARIX.Windows.Controls
                 for (int cnt = 0; cnt < Pos2Draw.Geometry.AnchorPts.Count; cnt++)
                 {
                     Mesh cm = MakeCylinder(8, 8, 64);
-                    Translation t = new Translation(tmpAnchorPts[cnt].X, tmpAnchorPts[cnt].Y, b_th + shapeDepth);
+                    Translation t = new Translation(centredAnchorPts[cnt].X, centredAnchorPts[cnt].Y, b_th + shapeDepth);
                     cm.TransformBy(t);
                     cm.Selectable = false;
                     if (Pos2Draw.Geometry.IsStandOff)
@@ -835,7 +835,7 @@ namespace GARSARIX.Windows.Controls
                                 (Pos2Draw.Loads.ActiveLoad.Nd[Pointload.kN] >= 0 || Eccentricity.Length < 0.001)))
                         {
                             Mesh cm1 = MakeCylinder(holeRadius, Pos2Draw.Geometry.Lever[Linear.mm] + shapeDepth, 64);
-                            t = new Translation(tmpAnchorPts[cnt].X, tmpAnchorPts[cnt].Y, b_th);
+                            t = new Translation(centredAnchorPts[cnt].X, centredAnchorPts[cnt].Y, b_th);
                             cm1.TransformBy(t);
                             cm1.Selectable = false;
                             Entities.Add(cm1, "Default", Color.Red);
@@ -843,32 +843,32 @@ namespace GARSARIX.Windows.Controls
                     }
                     Entities.Add(cm, "Default", Color.Red);
                     // Anchor numbers are 1-based and follow the order of AnchorPts, since
-                    // tmpAnchorPts keeps that order.
-                    Text labelText = new Text(Plane.XY, new Point3D(tmpAnchorPts[cnt].X + 5, tmpAnchorPts[cnt].Y - 25, b_th + shapeDepth + 2), (cnt + 1).ToString(), 14);
+                    // centredAnchorPts keeps that order.
+                    Text labelText = new Text(Plane.XY, new Point3D(centredAnchorPts[cnt].X + 5, centredAnchorPts[cnt].Y - 25, b_th + shapeDepth + 2), (cnt + 1).ToString(), 14);
                     labelText.Selectable = false;
                     if (Pos2Draw.Geometry.IsStandOff)
                         labelText.Translate(new Vector3D(0, 0, Pos2Draw.Geometry.Lever[Linear.mm]));
                     Entities.Add(labelText, "Default", Color.White);
                 }
-                // ray is the working height for arrows, axes and dimensions: the drawn concrete
-                // top, plus Lever for stand-off.
-                double ray = b_th;
+                // The working height for arrows, axes and dimensions: the drawn concrete top, plus
+                // Lever for stand-off.
+                double workingHeight = b_th;
                 if (Pos2Draw.Geometry.IsStandOff)
-                    ray += Pos2Draw.Geometry.Lever[Linear.mm];
-                createArrowNd(ray);
+                    workingHeight += Pos2Draw.Geometry.Lever[Linear.mm];
+                createArrowNd(workingHeight);
                 // Vx and Mx start from the concrete's larger X, and Vy and My from its larger Y,
                 // so they begin outside the concrete.
-                createArrowVx(right, ray);
-                createArrowVy(bottom, ray);
-                createArrowMx(right, ray);
-                createArrowMy(bottom, ray);
-                createArrowMz(ray);
-                createXAxis(right, ray);
-                createYAxis(bottom, ray);
-                createZAxis(ray);
+                createArrowVx(right, workingHeight);
+                createArrowVy(bottom, workingHeight);
+                createArrowMx(right, workingHeight);
+                createArrowMy(bottom, workingHeight);
+                createArrowMz(workingHeight);
+                createXAxis(right, workingHeight);
+                createYAxis(bottom, workingHeight);
+                createZAxis(workingHeight);
 
                 //Dimensions
-                Point3D zead = new Point3D(left, bottom, ray);
+                Point3D zead = new Point3D(left, bottom, workingHeight);
                 Plane plane = Plane.XY;
                 plane.Origin = zead;
 
@@ -880,12 +880,12 @@ namespace GARSARIX.Windows.Controls
                 double c3_textPos = ((rightNoOffset - left) < safeDistance) ? (rightNoOffset - (safeDistance * 2)) : left - safeDistance;
                 double c2_textPos = ((bottomNoOffset - top) < safeDistance) ? (bottomNoOffset - (safeDistance * 2)) : top - safeDistance;
 
-                var ndc3x = MakeLinearDim(plane, new Point3D(left, top, ray), new Point3D(newAnchorBounds.Left, newAnchorBounds.Top, ray), new Point3D((newAnchorBounds.Left + left) / 2, c2_textPos, ray), "C3", Pos2Draw.GarsarixAnchor.Cmin, Pos2Draw.Geometry.C3[Linear.mm], textHeight);
+                var ndc3x = MakeLinearDim(plane, new Point3D(left, top, workingHeight), new Point3D(newAnchorBounds.Left, newAnchorBounds.Top, workingHeight), new Point3D((newAnchorBounds.Left + left) / 2, c2_textPos, workingHeight), "C3", Pos2Draw.GarsarixAnchor.Cmin, Pos2Draw.Geometry.C3[Linear.mm], textHeight);
                 ndc3x.Selectable = true;
                 Entities.Add(ndc3x, "Default");
                 if (((Pos2Draw.Geometry.Edges & 1) == 1) && Pos2Draw.Geometry.IsStandOff)
                 {
-                    Line l = new Line(new Point3D(left, top, ray), new Point3D(left, top, b_th));
+                    Line l = new Line(new Point3D(left, top, workingHeight), new Point3D(left, top, b_th));
                     l.Selectable = false;
                     Entities.Add(l, "Default");
                 }
@@ -905,8 +905,8 @@ namespace GARSARIX.Windows.Controls
                             continue;
                         }
                         string textPrefix = string.Format("SX{0}", seq);
-                        var x_sdim = MakeLinearDim(plane, new Point3D(sortedXAnchorPts[i].X, newAnchorBounds.Top, ray), new Point3D(sortedXAnchorPts[j].X, newAnchorBounds.Top, ray),
-                                            new Point3D((sortedXAnchorPts[i].X + sortedXAnchorPts[j].X) / 2, c2_textPos, ray), textPrefix, Pos2Draw.GarsarixAnchor.Smin, Math.Abs(sortedXAnchorPts[j].X - sortedXAnchorPts[i].X), textHeight);
+                        var x_sdim = MakeLinearDim(plane, new Point3D(sortedXAnchorPts[i].X, newAnchorBounds.Top, workingHeight), new Point3D(sortedXAnchorPts[j].X, newAnchorBounds.Top, workingHeight),
+                                            new Point3D((sortedXAnchorPts[i].X + sortedXAnchorPts[j].X) / 2, c2_textPos, workingHeight), textPrefix, Pos2Draw.GarsarixAnchor.Smin, Math.Abs(sortedXAnchorPts[j].X - sortedXAnchorPts[i].X), textHeight);
                         x_sdim.Selectable = true;
                         Entities.Add(x_sdim, "Default");
                         seq += 1;
@@ -916,13 +916,13 @@ namespace GARSARIX.Windows.Controls
                         break;
                     }
                 }
-                var ndc1x = MakeLinearDim(plane, new Point3D(right, top, ray), new Point3D(newAnchorBounds.Right, newAnchorBounds.Top, ray), new Point3D((newAnchorBounds.Right + right) / 2, c2_textPos, ray), "C1", Pos2Draw.GarsarixAnchor.Cmin, Pos2Draw.Geometry.C1[Linear.mm], textHeight);
+                var ndc1x = MakeLinearDim(plane, new Point3D(right, top, workingHeight), new Point3D(newAnchorBounds.Right, newAnchorBounds.Top, workingHeight), new Point3D((newAnchorBounds.Right + right) / 2, c2_textPos, workingHeight), "C1", Pos2Draw.GarsarixAnchor.Cmin, Pos2Draw.Geometry.C1[Linear.mm], textHeight);
                 ndc1x.Selectable = true;
                 Entities.Add(ndc1x, "Default");
 
                 if (((Pos2Draw.Geometry.Edges & 2) == 2) && Pos2Draw.Geometry.IsStandOff)
                 {
-                    Line l = new Line(new Point3D(right, top, ray), new Point3D(right, top, b_th));
+                    Line l = new Line(new Point3D(right, top, workingHeight), new Point3D(right, top, b_th));
                     l.Selectable = false;
                     Entities.Add(l, "Default");
                 }
@@ -931,20 +931,20 @@ namespace GARSARIX.Windows.Controls
                 {
                     // The minimum passed is the anchor box width and the value is that width plus
                     // 2·R1, so this turns red only for a negative R1.
-                    var sdr1x = MakeLinearDim(plane, new Point3D(rightNoOffset, bottomNoOffset, ray + shapeDepth), new Point3D(leftNoOffset, bottomNoOffset, ray + shapeDepth), new Point3D((rightNoOffset + leftNoOffset) / 2, bottomNoOffset - safeDistance, ray + shapeDepth), "R1", newAnchorBounds.Width, (leftNoOffset - rightNoOffset), textHeight);
+                    var sdr1x = MakeLinearDim(plane, new Point3D(rightNoOffset, bottomNoOffset, workingHeight + shapeDepth), new Point3D(leftNoOffset, bottomNoOffset, workingHeight + shapeDepth), new Point3D((rightNoOffset + leftNoOffset) / 2, bottomNoOffset - safeDistance, workingHeight + shapeDepth), "R1", newAnchorBounds.Width, (leftNoOffset - rightNoOffset), textHeight);
                     sdr1x.Selectable = true;
                     Entities.Add(sdr1x, "Default");
                 }
                 // Rotating the plane 90° about Z makes the following dimensions measure along Y.
                 plane.Rotate(Utility.DegToRad(90), Vector3D.AxisZ, Point3D.Origin);
 
-                var ndc4y = MakeLinearDim(plane, new Point3D(left, bottom, ray), new Point3D(newAnchorBounds.Left, newAnchorBounds.Bottom, ray), new Point3D(c3_textPos, (newAnchorBounds.Bottom + bottom) / 2, ray), "C4", Pos2Draw.GarsarixAnchor.Cmin, Pos2Draw.Geometry.C4[Linear.mm], textHeight);
+                var ndc4y = MakeLinearDim(plane, new Point3D(left, bottom, workingHeight), new Point3D(newAnchorBounds.Left, newAnchorBounds.Bottom, workingHeight), new Point3D(c3_textPos, (newAnchorBounds.Bottom + bottom) / 2, workingHeight), "C4", Pos2Draw.GarsarixAnchor.Cmin, Pos2Draw.Geometry.C4[Linear.mm], textHeight);
                 ndc4y.Selectable = true;
                 Entities.Add(ndc4y, "Default");
 
                 if (((Pos2Draw.Geometry.Edges & 4) == 4) && Pos2Draw.Geometry.IsStandOff)
                 {
-                    Line l = new Line(new Point3D(left, bottom, ray), new Point3D(left, bottom, b_th));
+                    Line l = new Line(new Point3D(left, bottom, workingHeight), new Point3D(left, bottom, b_th));
                     l.Selectable = false;
                     Entities.Add(l, "Default");
                 }
@@ -963,9 +963,9 @@ namespace GARSARIX.Windows.Controls
                         }
                         string textPrefix = string.Format("SY{0}", seq);
                         var y_sdim = MakeLinearDim(plane,
-                                    new Point3D(newAnchorBounds.Left, sortedYAnchorPts[i].Y, ray),
-                                    new Point3D(newAnchorBounds.Left, sortedYAnchorPts[j].Y, ray),
-                                    new Point3D(c3_textPos, (sortedYAnchorPts[i].Y + sortedYAnchorPts[j].Y) / 2, ray), textPrefix, Pos2Draw.GarsarixAnchor.Smin, Math.Abs(sortedYAnchorPts[i].Y - sortedYAnchorPts[j].Y), textHeight);
+                                    new Point3D(newAnchorBounds.Left, sortedYAnchorPts[i].Y, workingHeight),
+                                    new Point3D(newAnchorBounds.Left, sortedYAnchorPts[j].Y, workingHeight),
+                                    new Point3D(c3_textPos, (sortedYAnchorPts[i].Y + sortedYAnchorPts[j].Y) / 2, workingHeight), textPrefix, Pos2Draw.GarsarixAnchor.Smin, Math.Abs(sortedYAnchorPts[i].Y - sortedYAnchorPts[j].Y), textHeight);
                         y_sdim.Selectable = true;
                         Entities.Add(y_sdim, "Default");
                         seq += 1;
@@ -973,20 +973,20 @@ namespace GARSARIX.Windows.Controls
                         break;
                     }
                 }
-                var ndc2y = MakeLinearDim(plane, new Point3D(left, top, ray), new Point3D(newAnchorBounds.Left, newAnchorBounds.Top, ray), new Point3D(c3_textPos, (newAnchorBounds.Top + top) / 2, ray), "C2", Pos2Draw.GarsarixAnchor.Cmin, Pos2Draw.Geometry.C2[Linear.mm], textHeight);
+                var ndc2y = MakeLinearDim(plane, new Point3D(left, top, workingHeight), new Point3D(newAnchorBounds.Left, newAnchorBounds.Top, workingHeight), new Point3D(c3_textPos, (newAnchorBounds.Top + top) / 2, workingHeight), "C2", Pos2Draw.GarsarixAnchor.Cmin, Pos2Draw.Geometry.C2[Linear.mm], textHeight);
                 ndc2y.Selectable = true;
                 Entities.Add(ndc2y, "Default");
 
                 if (((Pos2Draw.Geometry.Edges & 8) == 8) && Pos2Draw.Geometry.IsStandOff)
                 {
-                    Line l = new Line(new Point3D(left, top, ray), new Point3D(left, top, b_th));
+                    Line l = new Line(new Point3D(left, top, workingHeight), new Point3D(left, top, b_th));
                     l.Selectable = false;
                     Entities.Add(l, "Default");
                 }
 
                 if (Pos2Draw.Geometry.AnchorGroupLayoutNr != AnchorGroupLayout.None)
                 {
-                    var sdr2y = MakeLinearDim(plane, new Point3D(rightNoOffset, topNoOffset, ray + shapeDepth), new Point3D(rightNoOffset, bottomNoOffset, ray + shapeDepth), new Point3D(rightNoOffset - safeDistance, (topNoOffset + bottomNoOffset) / 2, ray + shapeDepth), "R2", newAnchorBounds.Height, (topNoOffset - bottomNoOffset), textHeight);
+                    var sdr2y = MakeLinearDim(plane, new Point3D(rightNoOffset, topNoOffset, workingHeight + shapeDepth), new Point3D(rightNoOffset, bottomNoOffset, workingHeight + shapeDepth), new Point3D(rightNoOffset - safeDistance, (topNoOffset + bottomNoOffset) / 2, workingHeight + shapeDepth), "R2", newAnchorBounds.Height, (topNoOffset - bottomNoOffset), textHeight);
                     sdr2y.Selectable = true;
                     Entities.Add(sdr2y, "Default");
                 }
