@@ -95,13 +95,11 @@ namespace GARSARIX.Windows.Controls
         }
         protected Mesh MakeBox(double Width, double Depth, double height)
         {
-            Mesh m = devDept.Eyeshot.Entities.Mesh.CreateBox(Width, Depth, height);
-            return m;
+            return devDept.Eyeshot.Entities.Mesh.CreateBox(Width, Depth, height);
         }
         protected Mesh MakeCylinder(double radius, double height, int slices)
         {
-            Mesh m = devDept.Eyeshot.Entities.Mesh.CreateCylinder(radius, height, slices);
-            return m;
+            return devDept.Eyeshot.Entities.Mesh.CreateCylinder(radius, height, slices);
         }
         /// <summary>
         /// The points are taken as a planar polygon and extruded upward along +Z by height.
@@ -341,8 +339,7 @@ namespace GARSARIX.Windows.Controls
                 }
                 // t * r rotates about the origin first and then moves the arrow, so the arrow
                 // built from the origin along +X is turned before it is placed.
-                Transformation mt = t * r;
-                arrow.TransformBy(mt);
+                arrow.TransformBy(t * r);
                 arrow.EntityData = "Nd";
                 Entities.Add(arrow, "Default", arrowcolor);
                 Point3D arrowLabelPos = new Point3D(0, 0, offsetZ + 50 + cylLength + coneLength);
@@ -376,8 +373,7 @@ namespace GARSARIX.Windows.Controls
                     t = new Translation(offsetX + 50 + cylLength + coneLength, 0, offsetZ + 10);
                     r = new Rotation(Math.PI, Vector3D.AxisZ);
                 }
-                Transformation mt = t * r;
-                arrow.TransformBy(mt);
+                arrow.TransformBy(t * r);
                 arrow.EntityData = "Vx";
                 Entities.Add(arrow, "Default", arrowcolor);
                 Point3D arrowLabelPos = new Point3D(offsetX + 50 + cylLength + coneLength, 0, offsetZ + 10);
@@ -408,8 +404,7 @@ namespace GARSARIX.Windows.Controls
                     t = new Translation(0, offsetY + 50 + cylLength + coneLength, offsetZ + 10);
                     r = new Rotation(3 * Math.PI / 2, Vector3D.AxisZ);
                 }
-                Transformation mt = t * r;
-                arrow.TransformBy(mt);
+                arrow.TransformBy(t * r);
                 arrow.EntityData = "Vy";
                 Entities.Add(arrow, "Default", arrowcolor);
                 Point3D arrowLabelPos = new Point3D(0, offsetY + 50 + cylLength + coneLength, offsetZ + 10);
@@ -868,9 +863,8 @@ namespace GARSARIX.Windows.Controls
                 createZAxis(workingHeight);
 
                 //Dimensions
-                Point3D zead = new Point3D(left, bottom, workingHeight);
                 Plane plane = Plane.XY;
-                plane.Origin = zead;
+                plane.Origin = new Point3D(left, bottom, workingHeight);
 
                 double textHeight = 16;
                 const double safeDistance = anchorPointsDistanceToBasementBorder;
@@ -995,11 +989,10 @@ namespace GARSARIX.Windows.Controls
                 // vertically.
                 plane = Plane.ZX;
                 plane.Rotate(Utility.DegToRad(-180), Vector3D.AxisX, Point3D.Origin);
-                double chx = Pos2Draw.MinBasementT;
                 // This is drawn up to the capped b_th but reports Basement.Thickness. A 350 slab
                 // is drawn 200 tall and reads "(350.0)", in red when below MinBasementT.
                 NamedLinearDim baseThick = MakeLinearDim(plane, new Point3D(right, top, 0), new Point3D(right, top, b_th), new Point3D(right + (2 * safeDistance), top, b_th / 2),
-                                                                                "BaseH", chx, Pos2Draw.Basement.Thickness[Linear.mm], textHeight);
+                                                                                "BaseH", Pos2Draw.MinBasementT, Pos2Draw.Basement.Thickness[Linear.mm], textHeight);
                 baseThick.Selectable = true;
                 Entities.Add(baseThick, "Default");
                 if (Pos2Draw.Geometry.IsStandOff)
