@@ -47,7 +47,7 @@ namespace GARSARIX.Windows.Controls
             // Pos2Draw and model.Position have to refer to the same position before any rebuild
             // draws it.
             this.Pos2Draw = model.Position;
-            (model as ViewModelBase).PropertyChanged += OnViewModelPropertyChanged;
+            model.PropertyChanged += OnViewModelPropertyChanged;
         }
         public void setCalcButtonBinding()
         {
