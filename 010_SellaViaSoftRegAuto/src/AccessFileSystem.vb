@@ -21,8 +21,7 @@ Public Class AccessFileSystem
     Public Shared Function BuildDate() As DateTime
         ' This is the assembly file's last-write time in local time, so it changes whenever the
         ' file is rewritten.
-        Dim ret As DateTime = System.IO.File.GetLastWriteTime(System.Reflection.Assembly.GetExecutingAssembly().Location)
-        Return ret
+        Return System.IO.File.GetLastWriteTime(System.Reflection.Assembly.GetExecutingAssembly().Location)
     End Function
     Public Shared Function IsAdministrator() As Boolean
         Dim wp = New WindowsPrincipal(WindowsIdentity.GetCurrent())

@@ -106,9 +106,7 @@ Public Class EmailHandling
     ''' </summary>
     Private Shared Function InstalledOsCulture() As String
 
-        Dim OsCultureInfo As System.Globalization.CultureInfo = System.Globalization.CultureInfo.InstalledUICulture
-
-        Return OsCultureInfo.ToString
+        Return System.Globalization.CultureInfo.InstalledUICulture.ToString
 
     End Function
 

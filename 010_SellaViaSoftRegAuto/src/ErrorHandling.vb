@@ -276,10 +276,8 @@ Public Class ErrorHandling
 
                         _VersionIsNotActiv = True
 
-                        Dim _Return As String = String.Format(My.Resources.Msg_ReplacedByOtherVersion,
-                                                                                   System.Environment.NewLine, _ThisProgram, _ProgrammName, _EmailAddressDalnono)
-
-                        Return _Return
+                        Return String.Format(My.Resources.Msg_ReplacedByOtherVersion,
+                                             System.Environment.NewLine, _ThisProgram, _ProgrammName, _EmailAddressDalnono)
 
                     ElseIf _newVersion.Contains("isNotValid") AndAlso
                         _newVersion.Contains("chooseProgram") Then

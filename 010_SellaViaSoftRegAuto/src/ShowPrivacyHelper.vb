@@ -21,9 +21,7 @@ Public Class ShowPrivacyHelper : Implements IDisposable
     Dim TestFirstTime As Boolean = True
 
     ' Determine if the device is online.
-    Dim _IsOnline_ As Boolean = _Connection.IsOnline
-
-    Select Case _IsOnline_
+    Select Case _Connection.IsOnline
       Case False
         ShowLocalfrmDataPrivacy()
         Exit Select

@@ -94,9 +94,7 @@ Public Class frmDSGVO
 
     Private Function MessageConsentRequiered() As DialogResult
 
-        Dim ret As DialogResult = MessageBox.Show(String.Format(My.Resources.Msg_DSGVO_QuestionRegistraton, Environment.NewLine), _messageBoxTitleDSGVO, MessageBoxButtons.YesNoCancel, MessageBoxIcon.Question)
-
-        Return ret
+        Return MessageBox.Show(String.Format(My.Resources.Msg_DSGVO_QuestionRegistraton, Environment.NewLine), _messageBoxTitleDSGVO, MessageBoxButtons.YesNoCancel, MessageBoxIcon.Question)
 
     End Function
 
@@ -107,9 +105,7 @@ Public Class frmDSGVO
     Private Function CheckConsentRegistrationOnCloseing() As Boolean
 
         If Not _Data.IsConsentRegistration Then
-            Dim dialogResult As DialogResult
-            dialogResult = MessageConsentRequiered()
-            Select Case dialogResult
+            Select Case MessageConsentRequiered()
                 Case System.Windows.Forms.DialogResult.No
                     _Data.IsConsentRegistration = False
                     Return True

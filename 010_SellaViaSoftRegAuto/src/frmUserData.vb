@@ -172,8 +172,7 @@ Public Class frmUserData
     ''' </summary>
     Private Sub Fill_CountryCombo()
         If _UserData IsNot Nothing Then
-            Dim de = New ISO3166Table()
-            _iso = de.TableISO3166
+            _iso = New ISO3166Table().TableISO3166
 
             ' Contains matches any regional variant, for example "de-AT". A neutral "de" without a
             ' hyphen falls to the English names.
