@@ -81,12 +81,12 @@ Public Class Connection
                     authorityFailed = True
                     Return returnValue
                 Catch ex2 As Exception
-                    MessageBox.Show(ex2.Message.ToString, My.Resources.MsgBox_Caption, MessageBoxButtons.OK, MessageBoxIcon.Error)
+                    MessageBox.Show(ex2.Message, My.Resources.MsgBox_Caption, MessageBoxButtons.OK, MessageBoxIcon.Error)
                 End Try
 
             End If
         Catch ex As Exception
-            MessageBox.Show(ex.Message.ToString, My.Resources.MsgBox_Caption, MessageBoxButtons.OK, MessageBoxIcon.Error)
+            MessageBox.Show(ex.Message, My.Resources.MsgBox_Caption, MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
         Return returnValue
     End Function

@@ -191,7 +191,7 @@ Public Class HandleUserData
             Dim fsecurity As FileSystemSecurity = itemFile.GetAccessControl()
             Dim owner As IdentityReference = fsecurity.GetOwner(GetType(IIdentity))
 
-            Return $"{owner.Value.ToString}"
+            Return $"{owner.Value}"
         Else
             ' Callers get this fixed text instead of an exception when the file is missing.
             Return "File not found"
@@ -228,7 +228,7 @@ Public Class HandleUserData
             Try
                 ' FileInfo.Delete does not throw for a missing file; other failures show the
                 ' access-rights message, and the write is still attempted.
-                My.Computer.FileSystem.GetFileInfo(FileName.ToString).Delete()
+                My.Computer.FileSystem.GetFileInfo(FileName).Delete()
             Catch ex As Exception
                 If _log IsNot Nothing Then _log.WriteLogEntry($"XMLSerialize IsNotAdmin - file: {FileName} failed with {ex.Message}", Logging.LogEntryType.Exception_)
                 MsgBox_IdentityNotMappedException(ex)
@@ -291,7 +291,7 @@ Public Class HandleUserData
             End Using
 
             ' Try to delete the file, without checking if it is a permanently protected file (my.computer...)
-            My.Computer.FileSystem.GetFileInfo(FileName.ToString).Delete()
+            My.Computer.FileSystem.GetFileInfo(FileName).Delete()
 
             ' Write the old data back to the same file.
             Using _sw As New StreamWriter(FileName)

@@ -277,7 +277,7 @@ Public Class frmDSGVO
             MessageBox.Show(My.Resources.CreatingEMailFailed, _messageBoxTitleDSGVO, MessageBoxButtons.OK, MessageBoxIcon.Error)
         Catch ex As System.Exception
             _log.WriteLogEntry($"DSGVO  LinkLabelDalnonoSoftware.LinkClicked  {ex.Message}", Logging.LogEntryType.Exception_, "")
-            MessageBox.Show(ex.Message.ToString, _messageBoxTitleDSGVO, MessageBoxButtons.OK, MessageBoxIcon.Error)
+            MessageBox.Show(ex.Message, _messageBoxTitleDSGVO, MessageBoxButtons.OK, MessageBoxIcon.Error)
 
         End Try
 
@@ -315,7 +315,7 @@ Public Class frmDSGVO
             System.Diagnostics.Process.Start(CType(sender, LinkLabel).Text)
         Catch ex As Exception
             _log.WriteLogEntry($"DSGVO  LinkLabel_Web.LinkClicked  {ex.Message}", Logging.LogEntryType.Exception_, "")
-            MessageBox.Show(ex.Message.ToString, My.Resources.MsgBox_Caption, MessageBoxButtons.OK, MessageBoxIcon.Warning)
+            MessageBox.Show(ex.Message, My.Resources.MsgBox_Caption, MessageBoxButtons.OK, MessageBoxIcon.Warning)
 
         End Try
     End Sub

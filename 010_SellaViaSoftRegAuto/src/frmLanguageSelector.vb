@@ -44,7 +44,7 @@ Public Class frmLanguageSelector
     Private Sub LanguageButton_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnDe.Click, btnGb.Click, btnPl.Click, btnCs.Click, btnIT.Click, btnNL.Click, btnFR.Click, btnCHS.Click, btnNO.Click, btnUs.Click, btnEs.Click, btnRu.Click
 
         If sender.tag IsNot Nothing Then
-            Call Setlanguage(CStr(sender.tag).ToString())
+            Call Setlanguage(CStr(sender.tag))
         End If
         Call Close()
 

@@ -92,7 +92,7 @@ Public Class frmRegistration
         ' The build date is the last write time of the assembly file, so copying or rewriting the
         ' file changes it.
         lblBuildDateValue.Text = System.IO.File.GetLastWriteTime(Assembly.GetExecutingAssembly.Location).Date.ToString("yyyy-MM-dd")
-        _btnEmailText = btnEmail.Text.ToString()
+        _btnEmailText = btnEmail.Text
     End Sub
 
     Public Property WindowTransparent() As Boolean
@@ -291,8 +291,8 @@ Public Class frmRegistration
 
             ' erweitertrn Informationen nur im Debugging - Modus anzeigen
             If (System.Diagnostics.Debugger.IsAttached) Then
-                lblDebugCurrentUICultureValue.Text = Thread.CurrentThread.CurrentUICulture.DisplayName.ToString()
-                lblOsVersionValue.Text = CommonData.OperatingSystem().ToString()
+                lblDebugCurrentUICultureValue.Text = Thread.CurrentThread.CurrentUICulture.DisplayName
+                lblOsVersionValue.Text = CommonData.OperatingSystem()
                 LabelAgent.Text = _GlobalEnvironment.Agent
             Else
                 lblDebugCurrentUICultureValue.Visible = False
@@ -365,7 +365,7 @@ Public Class frmRegistration
         ' Saves the designer caption before btnRequestOnline_Click can replace it with the
         ' "request running" text. RunWorkerCompleted and SuccessfullyActivated restore it from the
         ' Tag.
-        btnRequestOnline.Tag = btnRequestOnline.Text.ToString()
+        btnRequestOnline.Tag = btnRequestOnline.Text
 
         If _GlobalEnvironment.LanguageChangedByUserDataDialog = True Then
             Setlanguage(_GlobalEnvironment.LanguageSelctedByUserDataDialog.ToString())
@@ -1957,8 +1957,8 @@ Public Class frmRegistration
 
         System.Threading.Thread.CurrentThread.CurrentUICulture = New CultureInfo(Culture)
 
-        lblDebugCurrentUICultureValue.Text = Thread.CurrentThread.CurrentUICulture.DisplayName.ToString()
-        lblOsVersionValue.Text = CommonData.OperatingSystem().ToString()
+        lblDebugCurrentUICultureValue.Text = Thread.CurrentThread.CurrentUICulture.DisplayName
+        lblOsVersionValue.Text = CommonData.OperatingSystem()
 
         If Not _UserData Is Nothing Then
             Get_AgentVersion(_UserData)
@@ -1977,7 +1977,7 @@ Public Class frmRegistration
 
         ' Captured again so that unchecking chkRegisterOffline restores the caption in the new
         ' language.
-        _btnEmailText = btnEmail.Text.ToString()
+        _btnEmailText = btnEmail.Text
         Set_HeaderText()
         SetToolTips()
 
@@ -2244,7 +2244,7 @@ Public Class frmRegistration
             btnEmail.Text = My.Resources.btnEmail_Offline_Registration
         Else
             btnEmail.Image = My.Resources.Mail_16x16
-            btnEmail.Text = _btnEmailText.ToString()
+            btnEmail.Text = _btnEmailText
         End If
     End Sub
 

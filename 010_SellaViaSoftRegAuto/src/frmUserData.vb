@@ -101,31 +101,31 @@ Public Class frmUserData
         If _UserData IsNot Nothing Then
             With _UserData
                 If (.GUID IsNot Nothing) Then
-                    lblVal_UserID.Text = .GUID.ToString()
+                    lblVal_UserID.Text = .GUID
                 End If
                 If (.Company IsNot Nothing) Then
-                    txtval_Company.Text = .Company.ToString()
+                    txtval_Company.Text = .Company
                 End If
                 If (.Email IsNot Nothing) Then
-                    txtval_Email.Text = .Email.ToString()
+                    txtval_Email.Text = .Email
                 End If
                 If (.Firstname IsNot Nothing) Then
-                    txtval_FirstName.Text = .Firstname.ToString()
+                    txtval_FirstName.Text = .Firstname
                 End If
                 If (.Lastname IsNot Nothing) Then
-                    txtval_LastName.Text = .Lastname.ToString()
+                    txtval_LastName.Text = .Lastname
                 End If
                 If (.Phone IsNot Nothing) Then
-                    txtval_Phone.Text = .Phone.ToString()
+                    txtval_Phone.Text = .Phone
                 End If
                 If (.Postcode IsNot Nothing) Then
-                    txtval_Postcode.Text = .Postcode.ToString()
+                    txtval_Postcode.Text = .Postcode
                 End If
                 If (.Street IsNot Nothing) Then
-                    txtval_Street.Text = .Street.ToString()
+                    txtval_Street.Text = .Street
                 End If
                 If (.Town IsNot Nothing) Then
-                    txtval_Town.Text = .Town.ToString()
+                    txtval_Town.Text = .Town
                 End If
 
                 ' This overwrites the designer default (checked), which therefore only applies
@@ -402,17 +402,17 @@ Public Class frmUserData
     Private Sub WroteDataToUserData()
 
         With _UserData
-            .Email = txtval_Email.Text.ToString.Trim()
-            .Country = _iso(_CountryIndex).TwoLetterCode.ToString
-            .Company = txtval_Company.Text.ToString.Trim()
-            .Firstname = txtval_FirstName.Text.ToString.Trim()
-            .Lastname = txtval_LastName.Text.ToString.Trim()
-            .Postcode = txtval_Postcode.Text.ToString.Trim()
-            .Street = txtval_Street.Text.ToString.Trim()
-            .Town = txtval_Town.Text.ToString.Trim()
-            .Phone = txtval_Phone.Text.ToString.Trim()
+            .Email = txtval_Email.Text.Trim()
+            .Country = _iso(_CountryIndex).TwoLetterCode
+            .Company = txtval_Company.Text.Trim()
+            .Firstname = txtval_FirstName.Text.Trim()
+            .Lastname = txtval_LastName.Text.Trim()
+            .Postcode = txtval_Postcode.Text.Trim()
+            .Street = txtval_Street.Text.Trim()
+            .Town = txtval_Town.Text.Trim()
+            .Phone = txtval_Phone.Text.Trim()
             ' Stored as the lowercase two-letter language, for example "de-DE" becomes "de".
-            .Language = Thread.CurrentThread.CurrentUICulture.TwoLetterISOLanguageName.ToLower.ToString()
+            .Language = Thread.CurrentThread.CurrentUICulture.TwoLetterISOLanguageName.ToLower
             .UseWebservice = chkAutomatedRegistrationAllowed.Checked
 
         End With
@@ -464,9 +464,9 @@ Public Class frmUserData
         _GlobalEnvironment.OnUserDataChanged_()
 
         ' Uses CurrentCulture; Setlanguage sets it to the same value as CurrentUICulture.
-        _GlobalEnvironment.OnLanguageChanged_(New EventArgs_String(Thread.CurrentThread.CurrentCulture.Name.ToString))
+        _GlobalEnvironment.OnLanguageChanged_(New EventArgs_String(Thread.CurrentThread.CurrentCulture.Name))
         _GlobalEnvironment.LanguageChangedByUserDataDialog = True
-        _GlobalEnvironment.LanguageSelctedByUserDataDialog = System.Threading.Thread.CurrentThread.CurrentCulture.Name.ToString
+        _GlobalEnvironment.LanguageSelctedByUserDataDialog = System.Threading.Thread.CurrentThread.CurrentCulture.Name
 
         Me.Close()
     End Sub
@@ -474,7 +474,7 @@ Public Class frmUserData
     Private Sub btnCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCancel.Click
         ' When the email is empty the user is asked first. Choosing Cancel in that box returns
         ' without calling Close.
-        If String.IsNullOrEmpty(txtval_Email.Text.ToString()) Then
+        If String.IsNullOrEmpty(txtval_Email.Text) Then
             Dim result As DialogResult = MessageBox.Show(String.Format(My.Resources.UserData_EmailAdress, Environment.NewLine), My.Resources.UserData_EmailAddress_Caption, MessageBoxButtons.OKCancel, MessageBoxIcon.Question)
             If result = Windows.Forms.DialogResult.Cancel Then
                 Exit Sub
@@ -576,11 +576,11 @@ Public Class frmUserData
     ''' e.Cancel is never set, so focus may leave an invalid address; the error is only shown.
     ''' </summary>
     Private Sub txtval_Email_Validating(sender As Object, e As CancelEventArgs) Handles txtval_Email.Validating
-        If String.IsNullOrEmpty(txtval_Email.Text.ToString()) Then
+        If String.IsNullOrEmpty(txtval_Email.Text) Then
             PanelEmail.BackColor = Color.Red
             ErrorProviderEmail.SetError(PanelEmail, My.Resources.Error_EmailRequired)
         Else
-            If Not (ValidatingRegEx.TestEmail(txtval_Email.Text.ToString())) Then
+            If Not (ValidatingRegEx.TestEmail(txtval_Email.Text)) Then
                 PanelEmail.BackColor = Color.Red
                 ErrorProviderEmail.SetError(PanelEmail, My.Resources.Error_EmailPattern)
             Else
@@ -596,14 +596,14 @@ Public Class frmUserData
     Private Sub txtval_Email_TextChanged(sender As Object, e As EventArgs) Handles txtval_Email.TextChanged
         ' The error is cleared first so a now-valid address leaves no stale message.
         ErrorProviderEmail.SetError(PanelEmail, String.Empty)
-        If String.IsNullOrEmpty(txtval_Email.Text.ToString()) Then
+        If String.IsNullOrEmpty(txtval_Email.Text) Then
             ErrorProviderEmail.SetError(PanelEmail, My.Resources.Error_EmailRequired)
 
 
             PanelEmail.BackColor = Color.Red
             txtval_Email.BackColor = Color.FromArgb(247, 233, 235)
         Else
-            If Not (ValidatingRegEx.TestEmail(txtval_Email.Text.ToString())) Then
+            If Not (ValidatingRegEx.TestEmail(txtval_Email.Text)) Then
                 PanelEmail.BackColor = Color.Red
                 txtval_Email.BackColor = Color.FromArgb(247, 233, 235)
 
@@ -640,7 +640,7 @@ Public Class frmUserData
     Private Sub CopyTextToClipboard()
 
         Try
-            Clipboard.SetText(lblVal_UserID.Text.ToString())
+            Clipboard.SetText(lblVal_UserID.Text)
 
         Catch ex As System.Threading.ThreadStateException
             _log.WriteLogEntry("Can't copy user-id to clipboard. ThreadStateException", Logging.LogEntryType.Error_, "")
@@ -1102,7 +1102,7 @@ Public Class frmUserData
                 dsgvoForm.ShowDialog()
             End Using
 
-            If _DataDSVGO.IsDSGVOFormClosedViaAcceptedButton AndAlso (Not String.IsNullOrEmpty(_UserData.Email.ToString)) Then
+            If _DataDSVGO.IsDSGVOFormClosedViaAcceptedButton AndAlso (Not String.IsNullOrEmpty(_UserData.Email)) Then
                 btnApply.Enabled = True
 
             End If
