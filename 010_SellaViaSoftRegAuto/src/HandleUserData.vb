@@ -50,18 +50,18 @@ Public Class HandleUserData
     ''' If role lookup throws, the exception message becomes the only entry in the list.
     ''' </summary>
     Public Shared Function GetUserRole() As List(Of String)
-        Dim sAr As String() = Nothing
+        Dim userRoles As String() = Nothing
         Dim listRoles As List(Of String) = New List(Of String)
 
         Try
-            sAr = WindowsBuiltInRole()
+            userRoles = WindowsBuiltInRole()
         Catch ex As Exception
             listRoles.Add(ex.Message)
         End Try
 
-        If sAr IsNot Nothing AndAlso sAr.Any Then
-            For Each si As String In sAr
-                listRoles.Add(si)
+        If userRoles IsNot Nothing AndAlso userRoles.Any Then
+            For Each roleName As String In userRoles
+                listRoles.Add(roleName)
             Next
         End If
 
@@ -278,13 +278,13 @@ Public Class HandleUserData
     Public Shared Function WroteNewFile(FileName As String, Optional _log As Logging = Nothing) As Boolean
         Try
             ' Read the file data in lines in a list.
-            Dim _dummyData As New List(Of String)
+            Dim _fileLines As New List(Of String)
             Using sw As StreamReader = New StreamReader(FileName)
-                Dim _W As String = sw.ReadLine()
+                Dim _lineRead As String = sw.ReadLine()
 
-                Do While Not _W Is Nothing
-                    _dummyData.Add(_W)
-                    _W = sw.ReadLine()
+                Do While Not _lineRead Is Nothing
+                    _fileLines.Add(_lineRead)
+                    _lineRead = sw.ReadLine()
                 Loop
 
                 sw.Close()
@@ -295,7 +295,7 @@ Public Class HandleUserData
 
             ' Write the old data back to the same file.
             Using _sw As New StreamWriter(FileName)
-                For Each _line As String In _dummyData
+                For Each _line As String In _fileLines
                     _sw.WriteLine(_line)
                 Next
 
