@@ -233,20 +233,20 @@ Public Class frmDSGVO
         _Data.TimeStampLastModified = CDate(String.Format("{0:yyyy/MM/dd HH:mm:ss.ffff z}", DateTime.Now))
 
         ' The consent question has to run before the write so that the answer to it is stored.
-        Dim OK1 As Boolean = CheckConsentRegistrationOnCloseing()
-        Dim OK2 As Boolean = SerializeDSVGOData()
+        Dim consentAnswered As Boolean = CheckConsentRegistrationOnCloseing()
+        Dim isWritten As Boolean = SerializeDSVGOData()
 
         Get_AgentVersion()
         _GlobalEnvironment.OnUserDataChanged_()
 
-        If OK2 = False Then
+        If isWritten = False Then
             If Debugger.IsAttached Then Debugger.Break()
         Else
-            If OK2 = ret Then
+            If isWritten = ret Then
                 ' The dialog stays open only when registration consent is missing and the user
-                ' chose Cancel. When consent was already given, OK1 is False, so the consent check
-                ' is what lets it close.
-                If (_Data.IsConsentRegistration = True) OrElse OK1 Then
+                ' chose Cancel. When consent was already given, consentAnswered is False, so the
+                ' consent check is what lets it close.
+                If (_Data.IsConsentRegistration = True) OrElse consentAnswered Then
                     Close()
                 Else
                     'do nothing
