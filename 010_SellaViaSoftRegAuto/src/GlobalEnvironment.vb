@@ -18,7 +18,7 @@ Public Class GlobalEnvironment
     Public Event OnChanged_EnableBtnRequestOnline(e As EventArgs_Boolean)
     Public Event OnChanged_StatusRequestInitiatedByChangedUserData(e As EventArgs_Boolean)
 
-    Private Shared locEvent As SoftRegAuto.GlobalEnvironment
+    Private Shared locInstance As SoftRegAuto.GlobalEnvironment
     ''' <summary>
     ''' An unnamed mutex serialises callers only within this process.
     ''' </summary>
@@ -33,15 +33,15 @@ Public Class GlobalEnvironment
         locMutex.WaitOne()
         Try
 
-            If locEvent Is Nothing Then
-                locEvent = New SoftRegAuto.GlobalEnvironment
+            If locInstance Is Nothing Then
+                locInstance = New SoftRegAuto.GlobalEnvironment
             End If
 
         Finally
             locMutex.ReleaseMutex()
         End Try
 
-        Return locEvent
+        Return locInstance
     End Function
 
 
