@@ -90,29 +90,29 @@ Public Class ShowPrivacyHelper : Implements IDisposable
     Dim currentCultureInfo As CultureInfo = Thread.CurrentThread.CurrentUICulture
 
     Try
-      For Each x As WebLink In _list
+      For Each link As WebLink In _list
         ' String.Equals is ordinal and case-sensitive, so entries must use the casing
         ' CultureInfo.Name returns.
-        If x.CultureName.Equals(currentCultureInfo.Name) Then
-          System.Diagnostics.Process.Start(x.y)
+        If link.CultureName.Equals(currentCultureInfo.Name) Then
+          System.Diagnostics.Process.Start(link.y)
           Exit Sub
         End If
       Next
 
-      For Each x As WebLink In _list
+      For Each link As WebLink In _list
         If currentCultureInfo.Name.StartsWith("es") Then
-          If x.CultureName.StartsWith("es") Then
-            System.Diagnostics.Process.Start(x.y)
+          If link.CultureName.StartsWith("es") Then
+            System.Diagnostics.Process.Start(link.y)
             Exit Sub
           End If
         ElseIf currentCultureInfo.Name.StartsWith("ru") Then
-          If x.CultureName.StartsWith("ru") Then
-            System.Diagnostics.Process.Start(x.y)
+          If link.CultureName.StartsWith("ru") Then
+            System.Diagnostics.Process.Start(link.y)
             Exit Sub
           End If
         ElseIf currentCultureInfo.Name.StartsWith("zh") Then
-          If x.CultureName.StartsWith("zh") Then
-            System.Diagnostics.Process.Start(x.y)
+          If link.CultureName.StartsWith("zh") Then
+            System.Diagnostics.Process.Start(link.y)
             Exit Sub
           End If
         End If

@@ -1985,11 +1985,11 @@ Public Class frmRegistration
 
     Private Sub ApplyRessourcesAllControls(ByVal control As Control, ByVal resManager As ComponentResourceManager, ByVal cInfo As CultureInfo)
         ' Children first, then the control itself. The resource key is the control's Name.
-        For Each cnl As Control In control.Controls
+        For Each ctl As Control In control.Controls
             'The CultureInfo object passed into the Applyresources Is a current application 
             'side machine culture (in this case: gCultureName).
-            If cnl.Controls.Count > 0 Then ApplyRessourcesAllControls(cnl, resManager, cInfo)
-            resManager.ApplyResources(cnl, cnl.Name, cInfo)
+            If ctl.Controls.Count > 0 Then ApplyRessourcesAllControls(ctl, resManager, cInfo)
+            resManager.ApplyResources(ctl, ctl.Name, cInfo)
         Next
     End Sub
 
@@ -2183,9 +2183,9 @@ Public Class frmRegistration
 
             ' The selector is embedded as a child window in Panel_Language rather than opened
             ' separately. A new one is created each time the panel opens.
-            Dim fslanguage As frmLanguageSelector = New frmLanguageSelector(_ListOfSatelliteAssemlies)
-            DockWinInControl(fslanguage, Panel_Language)
-            fslanguage.Show()
+            Dim languageSelector As frmLanguageSelector = New frmLanguageSelector(_ListOfSatelliteAssemlies)
+            DockWinInControl(languageSelector, Panel_Language)
+            languageSelector.Show()
 
         End If
     End Sub
@@ -2212,8 +2212,8 @@ Public Class frmRegistration
     End Sub
 
     Private Sub btnSettings_Click(sender As Object, e As EventArgs) Handles btnSettings.Click
-        Dim llimit As New frmLimitRequest(_UserDataEx)
-        llimit.ShowDialog()
+        Dim limitRequest As New frmLimitRequest(_UserDataEx)
+        limitRequest.ShowDialog()
         Try
             ' Saved after the dialog whatever its result.
             HandleUserData.XMLSerialize(_UserDataEx, HandleUserData.GetFileName_UserRegDatEx(), Nothing)
@@ -2254,10 +2254,10 @@ Public Class frmRegistration
 
     Private Sub ReAssignTagContentToControl(control As Control)
 
-        For Each cnl As Control In control.Controls
-            If cnl.Controls.Count > 0 Then ReAssignTagContentToControl(cnl)
-            If Not cnl Is Nothing AndAlso Not String.IsNullOrEmpty(cnl.Name) Then
-                RestoreTag(cnl, cnl.Name)
+        For Each ctl As Control In control.Controls
+            If ctl.Controls.Count > 0 Then ReAssignTagContentToControl(ctl)
+            If Not ctl Is Nothing AndAlso Not String.IsNullOrEmpty(ctl.Name) Then
+                RestoreTag(ctl, ctl.Name)
             End If
         Next
         Me.Update()
@@ -2285,10 +2285,10 @@ Public Class frmRegistration
     ''' <remarks></remarks>
     Private Sub CreateControlTag(control As Control)
         ' Depth first: children are recorded before their container.
-        For Each cnl As Control In control.Controls
-            If cnl.Controls.Count > 0 Then CreateControlTag(cnl)
-            If Not cnl Is Nothing AndAlso Not String.IsNullOrEmpty(cnl.Name) Then
-                AssignLocationInfoToControlTag(cnl, cnl.Name)
+        For Each ctl As Control In control.Controls
+            If ctl.Controls.Count > 0 Then CreateControlTag(ctl)
+            If Not ctl Is Nothing AndAlso Not String.IsNullOrEmpty(ctl.Name) Then
+                AssignLocationInfoToControlTag(ctl, ctl.Name)
             End If
         Next
     End Sub

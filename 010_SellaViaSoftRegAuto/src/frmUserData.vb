@@ -181,20 +181,20 @@ Public Class frmUserData
 
             If deutsch = False Then
                 If französisch = False Then
-                    For Each isoo_ In _iso
-                        cboCountry.Items.Add(isoo_.Country_EN)
+                    For Each country In _iso
+                        cboCountry.Items.Add(country.Country_EN)
                     Next
                 Else
                     If französisch = True Then
-                        For Each isoo_ In _iso
-                            cboCountry.Items.Add(isoo_.Country_FR)
+                        For Each country In _iso
+                            cboCountry.Items.Add(country.Country_FR)
                         Next
                     End If
                 End If
             Else
                 If deutsch = True Then
-                    For Each isoo_ In _iso
-                        cboCountry.Items.Add(isoo_.Country_DE)
+                    For Each country In _iso
+                        cboCountry.Items.Add(country.Country_DE)
                     Next
                 End If
             End If
