@@ -480,7 +480,7 @@ namespace devDept.Eyeshot
 
 namespace devDept.Eyeshot.Translators
 {
-    /// <summary>004 imports this namespace of file translators; it uses none of them.</summary>
+    /// <summary>GARSARIX.MergedReport imports this namespace of file translators; it uses none of them.</summary>
     internal static class NamespaceDoc
     {
     }
@@ -488,7 +488,7 @@ namespace devDept.Eyeshot.Translators
 
 namespace devDept.Eyeshot.Control
 {
-    /// <summary>004 imports this namespace of control helpers; it uses none of them.</summary>
+    /// <summary>GARSARIX.MergedReport imports this namespace of control helpers; it uses none of them.</summary>
     internal static class NamespaceDoc
     {
     }

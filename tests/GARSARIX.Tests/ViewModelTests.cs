@@ -10,8 +10,8 @@ using Xunit;
 namespace GARSARIX.Tests
 {
     /// <summary>
-    /// The view models of 006 whose work needs no WPF, over the services as the program's start
-    /// registers them.
+    /// The view models of GARSARIX.ViewModel whose work needs no WPF, over the services as the
+    /// program's start registers them.
     /// </summary>
     [Collection("ApplicationServices")]
     public class ViewModelTests : IDisposable
