@@ -81,8 +81,8 @@ namespace GARSARIX.ViewModel
 				WriteFLine(isFireCase ? GeneralResource.RSProofTitleD321 : GeneralResource.RSProofTitle623);
 
 				tblRow = new List<string>();
-				tblRow.Add(isFireCase ? $"N{Subscript("Rd,s")}" : $"N{Subscript("Rd,s,fi")}");
-				tblRow.Add(isFireCase ? $"= N{Subscript("Rk,s")} / {SymbolCodes.gamma}{Subscript("Ms")}" : $"= N{Subscript("Rk,s,fi")} / {SymbolCodes.gamma}{Subscript("Ms,fi")}");
+				tblRow.Add(isFireCase ? $"N{Subscript("Rd,s,fi")}" : $"N{Subscript("Rd,s")}");
+				tblRow.Add(isFireCase ? $"= N{Subscript("Rk,s,fi")} / {SymbolCodes.gamma}{Subscript("Ms,fi")}" : $"= N{Subscript("Rk,s")} / {SymbolCodes.gamma}{Subscript("Ms")}");
 				tblRow.Add($"= {pos2report.Results.VSTF.NRks.ToString("0.00", ic)} / {pos2report.Results.VSTF.GammaMs.ToString("0.00", ic)}");
 				tblRow.Add($"= {(pos2report.Results.VSTF.NRks / pos2report.Results.VSTF.GammaMs).ToString("0.00", ic)} kN");
 				tblRowsList.Add(tblRow);
@@ -92,8 +92,8 @@ namespace GARSARIX.ViewModel
 				WriteFLine(isFireCase ? GeneralResource.RSProofTitleD322 : GeneralResource.RSProofTitle624);
 
 				tblRow = new List<string>();
-				tblRow.Add(isFireCase ? $"N{Subscript("Rd,p")}" : $"N{Subscript("Rd,p,fi")}");
-				tblRow.Add(isFireCase ? $"= N{Subscript("Rk,p")} * {$"{SymbolCodes.psi}{Subscript("c")}"} / {SymbolCodes.gamma}{Subscript("Mc")}" : $"= N{Subscript("Rk,p,fi")} * {$"{SymbolCodes.psi}{Subscript("c")}"} / {SymbolCodes.gamma}{Subscript("Mc,fi")}");
+				tblRow.Add(isFireCase ? $"N{Subscript("Rd,p,fi")}" : $"N{Subscript("Rd,p")}");
+				tblRow.Add(isFireCase ? $"= N{Subscript("Rk,p,fi")} * {$"{SymbolCodes.psi}{Subscript("c")}"} / {SymbolCodes.gamma}{Subscript("Mc,fi")}" : $"= N{Subscript("Rk,p")} * {$"{SymbolCodes.psi}{Subscript("c")}"} / {SymbolCodes.gamma}{Subscript("Mc")}");
 				tblRow.Add($"= {pos2report.Results.VPOF.NRkp.ToString("0.00", ic)} * {pos2report.Results.VPOF.Psi_c.ToString("0.00", ic)} / {pos2report.Results.VPOF.GammaMp.ToString("0.00", ic)}");
 				tblRow.Add($"= {(pos2report.Results.VPOF.NRkp * results.VPOF.Psi_c / pos2report.Results.VPOF.GammaMp).ToString("0.00", ic)} kN");
 				tblRowsList.Add(tblRow);
@@ -983,8 +983,8 @@ namespace GARSARIX.ViewModel
 
 
 					tblRow = new List<string>();
-					tblRow.Add(isFireCase ? $"V{Subscript("Rd,s")}" : $"V{Subscript("Rd,s,fi")}");
-					tblRow.Add(isFireCase ? $"= V{Subscript("Rk,s")} / {SymbolCodes.gamma}{Subscript("Ms")}" : $"= V{Subscript("Rk,s,fi")} / {SymbolCodes.gamma}{Subscript("Ms,fi")}");
+					tblRow.Add(isFireCase ? $"V{Subscript("Rd,s,fi")}" : $"V{Subscript("Rd,s")}");
+					tblRow.Add(isFireCase ? $"= V{Subscript("Rk,s,fi")} / {SymbolCodes.gamma}{Subscript("Ms,fi")}" : $"= V{Subscript("Rk,s")} / {SymbolCodes.gamma}{Subscript("Ms")}");
 					tblRow.Add($"= {pos2report.Results.VSSF.VRks.ToString("0.00", ic)} / {pos2report.Results.VSSF.GammaMs.ToString("0.00", ic)}");
 					tblRow.Add($"= {(pos2report.Results.VSSF.VRks / pos2report.Results.VSSF.GammaMs).ToString("0.00", ic)} kN");
 					tblRowsList.Add(tblRow);
@@ -1004,8 +1004,8 @@ namespace GARSARIX.ViewModel
 					else WriteFLine(GeneralResource.RSProofTitle6331);
 
 					tblRow = new List<string>();
-					tblRow.Add(isFireCase ? $"V{Subscript("Rd,s")}" : $"V{Subscript("Rd,s,fi")}");
-					tblRow.Add(isFireCase ? $"= V{Subscript("Rk,s")} / {SymbolCodes.gamma}{Subscript("Ms")}" : $"= V{Subscript("Rk,s,fi")} / {SymbolCodes.gamma}{Subscript("Ms,fi")}");
+					tblRow.Add(isFireCase ? $"V{Subscript("Rd,s,fi")}" : $"V{Subscript("Rd,s")}");
+					tblRow.Add(isFireCase ? $"= V{Subscript("Rk,s,fi")} / {SymbolCodes.gamma}{Subscript("Ms,fi")}" : $"= V{Subscript("Rk,s")} / {SymbolCodes.gamma}{Subscript("Ms")}");
 					tblRow.Add($"= {pos2report.Results.VSSF.VRks_nolever.ToString("0.00", ic)} / {pos2report.Results.VSSF.GammaMs_nolever.ToString("0.00", ic)}");
 					tblRow.Add($"= {(pos2report.Results.VSSF.VRks_nolever / pos2report.Results.VSSF.GammaMs_nolever).ToString("0.00", ic)} kN");
 					tblRowsList.Add(tblRow);
@@ -1020,15 +1020,15 @@ namespace GARSARIX.ViewModel
 					if (results.VSSF.VRks <= 0)
 					{
 						tblRow = new List<string>();
-						tblRow.Add(isFireCase ? $"V{Subscript("Rd,s")}" : $"V{Subscript("Rd,s,fi")}");
-						tblRow.Add(isFireCase ? $"= V{Subscript("Rk,s")} / {SymbolCodes.gamma}{Subscript("Ms")}" : $"= V{Subscript("Rk,s,fi")} / {SymbolCodes.gamma}{Subscript("Ms,fi")}");
+						tblRow.Add(isFireCase ? $"V{Subscript("Rd,s,fi")}" : $"V{Subscript("Rd,s")}");
+						tblRow.Add(isFireCase ? $"= V{Subscript("Rk,s,fi")} / {SymbolCodes.gamma}{Subscript("Ms,fi")}" : $"= V{Subscript("Rk,s")} / {SymbolCodes.gamma}{Subscript("Ms")}");
 						tblRow.Add($"= {"0.00"} / {pos2report.Results.VSSF.GammaMs.ToString("0.00", ic)}");
 						tblRow.Add("= 0.00 kN");
 						tblRowsList.Add(tblRow);
 
 						tblRow = new List<string>();
-						tblRow.Add(isFireCase ? $"V{Subscript("Rk,s")}" : $"V{Subscript("Rk,s,fi")}");
-						tblRow.Add(isFireCase ? $"= {SymbolCodes.aplha}{Subscript("M")} * M°{Subscript("Rk,s")} * (1 - N{Subscript("Ed")} / N{Subscript("Rd,s")}) / l" : $"= {SymbolCodes.aplha}{Subscript("M")} * M°{Subscript("Rk,s,fi")} * (1 - N{Subscript("Ed")} / N{Subscript("Rd,s,fi")}) / l");
+						tblRow.Add(isFireCase ? $"V{Subscript("Rk,s,fi")}" : $"V{Subscript("Rk,s")}");
+						tblRow.Add(isFireCase ? $"= {SymbolCodes.aplha}{Subscript("M")} * M°{Subscript("Rk,s,fi")} * (1 - N{Subscript("Ed")} / N{Subscript("Rd,s,fi")}) / l" : $"= {SymbolCodes.aplha}{Subscript("M")} * M°{Subscript("Rk,s")} * (1 - N{Subscript("Ed")} / N{Subscript("Rd,s")}) / l");
 						tblRow.Add($"= {pos2report.Results.VSSF.AlphaM.ToString("0.0", ic)} * {pos2report.Results.VSSF.MRks0.ToString("0.00", ic)} * (1 - {pos2report.Results.VSSF.Neds.ToString("0.00", ic)} / {pos2report.Results.VSSF.Nrds.ToString("0.00", ic)}) / {pos2report.Results.VSSF.Lever.ToString("0.0", ic)}");
 						tblRow.Add("= 0.00 kN");
 						tblRowsList.Add(tblRow);
@@ -1036,15 +1036,15 @@ namespace GARSARIX.ViewModel
 					else
 					{
 						tblRow = new List<string>();
-						tblRow.Add(isFireCase ? $"V{Subscript("Rd,s")}" : $"V{Subscript("Rd,s,fi")}");
-						tblRow.Add(isFireCase ? $"= V{Subscript("Rk,s")} / {SymbolCodes.gamma}{Subscript("Ms")}" : $"= V{Subscript("Rk,s,fi")} / {SymbolCodes.gamma}{Subscript("Ms,fi")}");
+						tblRow.Add(isFireCase ? $"V{Subscript("Rd,s,fi")}" : $"V{Subscript("Rd,s")}");
+						tblRow.Add(isFireCase ? $"= V{Subscript("Rk,s,fi")} / {SymbolCodes.gamma}{Subscript("Ms,fi")}" : $"= V{Subscript("Rk,s")} / {SymbolCodes.gamma}{Subscript("Ms")}");
 						tblRow.Add($"= {pos2report.Results.VSSF.VRks.ToString("0.00", ic)} / {pos2report.Results.VSSF.GammaMs.ToString("0.00", ic)}");
 						tblRow.Add($"= {(pos2report.Results.VSSF.VRks / pos2report.Results.VSSF.GammaMs).ToString("0.00", ic)} kN");
 						tblRowsList.Add(tblRow);
 
 						tblRow = new List<string>();
-						tblRow.Add(isFireCase ? $"V{Subscript("Rk,s")}" : $"V{Subscript("Rk,s,fi")}");
-						tblRow.Add(isFireCase ? $"= {SymbolCodes.aplha}{Subscript("M")} * M°{Subscript("Rk,s")} * (1 - N{Subscript("Ed")} / N{Subscript("Rd,s")}) / l" : $"= {SymbolCodes.aplha}{Subscript("M")} * M°{Subscript("Rk,s,fi")} * (1 - N{Subscript("Ed")} / N{Subscript("Rd,s,fi")}) / l");
+						tblRow.Add(isFireCase ? $"V{Subscript("Rk,s,fi")}" : $"V{Subscript("Rk,s")}");
+						tblRow.Add(isFireCase ? $"= {SymbolCodes.aplha}{Subscript("M")} * M°{Subscript("Rk,s,fi")} * (1 - N{Subscript("Ed")} / N{Subscript("Rd,s,fi")}) / l" : $"= {SymbolCodes.aplha}{Subscript("M")} * M°{Subscript("Rk,s")} * (1 - N{Subscript("Ed")} / N{Subscript("Rd,s")}) / l");
 						tblRow.Add($"= {pos2report.Results.VSSF.AlphaM.ToString("0.0", ic)} * {pos2report.Results.VSSF.MRks0.ToString("0.00", ic)} * (1 - {pos2report.Results.VSSF.Neds.ToString("0.00", ic)} / {pos2report.Results.VSSF.Nrds.ToString("0.00", ic)}) / {pos2report.Results.VSSF.Lever.ToString("0.0", ic)}");
 						tblRow.Add($"= {pos2report.Results.VSSF.VRks.ToString("0.00", ic)} kN");
 						tblRowsList.Add(tblRow);

@@ -121,6 +121,8 @@ namespace GARSARIX.Tests
             load.Nd[Pointload.kN] = 20;
             ribbon.Position.Common.DesignCode = EDesignCode.CENTS;
             Calculate();
+            // A static load's proofs print the plain symbols; ",fi" belongs to a fire load.
+            Assert.DoesNotContain("Rd,s,fi", ribbon.Report);
             // The project explorer's New adds a position after CEN/TS too and selects it; the report
             // choice replays no outcome of the other position.
             var data = ApplicationServices.getService<IDataElementService>();
