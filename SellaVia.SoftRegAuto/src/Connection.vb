@@ -64,19 +64,20 @@ Public Class Connection
         Try
             If My.Computer.Network.IsAvailable Then
                 Try
-                    Dim myping As New NetworkInformation.Ping
-                    Dim uripath As Uri = New Uri(_UrlWebSerice)
-                    Dim pingreply As NetworkInformation.PingReply
-                    ' Authority keeps a port, as in host:8888, which cannot be resolved. The
-                    ' resulting PingException derives from InvalidOperationException, so False is
-                    ' returned without a message. A host that drops ICMP echo also reads as
-                    ' offline.
-                    pingreply = myping.Send(uripath.Authority)
-                    ' Timeouts and every other status leave the result False.
-                    If pingreply.Status.Equals(NetworkInformation.IPStatus.Success) Then
-                        returnValue = True
-                    ElseIf pingreply.Status.Equals(NetworkInformation.IPStatus.TimedOut) Then
-                    End If
+                    Using myping As New NetworkInformation.Ping
+                        Dim uripath As Uri = New Uri(_UrlWebSerice)
+                        Dim pingreply As NetworkInformation.PingReply
+                        ' Host omits any port, as in host:8888, so the name alone is resolved. A
+                        ' PingException derives from InvalidOperationException, so False is
+                        ' returned without a message. A host that drops ICMP echo also reads as
+                        ' offline.
+                        pingreply = myping.Send(uripath.Host)
+                        ' Timeouts and every other status leave the result False.
+                        If pingreply.Status.Equals(NetworkInformation.IPStatus.Success) Then
+                            returnValue = True
+                        ElseIf pingreply.Status.Equals(NetworkInformation.IPStatus.TimedOut) Then
+                        End If
+                    End Using
                 Catch ex3 As InvalidOperationException
                     authorityFailed = True
                     Return returnValue
