@@ -10,7 +10,7 @@ Public Class DetectEmailClient
     Private Sub GetEmailClientNameFromRegistry()
         Dim filename As String = String.Empty
         Dim defaultclientName As String = String.Empty
-        Dim openMailKey As RegistryKey
+        Dim openMailKey As RegistryKey = Nothing
         Try
             openMailKey = Registry.ClassesRoot.OpenSubKey("mailto")
             If openMailKey IsNot Nothing Then
@@ -18,6 +18,7 @@ Public Class DetectEmailClient
                     ' If the mailto key has no default value, GetValue returns Nothing and
                     ' ToString throws. ClientFound then stays False.
                     defaultclientName = openMailKey.GetValue("").ToString
+                    openMailKey.Close()
 
                     openMailKey = Registry.ClassesRoot.OpenSubKey("mailto\shell\open\command")
                     If openMailKey IsNot Nothing Then
@@ -42,6 +43,10 @@ Public Class DetectEmailClient
             Dim procs As Process() = Diagnostics.Process.GetProcessesByName("devenv")
             If (procs.Length) Then
                 Debugger.Break()
+            End If
+        Finally
+            If openMailKey IsNot Nothing Then
+                openMailKey.Close()
             End If
         End Try
     End Sub
