@@ -12,8 +12,8 @@ Public Class EmailHandling
     Private Shared _TargetAdress As String = GlobalEnvironment.emailDalnonoSoftwareRegistration
     ''' <summary>
     ''' "%0d%0a" is a percent-encoded CR LF, which keeps line breaks inside a mailto URI.
-    ''' BuildMailBody reassigns this Shared field on every call, so Alert_Dalnono gets whatever
-    ''' value the last BuildMailBody call left.
+    ''' BuildMailBody reassigns this Shared field on every call. Alert_Dalnono writes the
+    ''' "%0d%0a" token directly.
     ''' </summary>
     Private Shared STR_newLine As String = "%0d%0a"
     ''' <summary>
@@ -73,7 +73,8 @@ Public Class EmailHandling
     End Function
 
     ''' <summary>
-    ''' Any exception becomes a False return, so the caller only sees the Boolean result.
+    ''' A Win32Exception, raised when no mail program is registered, is passed on to the caller.
+    ''' Any other exception becomes a False return.
     ''' </summary>
     Private Shared Function SendEmailWithRequestForRegistrationExtracted(_mailBody As String,
                                                                          _mailSubject As String,
@@ -84,7 +85,9 @@ Public Class EmailHandling
             With aMailApp
                 ' Layout is "mailto:<address>?subject=...&body=...". The subject must carry the
                 ' leading "?" and the body the leading "&", and they must stay in this order.
-                .StartInfo.FileName = String.Format("mailto:{0}{1}{2}", _TargetAdress, _mailSubject, _mailBody)
+                .StartInfo.FileName = String.Format("mailto:{0}{1}{2}", _TargetAdress,
+                                                    EncodeMailtoPart("?subject=", _mailSubject),
+                                                    EncodeMailtoPart("&body=", _mailBody))
                 ' Shell execution lets the registered mailto handler open the URI. Without it,
                 ' Start would try to run "mailto:..." as an executable file.
                 .StartInfo.UseShellExecute = True
@@ -94,9 +97,27 @@ Public Class EmailHandling
 
             Return True
 
+        Catch ex As Win32Exception
+            Throw
         Catch ex As Exception
             Return False
         End Try
+
+    End Function
+
+    ''' <summary>
+    ''' Percent-encodes the text after the given prefix. Raw line breaks are dropped and the
+    ''' "%0d%0a" line-break tokens are kept.
+    ''' </summary>
+    Private Shared Function EncodeMailtoPart(prefix As String, part As String) As String
+
+        If String.IsNullOrEmpty(part) OrElse Not part.StartsWith(prefix, StringComparison.Ordinal) Then
+            Return part
+        End If
+
+        Dim text As String = part.Substring(prefix.Length).Replace(vbCr, String.Empty).Replace(vbLf, String.Empty)
+
+        Return prefix & Uri.EscapeDataString(text).Replace("%250d%250a", "%0d%0a")
 
     End Function
 
@@ -249,9 +270,10 @@ Public Class EmailHandling
 
         Dim MailBody As String = String.Empty
 
-        ' _EmailWasSend is reset on every call. _Error is only ever set to True in this class, so
-        ' once set it blocks the submission event at 230 for the rest of the process.
+        ' _EmailWasSend and _Error are reset on every call, so only a failure in this call
+        ' blocks the submission event.
         _EmailWasSend = False
+        _Error = False
 
         Dim _mailSubject As String = String.Format("?subject={0} {1}", My.Resources.Email_Subject, requestForProgramName)
 
@@ -262,9 +284,9 @@ Public Class EmailHandling
                 MailBody = BuildMailBody(_UserData, UserDataEx_, _SoftReg, FlagEmailOnlineStatus, False)
 
                 ' build a new email instance
-                Dim anEmailApp As New Process
-
-                _EmailWasSend = SendEmailWithRequestForRegistrationExtracted(MailBody, _mailSubject, anEmailApp)
+                Using anEmailApp As New Process
+                    _EmailWasSend = SendEmailWithRequestForRegistrationExtracted(MailBody, _mailSubject, anEmailApp)
+                End Using
                 ' The submission event is raised only after the mail program was started without
                 ' error and a marketing change is still pending.
                 If _EmailWasSend = True AndAlso
@@ -343,8 +365,8 @@ Public Class EmailHandling
     End Function
 
     ''' <summary>
-    ''' Reads the Shared STR_newLine, so the line breaks in this body depend on the last
-    ''' BuildMailBody call.
+    ''' Writes the "%0d%0a" line-break token directly, so the line breaks in this body do not
+    ''' depend on the last BuildMailBody call.
     ''' </summary>
     Public Shared Sub Alert_Dalnono(AnswerFromWebservice As String,
                                    _ProgramName As String,
@@ -358,10 +380,10 @@ Public Class EmailHandling
         With sb
             .Append("&body=")
             .AppendLine(My.Resources.Email_TheAnswerCouldNotBeProcessed)
-            .AppendLine(STR_newLine)
+            .AppendLine("%0d%0a")
             .AppendLine(String.Format("{0} {1} {2}",
                                       _ProgramName, _ProgramVersion, AnswerFromWebservice))
-            .AppendLine(STR_newLine)
+            .AppendLine("%0d%0a")
 
             _mailBody = .ToString
         End With
@@ -373,7 +395,9 @@ Public Class EmailHandling
                 ' Disposing the Process object after Start releases only this handle; the mail
                 ' program keeps running.
                 With anEmailApp
-                    .StartInfo.FileName = String.Format("mailto:{0}{1}{2}", _TargetAdress, _mailSubject, _mailBody)
+                    .StartInfo.FileName = String.Format("mailto:{0}{1}{2}", _TargetAdress,
+                                                        EncodeMailtoPart("?subject=", _mailSubject),
+                                                        EncodeMailtoPart("&body=", _mailBody))
                     .StartInfo.UseShellExecute = True
                     .StartInfo.RedirectStandardOutput = False
                     .Start()
