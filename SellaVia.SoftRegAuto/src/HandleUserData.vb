@@ -189,7 +189,7 @@ Public Class HandleUserData
         Dim itemFile As FileInfo = My.Computer.FileSystem.GetFileInfo(RegFileName.ToString)
         If (itemFile.Exists) Then
             Dim fsecurity As FileSystemSecurity = itemFile.GetAccessControl()
-            Dim owner As IdentityReference = fsecurity.GetOwner(GetType(IIdentity))
+            Dim owner As IdentityReference = fsecurity.GetOwner(GetType(NTAccount))
 
             Return $"{owner.Value}"
         Else
@@ -236,12 +236,13 @@ Public Class HandleUserData
             If _log IsNot Nothing Then _log.WriteLogEntry($"XMLSerialize FileMode.create IsAdmin {IsAdministrator} - file: {FileName}", Logging.LogEntryType.Info_)
             ' FileMode.Create creates or truncates the file. Open failures occur outside the Try
             ' and propagate to the caller.
+            _SuccessfullyWritten = False
             Using fs As New FileStream(FileName, FileMode.Create)
                 If _xmlSerializer IsNot Nothing Then
                     Try
                         _xmlSerializer.Serialize(fs, _Obj)
-                        ' This shared flag is never reset to False, so after one success, later
-                        ' failures no longer trigger WroteNewFile.
+                        ' This shared flag is reset before each write, so only this write's
+                        ' outcome decides whether WroteNewFile runs.
                         _SuccessfullyWritten = True
                         If _log IsNot Nothing Then _log.WriteLogEntry($"XMLSerialize FileMode.create - file: {FileName} successfully writen or created. ", Logging.LogEntryType.Info_)
                     Catch ex As DirectoryNotFoundException
