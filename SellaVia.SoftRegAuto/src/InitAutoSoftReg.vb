@@ -217,11 +217,11 @@ Public Class InitAutoSoftReg
                 UserData = HandleUserData.XMLDeSerialize(Of UserData)(_FileName_UserRegData, False)
             Catch ex As Exception
                 _log.WriteLogEntry(String.Format("Try to read UserReg.dat {0}", ex.Message), Logging.LogEntryType.Exception_)
+                UserData = Nothing
             End Try
 
-            ' The Else branch runs only when XMLDeSerialize returns Nothing; a thrown exception
-            ' leaves the property's initial New UserData in place and takes this branch with an
-            ' empty object.
+            ' The Else branch runs when XMLDeSerialize returns Nothing or throws; in both cases
+            ' UserData is Nothing here.
             If UserData IsNot Nothing Then
                 Get_AgentVersion(UserData)
 
