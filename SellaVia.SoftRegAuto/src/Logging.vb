@@ -95,7 +95,13 @@ Public Class Logging
 
     Try
       Trace.Flush()
+      Dim listener As TraceListener = Trace.Listeners("Dalnono Registration Agent")
       Trace.Listeners.Remove("Dalnono Registration Agent")
+      If listener IsNot Nothing Then listener.Dispose()
+      If _logfileStream IsNot Nothing Then
+        _logfileStream.Dispose()
+        _logfileStream = Nothing
+      End If
     Catch ex As Exception
       If Debugger.IsAttached Then
         Debug.WriteLine(String.Format("StopLogging {0}", ex.Message))
