@@ -14,13 +14,16 @@ Public Class OSVersion
     Dim _Exception As Boolean
 
     Try
-      Dim objWMIService As New ManagementObjectSearcher("SELECT Caption, Version FROM Win32_OperatingSystem")
-      Dim objInstances As IEnumerable(Of ManagementObject) = objWMIService.Get().OfType(Of ManagementObject)()
+      Using objWMIService As New ManagementObjectSearcher("SELECT Caption, Version FROM Win32_OperatingSystem")
+        Using objCollection As ManagementObjectCollection = objWMIService.Get()
+          Dim objInstances As IEnumerable(Of ManagementObject) = objCollection.OfType(Of ManagementObject)()
 
-      ' Get the information from the first (and only) ManagementObject returned in the collection.
-      OSVersion._caption = If(objInstances.FirstOrDefault().GetPropertyValue("Caption").ToString(), "Unknown")
-      ' The WMI string must parse as a Version, e.g. "10.0.19045" gives 10.0.19045.
-      OSVersion._version = New Version(If(objInstances.FirstOrDefault().GetPropertyValue("Version"), "0.0.0.0").ToString())
+          ' Get the information from the first (and only) ManagementObject returned in the collection.
+          OSVersion._caption = If(objInstances.FirstOrDefault().GetPropertyValue("Caption").ToString(), "Unknown")
+          ' The WMI string must parse as a Version, e.g. "10.0.19045" gives 10.0.19045.
+          OSVersion._version = New Version(If(objInstances.FirstOrDefault().GetPropertyValue("Version"), "0.0.0.0").ToString())
+        End Using
+      End Using
     Catch ex As Management.ManagementException
       _Exception = True
       MessageBox.Show(String.Format("The WMI service was not started.{0}Therefore, no information about the operating system could be determined.", NewLine),
