@@ -25,6 +25,7 @@ Public Class Webrequest
     ''' <param name="POST_data">Die zu sendeten Daten</param>
     Public Sub New(POST_data As String, Optional TimeOut_ms As Integer = 6000)
         _postData = POST_data
+        _TimeOutForWebRequest = TimeOut_ms
         ' The request runs synchronously inside the constructor, so the calling thread blocks
         ' through the request and any retry.
         _WebServiceAnswer = WRequest(CommonData.WebserviceUrl, "POST", _postData)
@@ -102,9 +103,10 @@ Public Class Webrequest
             ' Without a network nothing is sent and no error is flagged. The response step is
             ' skipped as well, so the answer is an empty string.
             If My.Computer.Network.IsAvailable Then
-                Dim newStream As Stream = hwrequest.GetRequestStream()
-                newStream.Write(bytes, 0, bytes.Length)
-                newStream.Close()
+                Using newStream As Stream = hwrequest.GetRequestStream()
+                    newStream.Write(bytes, 0, bytes.Length)
+                    newStream.Close()
+                End Using
             End If
         Catch ex As WebException
             ReportFinish(_StopWatch)
