@@ -33,8 +33,8 @@ Public Class frmDataPrivacy
         _MouseButton = e.Button
         Update()
         With _CurrentPosition
-            .X = e.X
-            .Y = e.Y
+            .X = Cursor.Position.X - Me.Left
+            .Y = Cursor.Position.Y - Me.Top
         End With
     End Sub
 
