@@ -52,7 +52,7 @@ Public Class frmLanguageSelector
 
     Private Sub Setlanguage(ByVal Culture As String)
 
-        ' Applying the "$Me" resources can reset the form's Size and Location, so both are saved
+        ' Applying the "$this" resources can reset the form's Size and Location, so both are saved
         ' here and restored after.
         Dim _LocationSafePosition As Point = Me.Location	' Save the current location of the form before changing the language
         Dim FormOriginalSize As Size = Me.Size
@@ -66,7 +66,7 @@ Public Class frmLanguageSelector
             ViewerResources = New System.ComponentModel.ComponentResourceManager(Me.GetType)
 
             ' The culture is passed explicitly because the thread culture is switched only below.
-            ViewerResources.ApplyResources(Me, "$Me", _Culture)
+            ViewerResources.ApplyResources(Me, "$this", _Culture)
             ApplyRessourcesAllControls(Me, ViewerResources, _Culture)
 
         Catch ex As Exception
