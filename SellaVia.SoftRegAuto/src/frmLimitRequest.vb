@@ -38,6 +38,7 @@ Public Class frmLimitRequest
         ' Centers on the primary screen with integer division, e.g. width 1920 and form 400 gives
         ' Left 760.
         Me.Location = New Point((Screen.PrimaryScreen.Bounds.Width - Me.Width) \ 2, (Screen.PrimaryScreen.Bounds.Height - Me.Height) \ 2)
+        AllowNumeric(txtLimit, False)
         AllowNumeric(txtLimit, True)
         If _UserDataEx IsNot Nothing Then
             ' A checked automatic box means the limit is not user defined.
@@ -45,6 +46,8 @@ Public Class frmLimitRequest
             chkPrompt.Checked = _UserDataEx.PromtUserBeforeCheck
             txtLimit.Text = _UserDataEx.LimitDaysUserDefined.ToString
             txtLimit.Enabled = _UserDataEx.IsLimitUserDefined
+            lblDaysBetweenCheck.Enabled = _UserDataEx.IsLimitUserDefined
+            chkPrompt.Enabled = _UserDataEx.IsLimitUserDefined
         End If
         _isInitialized = True
     End Sub
@@ -103,8 +106,8 @@ Public Class frmLimitRequest
 #End Region
 
     Private Sub chkAutoLimit_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles chkAutoLimit.CheckedChanged
-        ' Load sets chkAutoLimit.Checked, which raises this event; the guard skips it, so after
-        ' Load only txtLimit reflects the saved mode.
+        ' Load sets chkAutoLimit.Checked, which raises this event; the guard skips it, so Load
+        ' sets the enabled state of the dependent controls itself.
         If Not _isInitialized Then Return
         Select Case chkAutoLimit.Checked
             Case False
