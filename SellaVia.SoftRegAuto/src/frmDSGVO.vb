@@ -326,10 +326,10 @@ Public Class frmDSGVO
         _MouseButton = e.Button
         Me.Update()
 
-        ' The press point is relative to the control that was clicked, not to the form.
+        ' The press point is taken from the form's top-left corner, whichever control was clicked.
         With _CurrentPosition
-            .X = e.X
-            .Y = e.Y
+            .X = Cursor.Position.X - Me.Left
+            .Y = Cursor.Position.Y - Me.Top
         End With
     End Sub
 

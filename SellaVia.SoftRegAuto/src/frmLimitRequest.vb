@@ -81,8 +81,8 @@ Public Class frmLimitRequest
         ' The grab offset keeps the cursor at the same spot relative to the form while dragging.
         _MouseButton = e.Button
         Me.Update()
-        _CurrentPosition.X = e.X
-        _CurrentPosition.Y = e.Y
+        _CurrentPosition.X = Cursor.Position.X - Me.Left
+        _CurrentPosition.Y = Cursor.Position.Y - Me.Top
     End Sub
 
     <System.Diagnostics.DebuggerStepThrough()> _

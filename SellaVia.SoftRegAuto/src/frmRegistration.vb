@@ -2005,10 +2005,10 @@ Public Class frmRegistration
         Me.Update()
 
         With _CurrentPosition
-            ' This is the cursor's offset inside the pressed control. OnMouseMove places the form
-            ' so that the cursor keeps that offset from the form's top-left corner.
-            .X = e.X
-            .Y = e.Y
+            ' This is the cursor's offset from the form's top-left corner, whichever control was
+            ' pressed. OnMouseMove places the form so that the cursor keeps that offset.
+            .X = Cursor.Position.X - Me.Left
+            .Y = Cursor.Position.Y - Me.Top
         End With
 
     End Sub

@@ -353,13 +353,13 @@ Public Class frmUserData
     <System.Diagnostics.DebuggerStepThrough()>
     Private Sub OnMouseDown(ByVal Sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseDown, _
         lblHeader_1.MouseDown, panelTop.MouseDown, panelBottom.MouseDown, Panel_RequiredData.MouseDown
-        ' Stores where the pointer sits inside the pressed control. While the left button is held,
-        ' the form's top-left follows the cursor minus this offset.
+        ' Stores where the pointer sits from the form's top-left corner. While the left button is
+        ' held, the form's top-left follows the cursor minus this offset.
         _MouseButton = e.Button
         Me.Update()
 
-        _CurrentPosition.X = e.X
-        _CurrentPosition.Y = e.Y
+        _CurrentPosition.X = Cursor.Position.X - Me.Left
+        _CurrentPosition.Y = Cursor.Position.Y - Me.Top
 
     End Sub
 
