@@ -1947,8 +1947,12 @@ Public Class frmRegistration
         ' An unknown culture name throws CultureNotFoundException before anything changes.
         Dim langProfile As New CultureInfo(Culture)
         Dim componentResource As New System.ComponentModel.ComponentResourceManager(Me.GetType)
+        ' The form's own resources ("$this") bring back the designer's ClientSize, so the size is
+        ' kept.
+        Dim formSize As Size = Me.Size
         'Assign specific culture to main form to populate it with regional resources
-        componentResource.ApplyResources(Me, "$Me", langProfile)
+        componentResource.ApplyResources(Me, "$this", langProfile)
+        Me.Size = formSize
         'Add additional resources to all other controls, containers
         ApplyRessourcesAllControls(Me, componentResource, langProfile)
         ' The thread cultures are set before DisplayCurrentRegInfo, Set_HeaderText and

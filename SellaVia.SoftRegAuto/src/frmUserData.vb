@@ -692,7 +692,11 @@ Public Class frmUserData
         Try
             Dim ci As New CultureInfo(Culture)
             Dim rm As New ComponentResourceManager(Me.[GetType])
-            rm.ApplyResources(Me, "$Me", ci)
+            ' The form's own resources ("$this") bring back the designer's ClientSize, so the size
+            ' is kept.
+            Dim formSize As Size = Me.Size
+            rm.ApplyResources(Me, "$this", ci)
+            Me.Size = formSize
             ApplyRessourcesAllControls(Me, rm, ci)
 
 
