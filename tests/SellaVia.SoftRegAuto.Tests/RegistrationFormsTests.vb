@@ -147,6 +147,7 @@ Public Class RegistrationFormsTests
                 Using driver As New DialogDriver(), form As New frmLimitRequest(settings)
                     driver.Leave(form)
                     form.Show()
+                    Assert.False(Find(Of CheckBox)(form, "chkPrompt").Enabled)
                     Find(Of CheckBox)(form, "chkAutoLimit").Checked = False
                     Dim days = Find(Of TextBox)(form, "txtLimit"), ok = Find(Of Button)(form, "btnOK")
                     Dim leave = GetType(Control).GetMethod("OnMouseLeave", BindingFlags.Instance Or BindingFlags.NonPublic)

@@ -156,6 +156,7 @@ Public Class RegistrationLibraryTests
                                 dialog.AcceptButton.PerformClick()
                             End Sub)
                         EmailHandling.SendEmailWithRequestForRegistration(data, New UserDataEx, "GARSARIX", Engine, False)
+                        Assert.Contains(driver.Messages, Function(m) m.StartsWith(Text("CreatingEMailFailed")))
                         Assert.Contains(String.Format(Text("Msg_OfflineRequestFileSaved"), Environment.NewLine, file), driver.Messages)
                     End Using
                 Finally
