@@ -1947,8 +1947,12 @@ Public Class frmRegistration
         ' An unknown culture name throws CultureNotFoundException before anything changes.
         Dim langProfile As New CultureInfo(Culture)
         Dim componentResource As New System.ComponentModel.ComponentResourceManager(Me.GetType)
+        ' The form's own resources ("$this") bring back the designer's ClientSize, so the size is
+        ' kept.
+        Dim formSize As Size = Me.Size
         'Assign specific culture to main form to populate it with regional resources
-        componentResource.ApplyResources(Me, "$Me", langProfile)
+        componentResource.ApplyResources(Me, "$this", langProfile)
+        Me.Size = formSize
         'Add additional resources to all other controls, containers
         ApplyRessourcesAllControls(Me, componentResource, langProfile)
         ' The thread cultures are set before DisplayCurrentRegInfo, Set_HeaderText and
@@ -2005,10 +2009,10 @@ Public Class frmRegistration
         Me.Update()
 
         With _CurrentPosition
-            ' This is the cursor's offset inside the pressed control. OnMouseMove places the form
-            ' so that the cursor keeps that offset from the form's top-left corner.
-            .X = e.X
-            .Y = e.Y
+            ' This is the cursor's offset from the form's top-left corner, whichever control was
+            ' pressed. OnMouseMove places the form so that the cursor keeps that offset.
+            .X = Cursor.Position.X - Me.Left
+            .Y = Cursor.Position.Y - Me.Top
         End With
 
     End Sub
