@@ -38,8 +38,6 @@ Public Class frmLimitRequest
         ' Centers on the primary screen with integer division, e.g. width 1920 and form 400 gives
         ' Left 760.
         Me.Location = New Point((Screen.PrimaryScreen.Bounds.Width - Me.Width) \ 2, (Screen.PrimaryScreen.Bounds.Height - Me.Height) \ 2)
-        AllowNumeric(txtLimit, False)
-        AllowNumeric(txtLimit, True)
         If _UserDataEx IsNot Nothing Then
             ' A checked automatic box means the limit is not user defined.
             chkAutoLimit.Checked = Not _UserDataEx.IsLimitUserDefined
