@@ -444,6 +444,8 @@ namespace GARSARIX.Project
 						Geometry.AnchorGroupLayoutNr != AnchorGroupLayout.Anchor_8 && Geometry.AnchorGroupLayoutNr != AnchorGroupLayout.Anchor_8_3 &&
 						Geometry.AnchorGroupLayoutNr != AnchorGroupLayout.Anchor_8_5)
 						return true;
+					if (Loads.ActiveLoad == null)
+						return false;
 					if (Loads.ActiveLoad.Mz[PointMoment.kNm] != 0)
 						return true;
 					if (Loads.ActiveLoad.Vx[Pointload.kN] != 0 && Loads.ActiveLoad.Vy[Pointload.kN] != 0)
@@ -515,7 +517,7 @@ namespace GARSARIX.Project
 		{
 			get
 			{
-				if (Loads.ActiveLoad.Type != ELoadType.FIRE)
+				if (Loads.ActiveLoad == null || Loads.ActiveLoad.Type != ELoadType.FIRE)
 					return false;
 
 				double minH = anchor.Hef * 0.50;

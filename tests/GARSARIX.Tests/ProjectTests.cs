@@ -291,6 +291,9 @@ namespace GARSARIX.Tests
             Assert.False(position.IsNearToEdgeFire);
             position.Loads.Pointloads[0].Type = ELoadType.FIRE;
             Assert.True(position.IsNearToEdgeFire);
+            // A position read without load cases has no active load.
+            position.Loads.SetXMLValues(AsNode("<Position/>"));
+            Assert.False(position.IsNearToEdgeFire);
         }
 
         [Fact]
@@ -317,6 +320,11 @@ namespace GARSARIX.Tests
             position.Loads.ActiveLoad.Vx[Pointload.kN] = 5;
             position.Geometry.AnchorGroupLayoutNr = AnchorGroupLayout.Anchor_6_2;
             Assert.True(position.IsToFillHoles);
+
+            // Without load cases there is no shear that needs the slots filled.
+            position.Geometry.AnchorGroupLayoutNr = AnchorGroupLayout.Anchor_6_4;
+            position.Loads.SetXMLValues(AsNode("<Position/>"));
+            Assert.False(position.IsToFillHoles);
         }
 
         [Fact]
